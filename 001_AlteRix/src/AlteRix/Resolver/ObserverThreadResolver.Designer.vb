@@ -1,0 +1,19 @@
+Namespace AlteRix.Resolver
+Partial Class ObserverThreadResolver
+    Inherits DevComponents.DotNetBar.Metro.MetroAppForm
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    Public WithEvents lblCommand As System.Windows.Forms.Label
+End Class
+End Namespace

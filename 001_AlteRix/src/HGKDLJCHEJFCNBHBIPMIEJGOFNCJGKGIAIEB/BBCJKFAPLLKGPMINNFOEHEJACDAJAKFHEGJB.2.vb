@@ -1,0 +1,253 @@
+Imports System.ServiceProcess
+Imports Microsoft.VisualBasic.ApplicationServices
+Imports SmartyApp
+Imports AlteRix.NativeMethods
+Imports DevComponents.DotNetBar
+Imports AlteRix.SharedControls
+Imports DevComponents.DotNetBar.Metro
+Imports DevComponents.DotNetBar.Metro.ColorTables
+Namespace HGKDLJCHEJFCNBHBIPMIEJGOFNCJGKGIAIEB
+Partial Friend Class BBCJKFAPLLKGPMINNFOEHEJACDAJAKFHEGJB
+    Inherits Form
+
+    Private IPJIOHONKHJHAOEGLFFFIGMBAHLKJJJALJLI As Threading.Timer
+
+    ''' <summary>
+    ''' Runs the whole window setup inside one Try, so any exception skips every later step,
+    ''' including the font, view and timer start, and only reaches the shared handler.
+    ''' </summary>
+    Public Sub IDOCPOHKOKIDDFIFLCCIMBONGJFBANCCNLGO(a As Object, b As EventArgs)
+        Try
+            If MCOEEOGFEPKIDJEFBOKFOLCDOIIHFEMCNACO.LONHHMOOJJIEJEDCNOLDBNCECFHCGJLIFIJN() Then
+                EGFMDGGJPKGACGLEHHGPJIEGNBLMIBAGKKDL.DGGFLPMPDCCHDCLGKBCECBNHOACKBOECDOLB(alist)
+            End If
+
+            ' The icon part follows the system icon size, and only the 5 of padding goes through
+            ' the sizing helper.
+            panelTop.Height = SystemInformation.IconSize.Height + GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(5)
+            picLogo.Width = SystemInformation.IconSize.Width
+            Me.Icon = My.Resources.smarty3d
+
+            ' This size is reused for the circular progress control, so the spinner matches the
+            ' list icons.
+            Dim imglistSize As Integer = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(24)
+            ' Set ImageSize before adding images, because each image added is stored at the list's
+            ' current size.
+            PABJLAHKLINELPBPPEHOFMJPCCBOBNEGCJFJ().ImageSize = New Size(imglistSize, imglistSize)
+            ' Clearing first leaves the reg, file, folder and service keys pointing only at the
+            ' images added below.
+            PABJLAHKLINELPBPPEHOFMJPCCBOBNEGCJFJ().Images.Clear()
+            PABJLAHKLINELPBPPEHOFMJPCCBOBNEGCJFJ().Images.Add("reg", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("tools_reg_backup", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size24))
+            PABJLAHKLINELPBPPEHOFMJPCCBOBNEGCJFJ().Images.Add("file", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("analyze_file", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size24))
+            PABJLAHKLINELPBPPEHOFMJPCCBOBNEGCJFJ().Images.Add("folder", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("analyze_folder", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size24))
+            PABJLAHKLINELPBPPEHOFMJPCCBOBNEGCJFJ().Images.Add("service", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("analyze_services", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size24))
+
+            Dim checkListIconSize = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(16)
+
+            ' Size is set before adding so both state images are stored at the checklist size.
+            imageListState.ImageSize = New Size(checkListIconSize, checkListIconSize)
+            imageListState.Images.Add("unchecked", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("list_unchecked", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size16))
+            imageListState.Images.Add("checked", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("list_checked", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size16))
+
+            ' These images reuse the same image names as the list entries, so the counters match
+            ' the list rows.
+            labelFileCount.Image = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("analyze_folder", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size24)
+            labelRegistryCount.Image = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("tools_reg_backup", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size24)
+            labelServiceCount.Image = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("analyze_services", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size24)
+            lblElapsedTotal.Image = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("analyze_elapsed_time", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size24)
+            btnForceUninstall.Image = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("actions_force_uninstall", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size32)
+            btnSaveSnapshot.Image = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("save_snapshot", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size32)
+            btnTreeView.Image = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("analyze_tree_view", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size32)
+            btnListView.Image = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("view_list", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size32)
+            btnReport.Image = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("tools_report", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size32)
+            btnStop.Image = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("stop", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size32)
+            btnNextApp.Image = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("analyze_next_app", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size32)
+
+            barAnalyze.Height = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(47)
+            ' Both lines read barAnalyze.Bottom, so they must stay after its height is set.
+            panelContainer.Top = barAnalyze.Bottom + 1
+            panelContainer.Height = Me.Height - barAnalyze.Bottom
+            panelBottomInfo.Height = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(35)
+
+            labelRecycle.Image = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("actions_uninstall", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size24)
+            labelSecureDelete.Image = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("security", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size24)
+            labelSecureDeleteWarning.Image = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("broken", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size24)
+            labelRestore.Image = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.MCHOBAIBKNOMPCMFLIMBHGFBNDKILLEIDNFN("tools_backup_system", GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.KJKNKOICFPKGMOAMECHNGAPOIFFNKMFBEJOC.Size24)
+
+            itemPanelUninstallOptions.Height = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(34)
+            itemPanelUninstallOptions.ItemSpacing = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(5)
+
+            GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.LOGDPAKKFLDKGJFDADDJOLNICKFKDKADHMLE(switchSecureDelete)
+            GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.LOGDPAKKFLDKGJFDADDJOLNICKFKDKADHMLE(switchCreateRestorePoint)
+            GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.LOGDPAKKFLDKGJFDADDJOLNICKFKDKADHMLE(switchRecycleBin)
+
+            ' Uses the same size as the list icons set above.
+            CircularProgress.Size = New Size(imglistSize, imglistSize)
+            labelActiveTask.PaddingTop = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(5)
+            labelFileCount.PaddingTop = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(5)
+            labelRegistryCount.PaddingTop = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(5)
+            labelServiceCount.PaddingTop = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(5)
+            lblElapsedTotal.PaddingTop = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(3)
+
+            switchSecureDelete.Margin.Top = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(6)
+            switchCreateRestorePoint.Margin.Top = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(6)
+            switchRecycleBin.Margin.Top = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(6)
+
+            labelRecycle.Margin.Top = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(4)
+            labelSecureDelete.Margin.Top = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(4)
+            labelSecureDeleteWarning.PaddingLeft = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(3)
+            labelRestore.Margin.Top = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(4)
+
+            ' Only the stored text "1" turns this on; any other value, including empty, leaves it
+            ' off.
+            switchSecureDelete.Value = (HOKNKEOBMCNHJKCILFFJPCFPKOJPMIMGHHNH.HLODONCCGMCFJDHIBIHNEKOAENPPGPEMEOMK(HOKNKEOBMCNHJKCILFFJPCFPKOJPMIMGHHNH.PPGDLFOOADMDPHOKINCIPLPGFGDHPHMEOGOI.General, "CheckSecureDel") = "1")
+            ' This setting is stored as "true", not "1" like the one above, and is lower-cased so
+            ' "True" or "TRUE" also match.
+            Dim restoreOptOnly As String = HOKNKEOBMCNHJKCILFFJPCFPKOJPMIMGHHNH.HLODONCCGMCFJDHIBIHNEKOAENPPGPEMEOMK(HOKNKEOBMCNHJKCILFFJPCFPKOJPMIMGHHNH.PPGDLFOOADMDPHOKINCIPLPGFGDHPHMEOGOI.General, "RestorPointOnUninstall").ToLowerInvariant
+            switchCreateRestorePoint.Value = (restoreOptOnly = "true")
+            switchRecycleBin.Value = NLNONFPBIEBCKPJBOGKEEPBNMFIFCHOBNOAL.IJGNAGKKNNNBJMCJKPKNFJPNNDIJKGBPNGNI()
+
+            alist.SelectedBackColor = EGFMDGGJPKGACGLEHHGPJIEGNBLMIBAGKKDL.FDKLKGNIPENLJBOPELOPBHENLHDANJLBPNPD()
+            alist.SelectedForeColor = EGFMDGGJPKGACGLEHHGPJIEGNBLMIBAGKKDL.CJPFMHPKECJINLEKKMPKACEPLGEMCMGBGEHP()
+
+            ' The Metro VS2012 light scheme takes one fixed background colour. Every other style
+            ' copies panelContainer's first back colour so the surfaces blend with it.
+            If StyleManager.Style = eStyle.Metro AndAlso StyleManager.MetroColorGeneratorParameters.Equals(ColorTables.MetroColorGeneratorParameters.VisualStudio2012Light) Then
+                Me.BackColor = MCOEEOGFEPKIDJEFBOKFOLCDOIIHFEMCNACO.KKADOLAACAHBKEHDPICHCFDDAPKGBEIIPFPF.BackColor
+                alist.BackColor = MCOEEOGFEPKIDJEFBOKFOLCDOIIHFEMCNACO.KKADOLAACAHBKEHDPICHCFDDAPKGBEIIPFPF.BackColor
+                myAdvTree.BackgroundStyle.BackColor = MCOEEOGFEPKIDJEFBOKFOLCDOIIHFEMCNACO.KKADOLAACAHBKEHDPICHCFDDAPKGBEIIPFPF.BackColor
+                ' Clearing the second colour leaves a plain fill instead of a gradient.
+                myAdvTree.BackgroundStyle.BackColor2 = Color.Empty
+
+                barAnalyze.BackColor = MCOEEOGFEPKIDJEFBOKFOLCDOIIHFEMCNACO.KKADOLAACAHBKEHDPICHCFDDAPKGBEIIPFPF.BackColor
+
+                panelBottomInfo.BackColor = MCOEEOGFEPKIDJEFBOKFOLCDOIIHFEMCNACO.KKADOLAACAHBKEHDPICHCFDDAPKGBEIIPFPF.BackColor
+                panelBottomFiller.BackColor = MCOEEOGFEPKIDJEFBOKFOLCDOIIHFEMCNACO.KKADOLAACAHBKEHDPICHCFDDAPKGBEIIPFPF.BackColor
+                panelContainer.BackColor = MCOEEOGFEPKIDJEFBOKFOLCDOIIHFEMCNACO.KKADOLAACAHBKEHDPICHCFDDAPKGBEIIPFPF.BackColor
+                panelContainer.Style.BackColor1.Color = MCOEEOGFEPKIDJEFBOKFOLCDOIIHFEMCNACO.KKADOLAACAHBKEHDPICHCFDDAPKGBEIIPFPF.BackColor
+                panelContainer.Style.BackColor2.Color = MCOEEOGFEPKIDJEFBOKFOLCDOIIHFEMCNACO.KKADOLAACAHBKEHDPICHCFDDAPKGBEIIPFPF.BackColor
+
+                panelTop.Style.BackColor1.Color = MCOEEOGFEPKIDJEFBOKFOLCDOIIHFEMCNACO.KKADOLAACAHBKEHDPICHCFDDAPKGBEIIPFPF.BackColor
+
+                barAnalyze.BackgroundStyle.BackColor = MCOEEOGFEPKIDJEFBOKFOLCDOIIHFEMCNACO.KKADOLAACAHBKEHDPICHCFDDAPKGBEIIPFPF.BackColor
+                itemPanelUninstallOptions.BackgroundStyle.BackColor = MCOEEOGFEPKIDJEFBOKFOLCDOIIHFEMCNACO.KKADOLAACAHBKEHDPICHCFDDAPKGBEIIPFPF.BackColor
+                itemPanelUninstallOptions.BackgroundStyle.BackColor2 = MCOEEOGFEPKIDJEFBOKFOLCDOIIHFEMCNACO.KKADOLAACAHBKEHDPICHCFDDAPKGBEIIPFPF.BackColor
+
+                panelWaitUninstall.Style.BackColor1.Color = MCOEEOGFEPKIDJEFBOKFOLCDOIIHFEMCNACO.KKADOLAACAHBKEHDPICHCFDDAPKGBEIIPFPF.BackColor
+                panelWaitUninstall.Style.BackColor2.Color = MCOEEOGFEPKIDJEFBOKFOLCDOIIHFEMCNACO.KKADOLAACAHBKEHDPICHCFDDAPKGBEIIPFPF.BackColor
+
+            Else
+                Me.BackColor = panelContainer.Style.BackColor1.Color
+                panelTop.Style.BackColor1.Color = panelContainer.Style.BackColor1.Color
+                barAnalyze.BackgroundStyle.BackColor = panelContainer.Style.BackColor1.Color
+                panelBottomInfo.BackColor = panelContainer.Style.BackColor1.Color
+                panelBottomFiller.BackColor = panelContainer.Style.BackColor1.Color
+
+                itemPanelUninstallOptions.BackgroundStyle.BackColor = panelContainer.Style.BackColor1.Color
+                itemPanelUninstallOptions.BackgroundStyle.BackColor2 = panelContainer.Style.BackColor1.Color
+
+
+                EGFMDGGJPKGACGLEHHGPJIEGNBLMIBAGKKDL.LKLCJLGIAKFCKJPGGDMIDAFOLKANKMONCKHH(panelWaitUninstall)
+                EGFMDGGJPKGACGLEHHGPJIEGNBLMIBAGKKDL.LKLCJLGIAKFCKJPGGDMIDAFOLKANKMONCKHH(pnlLoading)
+                ' Must run after the call above, since it copies the fore colour the wait panel
+                ' holds at that point.
+                lblWait.ForeColor = panelWaitUninstall.ForeColor
+            End If
+
+            FPNBKFDLGCBOPNGLCMGNJDPJLPAMKFPJOPOA()
+
+            ' This flag is read-only and only set at construction, so the title is fixed for the
+            ' window's lifetime.
+            If KDEIGJNMLFJPCEBMNALBPBBNAIDBFKENFMDB Then
+                Me.Text = Application.ProductName & " - " & My.Resources.Force_Uninstall & " (" &
+                          My.Resources.Force_Uninstall_Unattended_Mod & ")"
+            Else
+                Me.Text = Application.ProductName
+            End If
+
+
+            ' Set after the title and before the view and font steps below.
+            LJOAAHFLDHOEOOCDMNGJFLDMGAKBBKPDJLDD.LIBLKECILMCMOPEGMFGLLHFICNENKFDCCAOH = True
+
+            PIFLPFKFJGKBBCJKOJNNDGBMJPCIGGPEOOCE()
+
+            ' Fonts are applied after the theme colours. Each helper returns early and keeps the
+            ' designer font when no user font is stored.
+            LLEJPHCCFJJIFAOEIBNPABKGEAHBNJFMJLCE()
+            NENMLFJLMLHPPDFHLJCLPOBACMGNKKDBGNNH()
+
+            ' The match is case-sensitive, unlike the restore-point option. Any other value keeps
+            ' the default list view.
+            If HOKNKEOBMCNHJKCILFFJPCFPKOJPMIMGHHNH.HLODONCCGMCFJDHIBIHNEKOAENPPGPEMEOMK(HOKNKEOBMCNHJKCILFFJPCFPKOJPMIMGHHNH.PPGDLFOOADMDPHOKINCIPLPGFGDHPHMEOGOI.General, "AnalyzeView").Equals("tree") Then
+                ' Raising the click runs the same handler as a user click, so the tree view is set
+                ' up the same way.
+                btnTreeView.RaiseClick()
+            End If
+
+            ' Started last so it cannot tick before the layout and options above are set; an
+            ' earlier exception means it never starts.
+            OOHGIDGGIIOKOFFCNKLJHNHMOELLJNHEFBLG().Start()
+
+        Catch ex As Exception
+            ' Errors go to the shared handler and the form still shows, with whatever setup
+            ' finished before the failure.
+            FJMIBCEKHHHLECNNGGECMFEOFBCJBPIAHMKP.EJIOJFEOFCFNLFMBMEILPJKDCFHBGGPMHOBF.Handle(ex)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Applies the stored "List" font to both the tree and the flat list so they stay the same;
+    ''' with none stored, both keep their designer font.
+    ''' </summary>
+    Private Sub LLEJPHCCFJJIFAOEIBNPABKGEAHBNJFMJLCE()
+        Try
+
+
+            Dim userFont As Font = EGFMDGGJPKGACGLEHHGPJIEGNBLMIBAGKKDL.ALHLFOABBFBFOFPCENHILHGOJFDLHGPDMKNP("List")
+            If userFont Is Nothing Then Return
+            myAdvTree.Font = userFont
+            alist.Font = userFont
+        Catch ex As Exception
+            FJMIBCEKHHHLECNNGGECMFEOFBCJBPIAHMKP.EJIOJFEOFCFNLFMBMEILPJKDCFHBGGPMHOBF.Handle(ex)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Applies the stored "Menu" font to the analyze bar only; with none stored, the bar keeps its
+    ''' designer font.
+    ''' </summary>
+    Private Sub NENMLFJLMLHPPDFHLJCLPOBACMGNKKDBGNNH()
+        Try
+            Dim userFont As Font = EGFMDGGJPKGACGLEHHGPJIEGNBLMIBAGKKDL.ALHLFOABBFBFOFPCENHILHGOJFDLHGPDMKNP("Menu")
+            If userFont Is Nothing Then Return
+            barAnalyze.Font = userFont
+        Catch ex As Exception
+            FJMIBCEKHHHLECNNGGECMFEOFBCJBPIAHMKP.EJIOJFEOFCFNLFMBMEILPJKDCFHBGGPMHOBF.Handle(ex)
+        End Try
+    End Sub
+
+
+    ''' <summary>
+    ''' Reads only element 0, so an empty list throws ArgumentOutOfRangeException. There is no Try
+    ''' here, so the exception goes to the caller.
+    ''' </summary>
+    Private Sub FMJFOLEGFJGFJOJHDLJJNDLAFFGIJICFDGIJ()
+        ' Shows the first application's 32-pixel icon and name as the window's heading.
+        FMJFOLEGFJGFJOJHDLJJNDLAFFGIJICFDGIJ(GAJIGHKAPOOLPNNHNMAOPFLLCDLDGALCPCEB(0).Icon32)
+        EPDMCAPMLNEHBDHIMMAOBNDOEEODLNFPAABG.AKNOKEBMGJPFFHCJICBNIKNPLJKCPEBLKEJF(lblApplicationTitle, GAJIGHKAPOOLPNNHNMAOPFLLCDLDGALCPCEB(0).Name, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' The timer has a due time of 0 and a period of 1000, so the callback fires at once and then
+    ''' every second on a thread-pool thread, not the UI thread. The callback must marshal any
+    ''' control access. The event starts unsignalled and is passed in as the callback state.
+    ''' </summary>
+    Private Sub BNMILAOHJEFMPFKEOOKHPFHNLDEBCJMJPBBJ()
+        Dim mre As New Threading.AutoResetEvent(False)
+        ' Keeping the timer in a field holds a reference to it; a System.Threading.Timer with no
+        ' reference left can be collected and stop firing.
+        IPJIOHONKHJHAOEGLFFFIGMBAHLKJJJALJLI = New Threading.Timer(AddressOf CMKFDPPDLNDPGNAIMCKINKLKMIIBCDMLICLA, mre, 0, 1000)
+    End Sub
+
+End Class
+End Namespace
