@@ -139,7 +139,7 @@ Partial Public Class FrmUninstall
                 TypeOf form Is GroupDialogs.GroupDialog OrElse
                 TypeOf form Is ForceUninstallDialogs.ForceUninstallWarningForm OrElse
                 TypeOf form Is BackupDialogs.BackupForm OrElse
-                TypeOf form Is SnapshotUi.frmBrowseImage OrElse
+                TypeOf form Is SnapshotUi.FrmSnapshot OrElse
                 TypeOf form Is AddManuallyDialog.AddManuallyForm OrElse
                 TypeOf form Is FrmIncomplete
                )
@@ -302,8 +302,8 @@ Partial Public Class FrmUninstall
                     ShowFormInsideSlide(New AddAppManually.AddManuallyConfirmForm(artcileName), False, 700)
                 End If
                 Return
-            ElseIf TypeOf form Is SnapshotUi.frmBrowseImage Then
-                StartCheckForNewAppsWorker(CType(form, SnapshotUi.frmBrowseImage).AppKey, False, False)
+            ElseIf TypeOf form Is SnapshotUi.FrmSnapshot Then
+                StartCheckForNewAppsWorker(CType(form, SnapshotUi.FrmSnapshot).AppKey, False, False)
                 Return
             ElseIf TypeOf form Is GroupDialogs.GroupDialog Then
                 groupForm = form
@@ -584,7 +584,7 @@ Partial Public Class FrmUninstall
     ''' Example: a width of 1000 and a control width of 64 give X = 468. The slide bounds are
     ''' recomputed in the same mode as the form currently shown.
     ''' </summary>
-    Private Sub frmUninstall_SizeChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub frmUninstall_SizeChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.SizeChanged
 
         Me.CircularProgress.Location = New Point(CInt(Me.Width / 2 - Me.CircularProgress.Width / 2), CInt(Me.Height / 2 - Me.CircularProgress.Height / 2))
 

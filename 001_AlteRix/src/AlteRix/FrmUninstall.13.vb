@@ -19,8 +19,8 @@ Partial Public Class FrmUninstall
         ClearSearch()
     End Sub
 
-    Private Sub FrmUninstall_Shown(sender As Object, e As EventArgs)
-        Launcher.ApplicationHost.MainFormLoadingComplete = True
+    Private Sub FrmUninstall_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        My.MyApplication.MainFormLoadingComplete = True
     End Sub
 
     Private Sub buttonChange_Click(sender As Object, e As EventArgs) Handles buttonChange.Click
@@ -159,16 +159,16 @@ Partial Public Class FrmUninstall
                 SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "DetectApps", Me.switchDetectNewApps.Value)
                 Me._isBackingUp = Me.switchDetectNewApps.Value
                 ' Without a watcher, the setting is still saved but nothing is started or stopped.
-                If Me._newAppsWatcher Is Nothing Then Return
+                If Me._registryWatcherService Is Nothing Then Return
                 If Not Me._isBackingUp Then
-                    Me._newAppsWatcher.StopWatch()
+                    Me._registryWatcherService.StopWatch()
                 ElseIf Me._isBackingUp Then
-                    Me._newAppsWatcher.StartWatch()
+                    Me._registryWatcherService.StartWatch()
                 End If
 
             ElseIf sender Is Me.switchCheckUpdates Then
                 SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "CheckUpdates", Me.switchCheckUpdates.Value)
-                Me._checkUpdatesEnabled = Me.switchCheckUpdates.Value
+                Me._checkUpdatesOnStart = Me.switchCheckUpdates.Value
             End If
         Catch ex As Exception
             ErrorLog.Handle(ex, Nothing, True, Nothing)

@@ -576,8 +576,8 @@ Partial Public Class FrmUninstall
 
     Private Sub SetRegistryWatcherEventEnabled(state As Boolean)
         ' Watcher events are toggled only while a backup is in progress.
-        If LocalMachineHive IsNot Nothing AndAlso _isBackingUp Then
-            LocalMachineHive.KeyChangedEventEnabled = state
+        If _registryWatcherService IsNot Nothing AndAlso _isBackingUp Then
+            _registryWatcherService.KeyChangedEventEnabled = state
 
         End If
     End Sub

@@ -67,7 +67,7 @@ Partial Public Class FrmUninstall
     Private Sub StartupWorkerDoWorkCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
     End Sub
 
-    Private Sub FrmUninstall_Load(eventSender As Object, eventArgs As EventArgs)
+    Private Sub FrmUninstall_Load(eventSender As Object, eventArgs As EventArgs) Handles MyBase.Load
         Try
             ' Captured during Load, which runs on the UI thread.
             _uiContext = SynchronizationContext.Current

@@ -237,7 +237,7 @@ Partial Public Class FrmUninstall
     End Sub
 
 
-    Private Sub frmUninstall_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub frmUninstall_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         Try
             SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "ExpandablePanel", ExpandablePanel.Expanded)
 
@@ -392,8 +392,8 @@ Partial Public Class FrmUninstall
 
             Dim checkUpdates = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, "CheckUpdates")
 
-            CheckForUpdates = String.IsNullOrEmpty(checkUpdates) OrElse SmartyUtils.ToBool(checkUpdates)
-            switchCheckUpdates.Value = CheckForUpdates
+            _checkUpdatesOnStart = String.IsNullOrEmpty(checkUpdates) OrElse SmartyUtils.ToBool(checkUpdates)
+            switchCheckUpdates.Value = _checkUpdatesOnStart
 
             Dim detectApps = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, "DetectApps")
             _isBackingUp = String.IsNullOrEmpty(detectApps) OrElse SmartyUtils.ToBool(detectApps)

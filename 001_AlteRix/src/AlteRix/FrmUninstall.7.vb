@@ -574,6 +574,7 @@ Partial Public Class FrmUninstall
                                End Sub
 
         AddHandler _checkWorker.RunWorkerCompleted, Sub(s, e)
+                                                        If afterCheckAction IsNot Nothing Then afterCheckAction()
                                                     End Sub
 
         _checkWorker.RunWorkerAsync()

@@ -224,7 +224,7 @@ Partial Public Class FrmUninstall
         End Try
     End Sub
 
-    Private Sub frmUninstall_FormClosing(sender As Object, e As FormClosingEventArgs)
+    Private Sub frmUninstall_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Try
             fileTypeIcons?.StopWatch()
 

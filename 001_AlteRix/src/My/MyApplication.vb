@@ -8,7 +8,7 @@ Namespace My
             ' Set before the base call, which shows the splash screen.
             Me.MinimumSplashScreenDisplayTime = 100
             SentrySdk.Init(Sub(o)
-                               o.Dsn = "<SENTRY_DSN>"
+                               o.Dsn = System.Configuration.ConfigurationManager.AppSettings("SentryDsn")
                                o.TracesSampleRate = 1.0
                                o.AutoSessionTracking = True
                            End Sub)

@@ -120,8 +120,8 @@ Class CleanupProgressForm
     ''' Handlers are removed before Dispose so callbacks arriving late do not touch a closed form.
     ''' </summary>
     Private Sub FrmCleanUpFormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
-        _cleaner.RemoveItemProcessed(AddressOf AfterResultCleanup)
-        _cleaner.RemoveCleanupFinished(AddressOf CleanupFinished)
+        RemoveHandler _cleaner.ItemProcessed, AddressOf AfterResultCleanup
+        RemoveHandler _cleaner.CleanupFinished, AddressOf CleanupFinished
         _cleaner.Dispose()
     End Sub
 
@@ -260,8 +260,8 @@ Class CleanupProgressForm
         ' The cleaner is created and hooked up before the worker starts, so no ItemProcessed or
         ' CleanupFinished event is missed.
         _cleaner = New UninstallCleaner(_analyzeResults)
-        _cleaner.AddItemProcessed(AddressOf AfterResultCleanup)
-        _cleaner.AddCleanupFinished(AddressOf CleanupFinished)
+        AddHandler _cleaner.ItemProcessed, AddressOf AfterResultCleanup
+        AddHandler _cleaner.CleanupFinished, AddressOf CleanupFinished
 
         StartCleanupWorker()
 

@@ -17,7 +17,7 @@ Namespace UninstallerUi
 Partial Friend Class AnalyzeForm
     Inherits Form
 
-    Public Sub FrmAnalyzeLoad(eventSender As Object, eventArgs As EventArgs)
+    Public Sub FrmAnalyzeLoad(eventSender As Object, eventArgs As EventArgs) Handles MyBase.Load
 
         Try
             If ShellHelper.IsWindowsXP Then

@@ -13,10 +13,7 @@ Partial Friend Class AnalyzeForm
     Inherits Form
 
 #Region "Fields && Properties"
-    Friend panelBottomInfo As New DevComponents.DotNetBar.PanelEx()
-    Private _scanItems As New List(Of AnalysisNode)
     Private _appRemoved As Boolean = False
-    Friend SnapshotMode As Boolean = False
 
     Sub New(app As SmartyApp)
 

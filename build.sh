@@ -1,0 +1,12 @@
+#!/usr/bin/env bash
+# Builds everything (program, licensing library, stand-ins, native Windows API stand-in, tests)
+# and runs the tests under Mono and Xvfb. Test data goes to a fresh temporary folder.
+set -euo pipefail
+cd "$(dirname "$0")"
+dotnet build tests/Tests.vbproj -c Release -nologo -clp:NoSummary
+packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
+work=$(mktemp -d)
+export MONO_IOMAP=all HOME="$work/home" ALTERIX_REGISTRY_DIR="$work/registry"
+mkdir -p "$HOME" "$ALTERIX_REGISTRY_DIR"
+cd tests/bin/Release/net48
+xvfb-run -a mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" Tests.dll -parallel none "$@"
