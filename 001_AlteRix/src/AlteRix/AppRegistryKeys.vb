@@ -16,5 +16,42 @@ Public Class AppRegistryKeys
         Me.Keys = keys
     End Sub
 
+    ''' <summary>
+    ''' The hive, RootKey.
+    ''' </summary>
+    Public ReadOnly Property RegHive As RegistryClasses
+        Get
+            Return RootKey
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The Uninstall key, SubKey.
+    ''' </summary>
+    Public ReadOnly Property Key As String
+        Get
+            Return SubKey
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The app key of an entry that stands for one app (Keys holds just that key). Of several keys
+    ''' it is the first; an empty entry gives Nothing.
+    ''' </summary>
+    Public ReadOnly Property CustomName As String
+        Get
+            Return Keys.FirstOrDefault()
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' True when that app's Uninstall entry is a system component (SystemComponent is "1").
+    ''' </summary>
+    Public ReadOnly Property SystemComponent As Boolean
+        Get
+            Return SmartyRegistry.GetRegValue(RootKey, SubKey & "\" & CustomName, "SystemComponent", "", False) = "1"
+        End Get
+    End Property
+
 End Class
 End Namespace

@@ -233,7 +233,7 @@ Partial Public Class FrmUninstall
             form.Close()
 
             ' If the closed form is the main form itself, don't deal with this event further
-            If form Is AppHost.AppHost.Forms.FrmUninstall Then Return
+            If form Is My.Forms.FrmUninstall Then Return
 
             If TypeOf form Is BackupDialogs.BackupForm Then
                 SetRegistryRestoreButtonState()

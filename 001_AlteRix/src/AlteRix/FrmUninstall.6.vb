@@ -169,7 +169,7 @@ Partial Public Class FrmUninstall
                                       ' With the Windows updates switch off this count is forced
                                       ' to 0, which also hides its label.
                                       _startTicks = If(switchWinUpdates.Value, appsList.LongCount(Function(app) app.IsWindowsUpdate), 0)
-                                      _elapsedTicks = If(_hiddenComponentsSwitch.Value, appsList.LongCount(Function(app) app.IsSystemComponent AndAlso app.IsWindowsUpdate = False), 0)
+                                      _elapsedTicks = If(switchHiddenComponents.Value, appsList.LongCount(Function(app) app.IsSystemComponent AndAlso app.IsWindowsUpdate = False), 0)
                                       _lastScanTicks = appsList.LongCount(Function(app) app.IsBroken)
                                       _lastUpdateTicks = appsList.LongCount(Function(app) app.HasSnapshot)
                                   End Sub

@@ -564,7 +564,7 @@ Partial Public Class FrmUninstall
                                        End If
 
                                        ' These fields are written on the worker thread.
-                                       _isValid = SmartyIo.IsValid()
+                                       _isLicensed = SmartyIo.IsValid()
                                        _isFiltering = SmartyIo.IsValidDays()
 
 

@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Runtime.InteropServices
 
 Namespace AlteRix
-Partial Public Class ShellFileOperations
+Partial Public Class FileOperationApiWrapper
 
 #Region " Initialization "
 

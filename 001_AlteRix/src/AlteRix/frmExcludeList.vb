@@ -268,7 +268,7 @@ Public Class frmExcludeList
 
             ' Any tab other than the registry tab opens a file browser.
             Dim tabReg = SuperTabControl1.SelectedTab Is tabRegExcl
-            Dim bt As New FormBrowser(If(tabReg, BrowserType.Registry, BrowserType.Files), Nothing, "", False)
+            Dim bt As New FormBrowser(If(tabReg, BrowserType.Registry, BrowserType.File), Nothing, "", False)
             AddHandler bt.FormClosed, AddressOf BrowserFormClosed
 
             bt.BackColor = Me.BackColor

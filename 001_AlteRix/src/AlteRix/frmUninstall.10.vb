@@ -226,7 +226,7 @@ Partial Public Class FrmUninstall
 
     Private Sub frmUninstall_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Try
-            fileTypeIcons?.StopWatch()
+            _registryWatcherService?.StopWatch()
 
             _hasChanges = True
 
@@ -251,9 +251,9 @@ Partial Public Class FrmUninstall
             SmartyFormStyles.SaveFormState(Me)
 
             ' The thank-you dialog is only for a close the user starts. Closes with another
-            ' reason, or with _mustCloseApplication set, skip it, though the state above is still
+            ' reason, or in a licensed copy (_isLicensed), skip it, though the state above is still
             ' saved.
-            If e.CloseReason = CloseReason.UserClosing AndAlso Not _mustCloseApplication Then
+            If e.CloseReason = CloseReason.UserClosing AndAlso Not _isLicensed Then
                 If topRibbon.SelectedRibbonTabItem IsNot tabTrial Then
                     ' Both keys include Application.ProductVersion, so a choice not to be thanked
                     ' applies to one version only and a new version prompts again.
@@ -397,8 +397,8 @@ Partial Public Class FrmUninstall
                 Dim movedApp = IsMovedApp(SelectedApp)
 
                 ' A moved app shows both ends, for example "C:\App ➤ D:\App". The arrow form is
-                ' used when _reverseMovedAppsCommandLine is set and "<-->" otherwise.
-                txtCommand.Text = If(movedApp, SelectedApp.InstallLocation & If(_reverseMovedAppsCommandLine, " ➤ ", " <--> ") & JunctionPoint.GetTarget(SelectedApp.InstallLocation), SelectedApp.InstallLocation)
+                ' used on Windows 7 or later (IsWindows7OrBetter) and "<-->" otherwise.
+                txtCommand.Text = If(movedApp, SelectedApp.InstallLocation & If(IsWindows7OrBetter, " ➤ ", " <--> ") & JunctionPoint.GetTarget(SelectedApp.InstallLocation), SelectedApp.InstallLocation)
                 lblWebLink.Text = SelectedApp.WebInformationLink
                 lblWebLink.Visible = Not String.IsNullOrEmpty(SelectedApp.WebInformationLink)
 

@@ -73,7 +73,7 @@ Friend Partial Class ConfirmUninstallForm
         Try
             Icon = My.Resources.smarty
             LoadLanguage()
-            Text = AppHost.AppHost.Application.Info.Title
+            Text = My.Application.Info.Title
 
             ' This key must match the one saved by switchCreateRestorePoint_ValueChanged.
             Dim createRestorePoint = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, "RestorPointOnUninstall") _

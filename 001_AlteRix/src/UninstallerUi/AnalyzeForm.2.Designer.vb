@@ -29,7 +29,7 @@ Partial Class AnalyzeForm
         Me.LabelX1 = New DevComponents.DotNetBar.LabelX()
         Me.panelBottomFiller = New System.Windows.Forms.Panel()
         Me.panelBottomSplit = New System.Windows.Forms.Panel()
-        Me.hostedLabel = New DevComponents.DotNetBar.LabelX()
+        Me.lblq = New DevComponents.DotNetBar.LabelX()
         Me.panelContainer = New DevComponents.DotNetBar.PanelEx()
         Me.panelWaitUninstall = New DevComponents.DotNetBar.PanelEx()
         Me.lblWait = New DevComponents.DotNetBar.LabelX()
@@ -260,11 +260,11 @@ Partial Class AnalyzeForm
         Me.panelBottomSplit.ForeColor = System.Drawing.Color.Black
         Me.panelBottomSplit.Name = "panelBottomSplit"
         '
-        'hostedLabel
+        'lblq
         '
-        Me.hostedLabel.BackgroundStyle.CornerType = DevComponents.DotNetBar.eCornerType.Square
-        resources.ApplyResources(Me.hostedLabel, "lblq")
-        Me.hostedLabel.Name = "lblq"
+        Me.lblq.BackgroundStyle.CornerType = DevComponents.DotNetBar.eCornerType.Square
+        resources.ApplyResources(Me.lblq, "lblq")
+        Me.lblq.Name = "lblq"
         '
         'panelContainer
         '
@@ -461,7 +461,7 @@ Partial Class AnalyzeForm
         'Node2
         '
         Me.Node2.Expanded = True
-        Me.Node2.HostedControl = Me.hostedLabel
+        Me.Node2.HostedControl = Me.lblq
         Me.Node2.Name = "Node2"
         resources.ApplyResources(Me.Node2, "Node2")
         '

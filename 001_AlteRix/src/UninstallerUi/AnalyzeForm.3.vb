@@ -283,7 +283,7 @@ EndMetro:
                 btnSaveSnapshot.Enabled = False
 
                 ShowAppIcon()
-                CleanerCancel = False
+                _cleanupSucceeded = False
                 SnapshotMode = _allApps(0).HasSnapshot
 
 
@@ -439,7 +439,7 @@ EndMetro:
                 End If
                 BeginInvoke(New MethodInvoker(Sub()
                                                   ShowFormInsideMyParent(New DialogForm(IconType.Exclamation, My.Resources.Uninstal_can_not_be_started,
-                                                                                        DialogButtons.Ok, False),
+                                                                                        DialogButtons.OkOnly, False),
                                                                          Nothing)
                                               End Sub))
             End If

@@ -335,7 +335,7 @@ Partial Friend Class AnalyzeForm
                                                             pnlLoading.Visible = False
                                                             Thread.Sleep(60)
                                                             ClearAnalyzeResults()
-                                                            If startNextApp Then UninstallQueue.StartNextAppUninstall()
+                                                            If startNextApp Then InitAnalyzeForm(True)
                                                             If exitWhenCompleted Then Environment.Exit(0)
                                                         End Sub
             cancelWorker.RunWorkerAsync()

@@ -25,6 +25,8 @@ Partial Class AnalyzeForm
     Private _currentText As String
     Private _searchQuery As String
     Private _lastSelectedKey As String
+    Private _entireFolder As String
+    Private SystemUninstall As Boolean
     Private _analysisWorker2 As System.ComponentModel.BackgroundWorker
     Private _isWorking As Boolean
     Private _uninstallWorker As System.ComponentModel.BackgroundWorker

@@ -170,7 +170,7 @@ Partial Friend Class AnalyzeForm
             If TypeOf x Is RegistryResult Then
                 Return _searchQuery
             ElseIf TypeOf x Is FileResult Then
-                Return _directoryText
+                Return _entireFolder
             End If
         Else
             Dim regRes As RegistryResult = TryCast(x, RegistryResult)

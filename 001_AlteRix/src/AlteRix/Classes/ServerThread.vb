@@ -1,21 +1,19 @@
-Namespace AlteRix.Classes
-Public Module ServerThread
+Namespace AlteRix
+Public Module SmartyFormStyles
 
     ''' <summary>
-    ''' A module's Sub New runs once, before any of its members is first used. RestartFactory is not
+    ''' A module's Sub New runs once, before any of its members is first used. DialogBackColor is not
     ''' set here and keeps its default value.
     ''' </summary>
     Sub New()
-        Templates.MapFactoryTemplate.SetCollection()
-
-        LoginFactory = Color.FromArgb(0, 122, 204)
-        DefineFactory = Color.White
+        ListSelectedItemBackColor = Color.FromArgb(0, 122, 204)
+        ListSelectedItemForeColor = Color.White
     End Sub
 
-    Public Property LoginFactory As Color
-    Public Property DefineFactory As Color
+    Public Property ListSelectedItemBackColor As Color
+    Public Property ListSelectedItemForeColor As Color
 
-    Public Property RestartFactory As Color
+    Public Property DialogBackColor As Color
 
     Public Sub SetPanelBackColor(ByVal panel As DevComponents.DotNetBar.PanelEx)
         If Not DevComponents.DotNetBar.StyleManager.IsMetro(DevComponents.DotNetBar.StyleManager.Style) Then Return
@@ -49,28 +47,28 @@ Public Module ServerThread
     Public Sub SaveListViewState(ByVal listView As BrightIdeasSoftware.ObjectListView)
         Try
             ' Nothing is written unless the folder already exists; this method does not create it.
-            If Not System.IO.Directory.Exists(Managers.TokenAnnotationManager.LogoutAttr()) Then Return
+            If Not System.IO.Directory.Exists(SmartySettings.SmartyAppDataDirectory) Then Return
             ' The path must be built the same way as in GetPathToSavedStateFile, or
             ' RestoreListViewState will not find the file.
-            System.IO.File.WriteAllBytes(Managers.TokenAnnotationManager.LogoutAttr() + "\" + listView.Name + ".state", listView.SaveState())
+            System.IO.File.WriteAllBytes(SmartySettings.SmartyAppDataDirectory + "\" + listView.Name + ".state", listView.SaveState())
         Catch ex As Exception
-            Managers.AnnotationAnnotationManager.Handle(ex, Nothing, True, Nothing)
+            ErrorHandling.ErrorLog.Handle(ex, Nothing, True, Nothing)
         End Try
     End Sub
 
     Public Function GetPathToSavedStateFile(ByVal listView As BrightIdeasSoftware.ObjectListView) As String
-        Return Managers.TokenAnnotationManager.LogoutAttr() + "\" + listView.Name + ".state"
+        Return SmartySettings.SmartyAppDataDirectory + "\" + listView.Name + ".state"
     End Function
 
     Public Sub DeleteListStateFiles()
         Try
             ' Only the top folder is searched, so .state files in subfolders are kept.
-            Dim stateFiles = Common.CollectionThread.GetFiles(Managers.TokenAnnotationManager.LogoutAttr(), "*.state", System.IO.SearchOption.TopDirectoryOnly)
+            Dim stateFiles = SmartyFiles.GetFiles(SmartySettings.SmartyAppDataDirectory, "*.state", System.IO.SearchOption.TopDirectoryOnly)
             For Each file In stateFiles
                 System.IO.File.Delete(file)
             Next
         Catch ex As Exception
-            Managers.AnnotationAnnotationManager.Handle(ex, Nothing, True, Nothing)
+            ErrorHandling.ErrorLog.Handle(ex, Nothing, True, Nothing)
         End Try
     End Sub
 
@@ -84,7 +82,7 @@ Public Module ServerThread
             Dim state = System.IO.File.ReadAllBytes(pathToState)
             Return (state IsNot Nothing AndAlso listView.RestoreState(state))
         Catch ex As Exception
-            Managers.AnnotationAnnotationManager.Handle(ex, Nothing, True, Nothing)
+            ErrorHandling.ErrorLog.Handle(ex, Nothing, True, Nothing)
         End Try
 
         Return False
@@ -135,11 +133,11 @@ Public Module ServerThread
 
     Public Sub LoadFormState(ByVal frm As System.Windows.Forms.Form)
         Try
-            Dim sWidth As String = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, frm.Name & "_Width")
-            Dim sHeight As String = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, frm.Name & "_Height")
-            Dim sMax As String = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, frm.Name & "_Max")
-            Dim sX As String = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, frm.Name & "_X")
-            Dim sY As String = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, frm.Name & "_Y")
+            Dim sWidth As String = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, frm.Name & "_Width")
+            Dim sHeight As String = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, frm.Name & "_Height")
+            Dim sMax As String = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, frm.Name & "_Max")
+            Dim sX As String = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, frm.Name & "_X")
+            Dim sY As String = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, frm.Name & "_Y")
             Dim x As Integer = 0
             Dim y As Integer = 0
             Dim w As Integer = 0
@@ -203,7 +201,7 @@ Public Module ServerThread
                         ' The key is the form name and list name run together, then the column
                         ' index, for example "Form1ListView1_0_width". It must match the key
                         ' written in SaveFormState.
-                        lvColWidth = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, frm.Name & lv.Name & "_" & ch.Index & "_width")
+                        lvColWidth = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, frm.Name & lv.Name & "_" & ch.Index & "_width")
                         If lvColWidth <> String.Empty Then
                             ix = 0
                             If Integer.TryParse(lvColWidth, ix) Then
@@ -212,7 +210,7 @@ Public Module ServerThread
                         End If
                         'read column order
                         Dim dOrder As Short = 0
-                        Dim sOrder As String = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, frm.Name & lv.Name & "_" & ch.Index & "_disp")
+                        Dim sOrder As String = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, frm.Name & lv.Name & "_" & ch.Index & "_disp")
                         If sOrder <> "" Then
                             If Short.TryParse(sOrder, dOrder) Then
                                 ch.DisplayIndex = dOrder
@@ -226,7 +224,7 @@ Public Module ServerThread
             For Each advTv As DevComponents.AdvTree.AdvTree In GetControls(frm, GetType(DevComponents.AdvTree.AdvTree))
                 Dim treeColumnWidth As Integer = 0
                 For Each column As DevComponents.AdvTree.ColumnHeader In advTv.Columns
-                    Dim sColumnWidth = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, frm.Name & "_" & advTv.Name & "_" & column.Name + "W")
+                    Dim sColumnWidth = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, frm.Name & "_" & advTv.Name & "_" & column.Name + "W")
                     If Integer.TryParse(sColumnWidth, treeColumnWidth) Then
                         ' AutoSize is switched off so the restored absolute width is kept.
                         column.Width.AutoSize = False
@@ -244,23 +242,23 @@ Public Module ServerThread
             'get status - whether the form is maximized
             Dim bMax As Boolean = False
             If frm.WindowState = FormWindowState.Maximized Then
-                Managers.TokenAnnotationManager.SaveSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, frm.Name & "_Max", "1")
+                SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, frm.Name & "_Max", "1")
                 bMax = True
             Else
-                Managers.TokenAnnotationManager.SaveSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, frm.Name & "_Max", "0")
+                SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, frm.Name & "_Max", "0")
             End If
 
             'if window is not maximized, then save size and location
             If Not bMax Then
                 'get form width
-                If frm.Width > 100 Then Managers.TokenAnnotationManager.SaveSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, frm.Name & "_Width", frm.Width.ToString())
+                If frm.Width > 100 Then SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, frm.Name & "_Width", frm.Width.ToString())
                 'get form height
-                If frm.Height > 100 Then Managers.TokenAnnotationManager.SaveSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, frm.Name & "_Height", frm.Height.ToString())
+                If frm.Height > 100 Then SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, frm.Name & "_Height", frm.Height.ToString())
             End If
 
             'get form X Y
-            If frm.Left >= 0 Then Managers.TokenAnnotationManager.SaveSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, frm.Name & "_X", frm.Left.ToString())
-            If frm.Top >= 0 Then Managers.TokenAnnotationManager.SaveSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, frm.Name & "_Y", frm.Top.ToString())
+            If frm.Left >= 0 Then SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, frm.Name & "_X", frm.Left.ToString())
+            If frm.Top >= 0 Then SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, frm.Name & "_Y", frm.Top.ToString())
 
             'get list view columns - save sizes
             For Each lv As ListView In GetControls(frm, GetType(ListView))
@@ -269,9 +267,9 @@ Public Module ServerThread
                 If lv.Name <> "lstSearchRes" Then
                     For Each ch As ColumnHeader In lv.Columns
                         'save column width
-                        Managers.TokenAnnotationManager.SaveSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, frm.Name & lv.Name & "_" & ch.Index & "_width", ch.Width.ToString())
+                        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, frm.Name & lv.Name & "_" & ch.Index & "_width", ch.Width.ToString())
                         'save column placement
-                        Managers.TokenAnnotationManager.SaveSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, frm.Name & lv.Name & "_" & ch.Index & "_disp", ch.DisplayIndex.ToString())
+                        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, frm.Name & lv.Name & "_" & ch.Index & "_disp", ch.DisplayIndex.ToString())
                     Next
                 End If
             Next
@@ -282,7 +280,7 @@ Public Module ServerThread
                     ' The key is form name, tree name and column name joined by underscores with a
                     ' trailing W, for example "Form1_Tree1_colSizeW". LoadColumnSizes reads the
                     ' same key.
-                    Managers.TokenAnnotationManager.SaveSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, frm.Name & "_" & advTv.Name & "_" & advCol.Name + "W", advCol.Width.Absolute.ToString())
+                    SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, frm.Name & "_" & advTv.Name & "_" & advCol.Name + "W", advCol.Width.Absolute.ToString())
                 Next
             Next
         Catch ex As Exception
@@ -291,7 +289,7 @@ Public Module ServerThread
 
     Public Sub SaveTreeViewColumnsState(ByVal ownerFormName As String, ByVal treeView As DevComponents.AdvTree.AdvTree)
         For Each column As DevComponents.AdvTree.ColumnHeader In treeView.Columns
-            Managers.TokenAnnotationManager.SaveSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, ownerFormName & "_" & treeView.Name & "_" & column.Name + "W", column.Width.Absolute.ToString())
+            SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, ownerFormName & "_" & treeView.Name & "_" & column.Name + "W", column.Width.Absolute.ToString())
         Next
     End Sub
 
@@ -301,7 +299,7 @@ Public Module ServerThread
         For Each column As DevComponents.AdvTree.ColumnHeader In treeView.Columns
             ' The key here is the form name, then the tree name with the column index appended and
             ' a trailing W.
-            Dim sColumnWidth = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, ownerFormName & "_" & treeView.Name & index.ToString() + "W")
+            Dim sColumnWidth = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, ownerFormName & "_" & treeView.Name & index.ToString() + "W")
             If Integer.TryParse(sColumnWidth, treeColumnWidth) Then
                 column.Width.AutoSize = False
                 column.Width.Absolute = treeColumnWidth
@@ -313,16 +311,16 @@ Public Module ServerThread
     Public Sub SaveListViewColumnsState(ByVal ownerFormName As String, ByVal listView As System.Windows.Forms.ListView)
         For Each ch As ColumnHeader In listView.Columns
             'save column width
-            Managers.TokenAnnotationManager.SaveSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, ownerFormName & listView.Name & "_" & ch.Index & "_Width", ch.Width.ToString())
+            SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, ownerFormName & listView.Name & "_" & ch.Index & "_Width", ch.Width.ToString())
             'save column placement
-            Managers.TokenAnnotationManager.SaveSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, ownerFormName & listView.Name & "_" & ch.Index & "_Disp", ch.DisplayIndex.ToString())
+            SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, ownerFormName & listView.Name & "_" & ch.Index & "_Disp", ch.DisplayIndex.ToString())
         Next
     End Sub
 
     Public Sub LoadListViewColumnsState(ByVal ownerFormName As String, ByVal listView As System.Windows.Forms.ListView)
         'get list view column width
         For Each ch As ColumnHeader In listView.Columns
-            Dim lvColWidth As String = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, ownerFormName & listView.Name & "_" & ch.Index & "_Width")
+            Dim lvColWidth As String = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, ownerFormName & listView.Name & "_" & ch.Index & "_Width")
             If lvColWidth <> String.Empty Then
                 Dim x As Integer = 0
                 If Integer.TryParse(lvColWidth, x) Then
@@ -332,7 +330,7 @@ Public Module ServerThread
             Dim y As Short = 0
             ' An empty or non-numeric value leaves the column's current display position
             ' unchanged.
-            If Short.TryParse(Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, ownerFormName & listView.Name & "_" & ch.Index & "_Disp"), y) Then
+            If Short.TryParse(SmartySettings.GetSetting(SmartySettings.SettingScope.Current, ownerFormName & listView.Name & "_" & ch.Index & "_Disp"), y) Then
                 ch.DisplayIndex = y
             End If
         Next
@@ -374,7 +372,7 @@ Public Module ServerThread
         Dim fFont As Font
         Dim fsStyle As FontStyle
         'load font name
-        Dim sName As String = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, FontOwner & "FontName")
+        Dim sName As String = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, FontOwner & "FontName")
         ' An empty stored name returns Nothing, so the caller has to keep its own font in that
         ' case.
         If sName = "" Then
@@ -382,11 +380,11 @@ Public Module ServerThread
         Else
             'load font size
             Dim fSize As Single = 0.0F
-            Single.TryParse(Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, FontOwner & "FontSize"), fSize)
+            Single.TryParse(SmartySettings.GetSetting(SmartySettings.SettingScope.Current, FontOwner & "FontSize"), fSize)
             ' An unparsable or zero size falls back to 8 points.
             If fSize = 0 Then fSize = 8.0F
             'load font style
-            Dim sStyle As String = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, FontOwner & "FontStyle")
+            Dim sStyle As String = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, FontOwner & "FontStyle")
             If sStyle = "" Then sStyle = "Regular"
             ' Only single style names are matched. A combined value such as "Bold, Italic", as
             ' Font.Style.ToString() gives, falls to Case Else and loads as Regular.
@@ -405,7 +403,7 @@ Public Module ServerThread
                     fsStyle = FontStyle.Regular
             End Select
             'load font charset
-            Dim sCharset As String = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, FontOwner & "FontCharset")
+            Dim sCharset As String = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, FontOwner & "FontCharset")
             Dim bCharset As Byte = 0
             ' An unparsable charset stays at 0.
             Byte.TryParse(sCharset, bCharset)
@@ -422,12 +420,12 @@ Public Module ServerThread
     ''' <param name="FontOwner">Control/form to which font belongs</param>
     ''' <remarks></remarks>
     Public Sub SaveFont(ByVal fFont As Font, ByVal FontOwner As String)
-        Managers.TokenAnnotationManager.SaveSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, FontOwner & "FontName", fFont.Name.ToString())
+        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, FontOwner & "FontName", fFont.Name.ToString())
         ' Size, style and charset are stored as their ToString() text, and LoadFont parses them
         ' back from that form.
-        Managers.TokenAnnotationManager.SaveSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, FontOwner & "FontSize", fFont.Size.ToString())
-        Managers.TokenAnnotationManager.SaveSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, FontOwner & "FontStyle", fFont.Style.ToString())
-        Managers.TokenAnnotationManager.SaveSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, FontOwner & "FontCharset", fFont.GdiCharSet.ToString())
+        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, FontOwner & "FontSize", fFont.Size.ToString())
+        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, FontOwner & "FontStyle", fFont.Style.ToString())
+        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, FontOwner & "FontCharset", fFont.GdiCharSet.ToString())
     End Sub
 
     ''' <summary>
@@ -439,7 +437,7 @@ Public Module ServerThread
     Public Sub LoadStyle(ByVal StyleManager As DevComponents.DotNetBar.StyleManager)
         Try
             'load style
-            Dim sStyle As String = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, "Style")
+            Dim sStyle As String = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, "Style")
             ' Enum.Parse throws on a stored name that is not an eStyle value; the catch below then
             ' skips the tint as well.
             If sStyle IsNot Nothing Then
@@ -450,7 +448,7 @@ Public Module ServerThread
             ' inner Nothing check then stops the tint from being applied.
             If sStyle <> "Metro" Then
                 Dim nTint As Integer = 0
-                If Integer.TryParse(Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, "StyleTint"), nTint) Then
+                If Integer.TryParse(SmartySettings.GetSetting(SmartySettings.SettingScope.Current, "StyleTint"), nTint) Then
                     If sStyle IsNot Nothing Then
                         ' The tint is stored as a packed ARGB integer, the same form
                         ' Color.FromArgb(Integer) reads back.
@@ -466,7 +464,7 @@ Public Module ServerThread
     End Sub
 
     Private Sub ApplyMetroThemeTint()
-        Dim tint As String = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegistryOperations, "MetroStyleTint")
+        Dim tint As String = SmartySettings.GetSetting(SmartySettings.SettingScope.Current, "MetroStyleTint")
         Dim themes = DevComponents.DotNetBar.Metro.ColorTables.MetroColorGeneratorParameters.GetAllPredefinedThemes()
         If tint <> String.Empty Then
             ' The first predefined theme whose ThemeName equals the stored value wins. With no

@@ -4,8 +4,8 @@ Imports AlteRix.Common.Helpers
 Imports AlteRix.Consumers
 Imports AlteRix.Strategies
 
-Namespace AlteRix.Producers
-    Partial Public Class StrategySingletonProducer
+Namespace AlteRix.Library
+    Partial Public Class SpecialFolders
         ''' <summary>
         ''' Ansi entry point that writes into the caller's string buffer. The result is an HRESULT,
         ''' where 0 means success.
@@ -18,7 +18,7 @@ Namespace AlteRix.Producers
         ''' Asks the shell for one folder, passing the folder value as its number. Returns
         ''' String.Empty, never Nothing, when the call fails or throws.
         ''' </summary>
-        Private Shared Function GetFolderLocation(ByVal folder As AbsolutePositionTabLeaderCharValues) As String
+        Private Shared Function GetFolderLocation(ByVal folder As Integer) As String
             Try
                 ' 260 nulls give the shell a buffer of the usual maximum path length to write
                 ' into.
@@ -34,7 +34,7 @@ Namespace AlteRix.Producers
             Catch ex As Exception
                 ' Failures go to the shared handler, and the method then falls through to the
                 ' empty result.
-                AlgoSingletonProducer.Handle(ex, Nothing, True, Nothing)
+                ErrorHandling.ErrorLog.Handle(ex, Nothing, True, Nothing)
             End Try
             Return String.Empty
         End Function
@@ -426,7 +426,7 @@ Namespace AlteRix.Producers
                 _All = New HashSet(Of String)(
                 knownFolders.Where(Function(d) Not String.IsNullOrEmpty(d) AndAlso d.Length > 3))
             Catch ex As Exception
-                AlgoSingletonProducer.Handle(ex, Nothing, True, Nothing)
+                ErrorHandling.ErrorLog.Handle(ex, Nothing, True, Nothing)
             End Try
         End Sub
 
@@ -442,7 +442,7 @@ Namespace AlteRix.Producers
             End If
 
             ' A trailing backslash is removed first, so "C:\Windows\" is checked as "C:\Windows".
-            Return All.Any(Function(s) MappingItemStrategy.ContainsNoCase(s, pathToDir.TrimEnd("\"c)))
+            Return All.Any(Function(s) SmartyUtils.ContainsNoCase(s, pathToDir.TrimEnd("\"c)))
         End Function
 
         ''' <summary>

@@ -5,6 +5,7 @@ Imports AlteRix.Consumers
 Imports AlteRix.Properties
 Imports AlteRix.Strategies
 Imports AlteRix.StartupManager
+Imports ErrorHandling
 
 Namespace AlteRix.Producers
 Module VisitorSingletonProducer
@@ -12,9 +13,9 @@ Module VisitorSingletonProducer
     ''' <summary>
     ''' Empty until Init runs; lookups then return Nothing.
     ''' </summary>
-    Private facadeWrapper As New List(Of BridgeWrapper)
+    Private facadeWrapper As New List(Of UserAssistData)
 
-    ReadOnly Property CalcItem As IList(Of BridgeWrapper)
+    ReadOnly Property CalcItem As IList(Of UserAssistData)
         Get
             Return facadeWrapper
         End Get
@@ -29,16 +30,16 @@ Module VisitorSingletonProducer
     ''' This data is useful for tracking applications that have been run by the user.
     ''' </summary>
     ''' <returns>A list of possible installed apps from reg</returns>
-    Private Function GetUserAssistData(smartyApps As List(Of SmartyApp)) As IEnumerable(Of BridgeWrapper)
-        Dim results As New List(Of BridgeWrapper)
+    Private Function GetUserAssistData(smartyApps As List(Of SmartyApp)) As IEnumerable(Of UserAssistData)
+        Dim results As New List(Of UserAssistData)
         Dim startups As List(Of StartupItem) = Nothing
         ' Records last run before this cutoff are checked for current use before being kept.
         Dim dateAgo As Date = Date.Today.AddDays(-44) ' RULE: aging 6 weeks
 
-        For Each section In RegistryClasses.HKEY_CURRENT_USER.EnumerateSections("Software\Microsoft\Windows\CurrentVersion\Explorer\UserAssist")
+        For Each section In SmartyRegistry.EnumerateSections(RegistryClasses.HKEY_CURRENT_USER, "Software\Microsoft\Windows\CurrentVersion\Explorer\UserAssist")
             Dim regBase = "Software\Microsoft\Windows\CurrentVersion\Explorer\UserAssist\" & section & "\Count"
 
-            For Each keyValue In RegistryClasses.HKEY_CURRENT_USER.EnumerateValues(regBase)
+            For Each keyValue In SmartyRegistry.EnumerateValues(RegistryClasses.HKEY_CURRENT_USER, regBase)
                 Try
                     ' Value names are ROT13-encoded; names already starting with UEME are
                     ' counters, not programs, and are skipped below.
@@ -51,14 +52,14 @@ Module VisitorSingletonProducer
                         ' A name without a closing brace throws here and only this value is
                         ' dropped.
                         Dim GUID As String = UpdatedName.Substring(1, UpdatedName.IndexOf("}", StringComparison.Ordinal) - 1)
-                        Dim path As String = StrategySingletonProducer.GetPathFromGuid(GUID)
+                        Dim path As String = Library.SpecialFolders.GetPathFromGuid(GUID)
                         If Not String.IsNullOrEmpty(path) Then
                             ' If the GUID does not resolve, the name keeps its braced form.
                             UpdatedName = UpdatedName.Replace("{" & GUID & "}", path)
                         End If
                     End If
 
-                    Dim binHex As Byte() = RegistryClasses.HKEY_CURRENT_USER.GetBytes(regBase, keyValue)
+                    Dim binHex As Byte() = SmartyRegistry.GetBytes(RegistryClasses.HKEY_CURRENT_USER, regBase, keyValue)
                     Dim session As Integer
                     Dim pid As Integer
                     Dim count As Integer
@@ -98,26 +99,26 @@ Module VisitorSingletonProducer
                         End Using
                     End Using
 
-                    Dim Result As New BridgeWrapper()
-                    Result.LogoutCollection(session)
-                    Result.InitCollection(pid)
-                    Result.ResetCollection(count)
-                    Result.InterruptCollection(recent)
+                    Dim Result As New UserAssistData()
+                    Result.SessionId = session
+                    Result.LaunchCount = pid
+                    Result.TotalLaunchCount = count
+                    Result.LastRun = recent
                     Result.Path = UpdatedName
                     Result.Key = section
 
                     Try
                         ' An old record still counts as used now if a process of that name runs or
                         ' an enabled startup item targets its path.
-                        If Result.InstantiateCollection < dateAgo Then
+                        If Result.LastRun < dateAgo Then
                             If Not String.IsNullOrEmpty(Result.Name) AndAlso Process.GetProcessesByName(Result.Name).Any Then
                                 ' by ProcessName
-                                Result.InterruptCollection(Date.Now)
+                                Result.LastRun = Date.Now
                             ElseIf Not String.IsNullOrEmpty(Result.Path) AndAlso Result.Path.Length > 4 Then
                                 ' by Startup
-                                If startups Is Nothing Then startups = MessageWrapper.GetItems(smartyApps, True).ToList
-                                If startups.Any(Function(i) i.IsEnabled AndAlso MappingItemStrategy.ContainsNoCase(i.Target, Result.Path)) Then
-                                    Result.InterruptCollection(Date.Now)
+                                If startups Is Nothing Then startups = StartupHelpers.StartupService.GetItems(smartyApps, True).ToList
+                                If startups.Any(Function(i) i.IsEnabled AndAlso SmartyUtils.ContainsNoCase(i.Target, Result.Path)) Then
+                                    Result.LastRun = Date.Now
                                 End If
                             End If
                         End If
@@ -137,18 +138,18 @@ Module VisitorSingletonProducer
         Return results
     End Function
 
-    Function GetUserAssistData(app As SmartyApp) As BridgeWrapper
+    Function GetUserAssistData(app As SmartyApp) As UserAssistData
         Try
             ' System components, updates and apps without a plain install folder are never
             ' matched.
             If app Is Nothing OrElse app.IsWindowsUpdate OrElse app.IsSystemComponent OrElse String.IsNullOrEmpty(app.InstallLocation) OrElse app.InstallLocation.Contains("{") Then Return Nothing
             If Not CalcItem.Any Then Return Nothing
 
-            Dim fb = CalcItem.Where(Function(u) u.Name.Equals(ProxySingletonProducer.GetCleanAppName(app.Name, False, ""), StringComparison.InvariantCultureIgnoreCase) OrElse u.Path.Equals(app.InstallLocation, StringComparison.InvariantCultureIgnoreCase)).ToList
+            Dim fb = CalcItem.Where(Function(u) u.Name.Equals(Bootstrap.AppDiscovery.GetCleanAppName(app.Name, False, ""), StringComparison.InvariantCultureIgnoreCase) OrElse u.Path.Equals(app.InstallLocation, StringComparison.InvariantCultureIgnoreCase)).ToList
             If Not fb.Any Then Return Nothing
 
             ' Among several matches by clean name or install path, the most recent wins.
-            Return fb.OrderByDescending(Of Date)(Function(u) u.InstantiateCollection).First
+            Return fb.OrderByDescending(Of Date)(Function(u) u.LastRun).First
         Catch ex As Exception
             Handle(ex, Nothing, True, Nothing)
         End Try

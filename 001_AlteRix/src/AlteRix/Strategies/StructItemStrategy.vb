@@ -1,10 +1,10 @@
 Imports AlteRix.Consumers
 
-Namespace AlteRix.Strategies
+Namespace AlteRix.StartupManager
     ''' <summary>
     ''' Event args carrying one read-only TestPageOption that is set at construction.
     ''' </summary>
-    Public Class StructItemStrategy
+    Public Class StartupItemStateChangedEventArgs
         Inherits EventArgs
 
         Public ReadOnly Property State As TestPageOption

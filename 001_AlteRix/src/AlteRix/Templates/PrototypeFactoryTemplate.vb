@@ -5,7 +5,6 @@ Module PrototypeFactoryTemplate
     ReadOnly _grayscaleMatrix As ColorMatrix
 
     Sub New()
-        MapFactoryTemplate.SetCollection()
 
         ' Making the custom monochrome ColorMatrix.
         _grayscaleMatrix = New ColorMatrix
