@@ -45,6 +45,8 @@ Public Class ServicesTests
         SmartyGroups.LoadSmartyGroups()
         Assert.True(SmartyGroups.GetById("INSTALLED").IsDefault)
         Assert.NotNull(SmartyGroups.GetById("autostart"))
+        ' Apps bound to no group have the empty id; their group has no tab.
+        Assert.False(SmartyGroups.GetById(String.Empty).ShowAsTab)
 
         Dim games As New SmartyGroup("Games", "All my games", 4)
         SmartyGroups.Add(games)

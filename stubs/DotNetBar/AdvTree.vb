@@ -326,6 +326,7 @@ Namespace DevComponents.AdvTree
     ''' <summary>A tree view of Nodes with Cells drawn in Columns.</summary>
     Public Class AdvTree
         Inherits TreeView
+        Implements ISupportInitialize
 
         Private ReadOnly _images As New ImageList() With {.ColorDepth = ColorDepth.Depth32Bit, .ImageSize = New Size(16, 16)}
         Private _nodesConnector As NodeConnector
@@ -341,6 +342,13 @@ Namespace DevComponents.AdvTree
             DrawMode = TreeViewDrawMode.OwnerDrawText
             _images.Images.Add(New Bitmap(16, 16))
             ImageList = _images
+        End Sub
+
+        ''' <summary>Nothing waits for the end of initialisation.</summary>
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
 
         Public Shadows ReadOnly Property Nodes As NodeCollection

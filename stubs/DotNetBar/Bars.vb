@@ -203,9 +203,17 @@ Namespace DevComponents.DotNetBar
     Public Class Bar
         Inherits FlowLayoutPanel
         Implements IItemHost
+        Implements ISupportInitialize
 
         Public Sub New()
             Items = New SubItemsCollection(Me)
+        End Sub
+
+        ''' <summary>Nothing waits for the end of initialisation.</summary>
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
 
         Public ReadOnly Property Items As SubItemsCollection
@@ -254,12 +262,20 @@ Namespace DevComponents.DotNetBar
     Public Class ContextMenuBar
         Inherits Control
         Implements IItemHost
+        Implements ISupportInitialize
 
         Public Event ItemClick As EventHandler
 
         Public Sub New()
             Items = New SubItemsCollection(Me)
             Visible = False
+        End Sub
+
+        ''' <summary>Nothing waits for the end of initialisation.</summary>
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
 
         Public ReadOnly Property Items As SubItemsCollection
@@ -697,6 +713,7 @@ Namespace DevComponents.DotNetBar
     Public Class SuperTabStrip
         Inherits FlowLayoutPanel
         Implements IItemHost
+        Implements ISupportInitialize
 
         Private _selected As SuperTabItem
 
@@ -706,6 +723,13 @@ Namespace DevComponents.DotNetBar
             Tabs = New SubItemsCollection(Me)
             WrapContents = False
             AutoSize = True
+        End Sub
+
+        ''' <summary>Nothing waits for the end of initialisation.</summary>
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
 
         Public ReadOnly Property Tabs As SubItemsCollection
@@ -767,6 +791,7 @@ Namespace DevComponents.DotNetBar
     ''' <summary>Tabs (SuperTabItems) over the page (AttachedControl) of the selected tab.</summary>
     Public Class SuperTabControl
         Inherits Panel
+        Implements ISupportInitialize
 
         Private ReadOnly _strip As New SuperTabStrip() With {.Dock = DockStyle.Top}
 
@@ -778,6 +803,13 @@ Namespace DevComponents.DotNetBar
                                                       ShowSelectedPage()
                                                       RaiseEvent SelectedTabChanged(Me, e)
                                                   End Sub
+        End Sub
+
+        ''' <summary>Nothing waits for the end of initialisation.</summary>
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
 
         Public ReadOnly Property Tabs As SubItemsCollection

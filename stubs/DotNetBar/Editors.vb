@@ -127,12 +127,15 @@ Namespace DevComponents.Editors
         End Property
 
         Protected Overrides Sub UpdateEditText()
+            ' Text set by the control itself is no typing of the user.
+            ChangingText = True
             Text = If(String.IsNullOrEmpty(_displayFormat), CInt(MyBase.Value).ToString(), CInt(MyBase.Value).ToString(_displayFormat))
         End Sub
 
         ''' <summary>Reads the digits of the typed text (the format's words are left out).</summary>
         Protected Overrides Sub ValidateEditText()
             Dim digits = New String(Text.Where(Function(c) Char.IsDigit(c) OrElse c = "-"c).ToArray())
+            UserEdit = False
             Dim n As Integer
             If Integer.TryParse(digits, n) Then Value = n
             UpdateEditText()

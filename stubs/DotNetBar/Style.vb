@@ -101,7 +101,7 @@ Namespace DevComponents.DotNetBar
             Metro.ColorTables.MetroColorGeneratorParameters.Default
 
         Public Shared Function IsMetro(style As eStyle) As Boolean
-            Return style <> eStyle.Office2010Blue
+            Return style = eStyle.Metro OrElse style = eStyle.OfficeMobile2014 OrElse style = eStyle.VisualStudio2012Light
         End Function
 
         Public Shared Sub ChangeStyle(newStyle As eStyle, blendColor As Color)
@@ -115,6 +115,14 @@ Namespace DevComponents.DotNetBar
         VisualStudio2012Light
         Metro
         OfficeMobile2014
+        Office2007Black
+        Office2007Blue
+        Office2007Silver
+        Office2007VistaGlass
+        Office2010Black
+        Office2010Silver
+        VisualStudio2010Blue
+        Windows7Blue
     End Enum
 
     Public Enum eCornerType

@@ -183,7 +183,7 @@ Partial Public Class FrmUninstall
             ' An incremental scan passes the keys already known. A full scan starts from an empty
             ' list.
             Dim customKeysToCheck As List(Of String) = If(isFullRefresh, New List(Of String), ApplicationsRepository.AllApps.Select(Function(a) a.Key).ToList())
-            Dim appKeysFromRegistryForSearch As List(Of AppRegistryKeys) = AppDiscovery.GetAppKeysFromRegistry(Not isFullRefresh, customKeysToCheck).ToList()
+            Dim appKeysFromRegistryForSearch As List(Of AppRegistryKeys) = AppDiscovery.GetAppKeysFromRegistry(Not isFullRefresh, customKeysToCheck).SelectMany(Function(g) g.Keys.Select(Function(k) New AppRegistryKeys(g.RootKey, g.SubKey, {k}))).ToList()
 
             AppDiscovery.ClearProgramFilesCachedDirList()
 
@@ -200,8 +200,8 @@ Partial Public Class FrmUninstall
                                                                                                                         If _hasChanges Then Exit Sub
 
                                                                                                                         ' A registry key matches an app only by the same
-                                                                                                                        ' hive object and a case-insensitive subkey name.
-                                                                                                                        Dim exists As Boolean = ApplicationsRepository.AllApps.Any(Function(a) a.HKey Is appKeys.RegHive AndAlso a.UninstallSubKey.Equals(appKeys.Key, StringComparison.InvariantCultureIgnoreCase))
+                                                                                                                        ' hive and a case-insensitive subkey name.
+                                                                                                                        Dim exists As Boolean = ApplicationsRepository.AllApps.Any(Function(a) a.HKey = appKeys.RegHive AndAlso a.UninstallSubKey.Equals(appKeys.Key, StringComparison.InvariantCultureIgnoreCase))
                                                                                                                         Dim app As SmartyApp = AppDiscovery.GetAppData(appKeys.RegHive, appKeys.Key, appKeys.CustomName, appKeys.SystemComponent, exists)
 
                                                                                                                         If app IsNot Nothing Then
@@ -415,7 +415,7 @@ Partial Public Class FrmUninstall
 
             ' A full refresh passes empty known and removed lists, so every modern app is read
             ' fresh.
-            newModernApps.AddRange(ModernApps.GetApps(If(isFullRefresh, New List(Of SmartyApp), modernApps), If(isFullRefresh, New List(Of SmartyApp), recentlyRemovedApps), isFullRefresh))
+            newModernApps.AddRange(Global.AlteRix.ModernApps.GetApps(If(isFullRefresh, New List(Of SmartyApp), modernApps), If(isFullRefresh, New List(Of SmartyApp), recentlyRemovedApps), isFullRefresh))
         Catch ex As Exception
             ' On failure an empty list is returned, so no modern apps count as new.
             ErrorLog.Handle(ex, Nothing, True, Nothing)

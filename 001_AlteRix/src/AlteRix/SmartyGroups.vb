@@ -24,10 +24,12 @@ Public Class SmartyGroups
 
     ''' <summary>
     ''' The built-in groups, named in the current UI language. The main window finds its tabs by
-    ''' these ids ("TABGRP" + id).
+    ''' these ids ("TABGRP" + id). The empty group (empty id and name, no tab) is the group of
+    ''' every app that is bound to none.
     ''' </summary>
     Private Shared Function CreateDefaultGroups() As List(Of SmartyGroup)
         Return New List(Of SmartyGroup) From {
+            New SmartyGroup(String.Empty, String.Empty, 0, True, "", False, False) With {.Id = String.Empty},
             New SmartyGroup(My.Resources.InstalledApps, My.Resources.Installed_Programs, 0, True, "installed", True, False, 0),
             New SmartyGroup("Recently installed", "Recently installed", 0, True, "recent", True, False, 1),
             New SmartyGroup("Rarely used", "Rarely used", 0, True, "rare", True, False, 2),
@@ -123,10 +125,9 @@ Public Class SmartyGroups
     End Sub
 
     ''' <summary>
-    ''' Ids match ignoring case. An unknown or empty id gives Nothing.
+    ''' Ids match ignoring case. An unknown id gives Nothing; the empty id gives the empty group.
     ''' </summary>
     Public Shared Function GetById(groupId As String) As SmartyGroup
-        If String.IsNullOrEmpty(groupId) Then Return Nothing
         Return _groups.FirstOrDefault(Function(g) String.Equals(g.Id, groupId, StringComparison.InvariantCultureIgnoreCase))
     End Function
 

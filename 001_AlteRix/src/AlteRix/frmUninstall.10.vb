@@ -10,7 +10,7 @@ Imports Microsoft.Win32
 Imports Sentry
 Imports SmartyApp
 Imports SmartyLang
-Imports SmartySettings
+Imports AlteRix.SmartySettings
 Imports AlteRix.Junction
 Imports AlteRix.Tools
 Imports AppCore
@@ -64,16 +64,16 @@ Partial Public Class FrmUninstall
 
                     ' SingleOrDefault throws if two tabs share a key ignoring case, which aborts
                     ' the rest of the refresh into the Catch. Group keys must stay unique.
-                    Dim groupTab = superTab.Tabs.OfType(Of SuperTabItem)().SingleOrDefault(Function(t) t.Key.Equals(group.Key, StringComparison.InvariantCultureIgnoreCase))
+                    Dim groupTab = superTab.Tabs.OfType(Of SuperTabItem)().SingleOrDefault(Function(t) String.Equals(t.GlobalName, group.Id, StringComparison.InvariantCultureIgnoreCase))
                     If groupTab IsNot Nothing Then
                         groupTab.Text = group.Name
                     End If
                     ' The Tag is cast to String, so any submenu with a non-string Tag throws here.
-                    Dim groupSubmenu = btnGroups.SubItems.OfType(Of ButtonItem)().SingleOrDefault(Function(t) t.Tag IsNot Nothing AndAlso CType(t.Tag, String).Equals(group.Key, StringComparison.InvariantCultureIgnoreCase))
+                    Dim groupSubmenu = btnGroups.SubItems.OfType(Of ButtonItem)().SingleOrDefault(Function(t) t.Tag IsNot Nothing AndAlso CType(t.Tag, String).Equals(group.Id, StringComparison.InvariantCultureIgnoreCase))
                     If groupSubmenu IsNot Nothing Then
                         groupSubmenu.Text = group.Name
                     End If
-                    Dim groupSubmenuRibbon = btnCMoveToGroup.SubItems.OfType(Of ButtonItem)().SingleOrDefault(Function(t) t.Tag IsNot Nothing AndAlso CType(t.Tag, String).Equals(group.Key, StringComparison.InvariantCultureIgnoreCase))
+                    Dim groupSubmenuRibbon = btnCMoveToGroup.SubItems.OfType(Of ButtonItem)().SingleOrDefault(Function(t) t.Tag IsNot Nothing AndAlso CType(t.Tag, String).Equals(group.Id, StringComparison.InvariantCultureIgnoreCase))
                     If groupSubmenuRibbon IsNot Nothing Then
                         groupSubmenuRibbon.Text = group.Name
                     End If

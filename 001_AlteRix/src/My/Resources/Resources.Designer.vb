@@ -2639,5 +2639,77 @@ Namespace My.Resources
                 Return ResourceManager.GetString("Your_license_has_expired_You_c", resourceCulture)
             End Get
         End Property
+        
+        '''<summary>
+        '''  Looks up a localized string similar to Download failed.
+        '''</summary>
+        Friend ReadOnly Property Download_failed() As String
+            Get
+                Return ResourceManager.GetString("Download_failed", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string similar to Downloading update...
+        '''</summary>
+        Friend ReadOnly Property Downloading_update() As String
+            Get
+                Return ResourceManager.GetString("Downloading_update", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string similar to Error installing update.
+        '''</summary>
+        Friend ReadOnly Property Error_installing_update() As String
+            Get
+                Return ResourceManager.GetString("Error_installing_update", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string similar to Installing update...
+        '''</summary>
+        Friend ReadOnly Property Installing_update() As String
+            Get
+                Return ResourceManager.GetString("Installing_update", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string similar to Note: for the update to version {0}, the program will close and restart.
+        '''</summary>
+        Friend ReadOnly Property Note_For_the_update_to_version() As String
+            Get
+                Return ResourceManager.GetString("Note_For_the_update_to_version", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string similar to Unable to check for update.
+        '''</summary>
+        Friend ReadOnly Property Unable_to_check_for_update() As String
+            Get
+                Return ResourceManager.GetString("Unable_to_check_for_update", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string similar to Update downloaded successfully.
+        '''</summary>
+        Friend ReadOnly Property Update_downloaded_successfully() As String
+            Get
+                Return ResourceManager.GetString("Update_downloaded_successfully", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string similar to Update installed successfully.
+        '''</summary>
+        Friend ReadOnly Property Update_installed_successfully() As String
+            Get
+                Return ResourceManager.GetString("Update_installed_successfully", resourceCulture)
+            End Get
+        End Property
     End Module
 End Namespace
