@@ -81,6 +81,8 @@ Public Class WinApiTests
         Assert.Equal("changed", ini.GetValue("comments", "APP1"))
         Assert.Equal("", ini.GetValue("Comments", "app3"))
         Assert.Equal({"app1", "app2"}, ini.GetKeyNames("Comments").ToArray())
+        Assert.True(ini.DeleteKey("Comments", "app2"))
+        Assert.Equal({"app1"}, ini.GetKeyNames("Comments").ToArray())
     End Sub
 
     <Fact>

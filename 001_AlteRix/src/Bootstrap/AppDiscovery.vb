@@ -52,13 +52,14 @@ Friend Module AppDiscovery
     ''' </summary>
     Public Sub Init()
         _startMenuProgramFolders = New List(Of String)() From {Library.SpecialFolders.CommonStartMenuPrograms, Library.SpecialFolders.StartMenuPrograms}
-        _shortcutSearchLocations = New Dictionary(Of String, SearchOption)() From {
-            {Library.SpecialFolders.CommonStartMenu, SearchOption.AllDirectories},
-            {Library.SpecialFolders.StartMenu, SearchOption.AllDirectories},
-            {Library.SpecialFolders.ApplicationData & "\Microsoft\Internet Explorer\Quick Launch\", SearchOption.AllDirectories},
-            {Library.SpecialFolders.CommonDesktop, SearchOption.TopDirectoryOnly},
-            {Library.SpecialFolders.Desktop, SearchOption.TopDirectoryOnly}
-        }
+        ' A folder missing on this machine is empty; the empty ones share one entry, which
+        ' SearchForShortcuts skips.
+        _shortcutSearchLocations = New Dictionary(Of String, SearchOption)()
+        _shortcutSearchLocations(Library.SpecialFolders.CommonStartMenu) = SearchOption.AllDirectories
+        _shortcutSearchLocations(Library.SpecialFolders.StartMenu) = SearchOption.AllDirectories
+        _shortcutSearchLocations(Library.SpecialFolders.ApplicationData & "\Microsoft\Internet Explorer\Quick Launch\") = SearchOption.AllDirectories
+        _shortcutSearchLocations(Library.SpecialFolders.CommonDesktop) = SearchOption.TopDirectoryOnly
+        _shortcutSearchLocations(Library.SpecialFolders.Desktop) = SearchOption.TopDirectoryOnly
     End Sub
 
     ''' <summary>

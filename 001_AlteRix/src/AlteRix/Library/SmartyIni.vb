@@ -84,9 +84,13 @@ Namespace AlteRix.Library
             lpKeyName As String, lpDefault As String, lpReturnedString As StringBuilder,
             nSize As Integer, lpFileName As String) As Integer
 
-        Private Declare Auto Function WritePrivateProfileStringW Lib "kernel32" (lpApplicationName As String, lpKeyName As String, lpString As String, lpFileName As String) As Integer
+        <Runtime.InteropServices.DllImport("kernel32", CharSet:=Runtime.InteropServices.CharSet.Auto)>
+        Private Shared Function WritePrivateProfileStringW(lpApplicationName As String, lpKeyName As String, lpString As String, lpFileName As String) As Integer
+        End Function
 
-        Private Declare Auto Function WritePrivateProfileSectionW Lib "kernel32.dll" (lpAppName As String, lpString As String, lpFileName As String) As Integer
+        <Runtime.InteropServices.DllImport("kernel32.dll", CharSet:=Runtime.InteropServices.CharSet.Auto)>
+        Private Shared Function WritePrivateProfileSectionW(lpAppName As String, lpString As String, lpFileName As String) As Integer
+        End Function
 
         Private Declare Auto Function GetPrivateProfileSectionW Lib "kernel32.dll" (lpAppName As String, lpReturnedString As String, nSize As Integer, lpFileName As String) As Short
     End Class
