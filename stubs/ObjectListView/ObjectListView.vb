@@ -277,7 +277,6 @@ Namespace BrightIdeasSoftware
             PrimarySortColumn = columnToSort
             PrimarySortOrder = order
             BuildList()
-            RaiseEvent AfterSorting(Me, New AfterSortingEventArgs())
         End Sub
 
         ''' <summary>Sorts again by the primary sort column.</summary>
@@ -412,6 +411,8 @@ Namespace BrightIdeasSoftware
                 For Each item In Items.OfType(Of OLVListItem)()
                     If before.Contains(item.RowObject) Then item.Selected = True
                 Next
+                ' Every build that sorts the rows (a new sort, new objects, a filter) is a sorting.
+                If sortColumn IsNot Nothing Then RaiseEvent AfterSorting(Me, New AfterSortingEventArgs())
             Finally
                 EndUpdate()
                 _building -= 1

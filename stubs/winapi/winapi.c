@@ -10,7 +10,8 @@
  *   HKEY_CURRENT_USER.txt, HKEY_CLASSES_ROOT.txt, HKEY_USERS.txt) in $ALTERIX_REGISTRY_DIR
  *   (default $HOME/.alterix/registry). The format is in the README and at store_parse below.
  * - INI files, file search, attributes, long paths, folder paths, command lines and
- *   SHFileOperation(FO_DELETE) work on this machine's files; a backslash in a path is read as '/'.
+ *   SHFileOperation(FO_DELETE) work on this machine's files; a backslash in a path is read as '/'
+ *   and a drive letter is dropped.
  * - What has no meaning here (icons, system menu, trust check, service status, ShellExecute,
  *   indirect strings) returns the documented failure value.
  */
@@ -140,9 +141,11 @@ static char *trim(char *s)
     return s;
 }
 
-/* A Windows path from the program: backslashes become '/'. */
+/* A Windows path from the program: a drive letter is dropped and backslashes become '/', so
+   "C:\Apps\x" is /Apps/x (the program takes install folders only with a drive). */
 static char *unix_path(const char *p)
 {
+    if (isalpha((unsigned char)p[0]) && p[1] == ':' && (p[2] == '\\' || p[2] == '/')) p += 2;
     char *s = strdup(p);
     for (char *c = s; *c; c++) if (*c == '\\') *c = '/';
     return s;

@@ -202,7 +202,7 @@ Partial Public Class FrmUninstall
                                                                                                                         ' A registry key matches an app only by the same
                                                                                                                         ' hive and a case-insensitive subkey name.
                                                                                                                         Dim exists As Boolean = ApplicationsRepository.AllApps.Any(Function(a) a.HKey = appKeys.RegHive AndAlso a.UninstallSubKey.Equals(appKeys.Key, StringComparison.InvariantCultureIgnoreCase))
-                                                                                                                        Dim app As SmartyApp = AppDiscovery.GetAppData(appKeys.RegHive, appKeys.Key, appKeys.CustomName, appKeys.SystemComponent, exists)
+                                                                                                                        Dim app As SmartyApp = AppDiscovery.GetAppData(appKeys.RegHive, appKeys.Key, appKeys.CustomName, isFullRefresh, exists)
 
                                                                                                                         If app IsNot Nothing Then
                                                                                                                             ' Keyed on UniqueKey, so when two registry entries

@@ -271,7 +271,9 @@ Partial Public Class FrmUninstall
             Dim frmAnalyze = CType(sender, AnalyzeForm)
             ' The handler is detached so that this form is not kept alive by the subscription.
             RemoveHandler frmAnalyze.FormClosed, AddressOf FrmAnalyzeFormClosed
-
+            ' The programs the window removed go to the uninstall history; removed modern apps are
+            ' recorded by the rescan below.
+            If _isSortAscending Then AddAppsToUninstallHistory(frmAnalyze.RemovedApplications.Where(Function(a) Not a.IsModernApp).ToList())
 
             ' The key is the first selected app that has a snapshot, and only when a new snapshot
             ' was saved. Otherwise the key is empty.

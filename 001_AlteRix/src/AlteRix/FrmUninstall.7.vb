@@ -303,8 +303,9 @@ Partial Public Class FrmUninstall
     Private Sub SetSuperTabItemVisible(groupName As String, Optional isVisible As Boolean = True,
                                        Optional selectTab As Boolean = False)
         ' SingleOrDefault throws if two tabs share a name. With no match, the method does nothing.
+        ' The callers pass the group id; the tab is named "TABGRP" & id (AddSmartyGroupButtons).
         Dim tab = superTab.Tabs.OfType(Of SuperTabItem)() _
-            .SingleOrDefault(Function(t) t.Name = groupName)
+            .SingleOrDefault(Function(t) t.Name = "TABGRP" & groupName)
 
         If tab IsNot Nothing Then
             If tab.Visible <> isVisible Then

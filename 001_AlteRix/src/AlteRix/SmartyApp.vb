@@ -261,11 +261,18 @@ Partial Public Class SmartyApp
 
     ''' <summary>
     ''' The id of the group the app is bound to (settings section "GroupsApplications", written by
-    ''' SmartyGroups.SaveAppToGroupsBounds), or empty.
+    ''' SmartyGroups.SaveAppToGroupsBounds). An app bound to none is in the built-in group of its
+    ''' state, in the order of the list's badges: "broken", "new" (new or updated), "snapshots";
+    ''' else empty. The main window shows the tabs of these groups, and the "new" tab filters on it.
     ''' </summary>
     Public ReadOnly Property GroupId As String
         Get
-            Return If(SmartySettings.GetSetting("GroupsApplications", _key), String.Empty)
+            Dim boundGroup As String = SmartySettings.GetSetting("GroupsApplications", _key)
+            If Not String.IsNullOrEmpty(boundGroup) Then Return boundGroup
+            If IsBroken Then Return "broken"
+            If IsNew OrElse IsUpdated Then Return "new"
+            If HasSnapshot Then Return "snapshots"
+            Return String.Empty
         End Get
     End Property
 

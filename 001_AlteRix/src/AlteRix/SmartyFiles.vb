@@ -809,7 +809,7 @@ Public Class SmartyFiles
         Return Not PathExists(filename)
     End Function
 
-    Shared Function SearchForAppIcon(ByRef appName As String, ByRef pathToApp As String, Optional onlyTopDirectory As Boolean = False) As String
+    Shared Function SearchForAppIcon(ByRef appName As String, ByVal pathToApp As String, Optional onlyTopDirectory As Boolean = False) As String
         Dim files As New List(Of String)
         Dim icon As IntPtr
         Try
@@ -818,8 +818,6 @@ Public Class SmartyFiles
             If Not PathExists(pathToApp) Then Return String.Empty
             If CheckIfInstallPathIsValid(pathToApp) = String.Empty Then Return String.Empty
             If pathToApp = String.Empty Then Return String.Empty
-            ' pathToApp is ByRef, so the caller's variable ends up as the folder with a trailing
-            ' backslash.
             pathToApp = GetPath(pathToApp)
             If Not pathToApp.EndsWith("\") Then pathToApp += "\"
 

@@ -66,6 +66,8 @@ Public Class SmartyGroups
 
             For Each group In _groups
                 group.IsColapsed = SmartyUtils.ToBool(SmartySettings.GetSetting("CollapsedGroups", group.Id))
+                ' The list shows each group's image in its header (GroupColumnGroupFormatter).
+                If group.Image32 Is Nothing Then SetGroupImages(group)
             Next
 
             _bounds.Clear()
@@ -81,8 +83,8 @@ Public Class SmartyGroups
     End Sub
 
     ''' <summary>
-    ''' Images are not stored. A user group gets them back from its icon number, as the group
-    ''' dialog picks them.
+    ''' Images are not stored. A group gets them back from its icon number, as the group dialog
+    ''' picks them.
     ''' </summary>
     Private Shared Sub SetGroupImages(group As SmartyGroup)
         Try

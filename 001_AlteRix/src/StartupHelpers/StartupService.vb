@@ -115,6 +115,7 @@ Namespace StartupHelpers
 
 		Public Sub Add(ByVal item As StartupItem)
 			itemsList.Add(item)
+			AddHandler item.StateChanged, AddressOf ItemStateChanged
 		End Sub
 
 		Public Function GetItems(ByVal apps As IEnumerable(Of SmartyApp), Optional ByVal noIcons As Boolean = False) As IEnumerable(Of StartupItem)
