@@ -805,11 +805,12 @@ Namespace DevComponents.DotNetBar
                                                   End Sub
         End Sub
 
-        ''' <summary>Nothing waits for the end of initialisation.</summary>
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
 
+        ''' <summary>The designer sets the tabs' pages after adding the tabs; the first page shows now.</summary>
         Public Sub EndInit() Implements ISupportInitialize.EndInit
+            ShowSelectedPage()
         End Sub
 
         Public ReadOnly Property Tabs As SubItemsCollection

@@ -386,6 +386,20 @@ Namespace BrightIdeasSoftware
             Return _objects.Where(Function(o) _modelFilter.Filter(o)).ToList()
         End Function
 
+        ' The list draws its cells from the models (owner drawn), so it shows their values as they are
+        ' now; this timer does that here, so values that the program changes on a model show without a
+        ' rebuild.
+        Private WithEvents _redrawTimer As New Timer With {.Interval = 1000, .Enabled = True}
+
+        Private Sub RedrawTimer_Tick(sender As Object, e As EventArgs) Handles _redrawTimer.Tick
+            If Visible Then RefreshRowTexts()
+        End Sub
+
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing Then _redrawTimer.Dispose()
+            MyBase.Dispose(disposing)
+        End Sub
+
         Friend Function ModelToItem(modelObject As Object) As OLVListItem
             Return Items.OfType(Of OLVListItem)().FirstOrDefault(Function(i) Object.Equals(i.RowObject, modelObject))
         End Function
@@ -419,6 +433,25 @@ Namespace BrightIdeasSoftware
             End Try
             ResizeFreeSpaceFillingColumns()
             RaiseSelectionChangedIfChanged(before)
+        End Sub
+
+        ''' <summary>Fills again the rows whose texts no longer match their models.</summary>
+        Friend Sub RefreshRowTexts()
+            Dim columnList = Columns.OfType(Of OLVColumn)().ToList()
+            If IsDisposed OrElse columnList.Count = 0 Then Return
+            _building += 1
+            Try
+                For Each item In Items.OfType(Of OLVListItem)()
+                    For i = 0 To columnList.Count - 1
+                        If i >= item.SubItems.Count OrElse item.SubItems(i).Text <> columnList(i).GetStringValue(item.RowObject) Then
+                            FillItem(item)
+                            Exit For
+                        End If
+                    Next
+                Next
+            Finally
+                _building -= 1
+            End Try
         End Sub
 
         Private Function MakeItem(rowObject As Object) As OLVListItem

@@ -1257,9 +1257,16 @@ API int32_t SHFileOperation(SHFILEOPSTRUCTW *op)
     return rc;
 }
 
-/* Ansi ShellExecuteA: nothing is started from here; SE_ERR_NOASSOC (31, a failure <= 32). */
+/* Ansi ShellExecuteA: nothing is started from here; SE_ERR_NOASSOC (31, a failure <= 32). When
+   $ALTERIX_SHELL_LOG names a file, the request is added to it as a line "operation<TAB>file". */
 API intptr_t ShellExecuteA(int32_t hwnd, const char *lpOperation, const char *lpFile, const char *lpParameters, const char *lpDirectory, int32_t nShowCmd)
 {
+    const char *log = getenv("ALTERIX_SHELL_LOG");
+    FILE *f = log && *log ? fopen(log, "a") : NULL;
+    if (f) {
+        fprintf(f, "%s\t%s\n", lpOperation ? lpOperation : "", lpFile ? lpFile : "");
+        fclose(f);
+    }
     return 31;
 }
 
