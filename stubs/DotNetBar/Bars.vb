@@ -779,12 +779,15 @@ Namespace DevComponents.DotNetBar
         End Sub
 
         Private Sub OnItemsChanged() Implements IItemHost.OnItemsChanged
-            If _selected IsNot Nothing AndAlso Not Tabs.Contains(_selected) Then _selected = Nothing
+            Dim removed = _selected IsNot Nothing AndAlso Not Tabs.Contains(_selected)
+            If removed Then _selected = Nothing
             If _selected Is Nothing Then _selected = Tabs.OfType(Of SuperTabItem)().FirstOrDefault()
             ItemBars.Fill(Me, Tabs)
             For Each t In Tabs.OfType(Of SuperTabItem)()
                 t.IsSelected = t Is _selected
             Next
+            ' Removing the selected tab selects another one, as a change of the selection.
+            If removed AndAlso _selected IsNot Nothing Then RaiseEvent SelectedTabChanged(Me, New SuperTabStripSelectedTabChangedEventArgs(_selected))
         End Sub
     End Class
 

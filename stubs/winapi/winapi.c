@@ -45,6 +45,7 @@ typedef uint16_t WCHAR;
 #define ERROR_CALL_NOT_IMPLEMENTED 120
 #define ERROR_MORE_DATA 234
 #define ERROR_NO_MORE_ITEMS 259
+#define ERROR_OPERATION_ABORTED 995
 #define ERROR_KEY_DELETED 1018
 #define REG_SZ 1
 #define REG_EXPAND_SZ 2
@@ -756,7 +757,8 @@ static uint64_t key_signature(key_t_ *k)
 /*
  * The program calls this synchronously (no event), which on Windows waits until the key changes.
  * Here it waits, looking at the store once a second, until the key's subkeys or values change
- * (ERROR_SUCCESS), the key is deleted (ERROR_KEY_DELETED) or the handle is closed.
+ * (ERROR_SUCCESS), the key is deleted (ERROR_KEY_DELETED), the handle is closed or a signal
+ * interrupts it (ERROR_OPERATION_ABORTED).
  */
 API long RegNotifyChangeKeyValue(uintptr_t hKey, int32_t bWatchSubtree, uint32_t dwNotifyFilter, uintptr_t hEvent, int32_t fAsynchronous)
 {
@@ -767,7 +769,8 @@ API long RegNotifyChangeKeyValue(uintptr_t hKey, int32_t bWatchSubtree, uint32_t
     uint64_t sig = k ? key_signature(k) : 0;
     pthread_mutex_unlock(&lock);
     while (k) {
-        sleep(1);
+        /* A signal (the runtime suspending threads, e.g. to shut down) ends the wait early. */
+        if (sleep(1) != 0) return ERROR_OPERATION_ABORTED;
         pthread_mutex_lock(&lock);
         k = handle_key(hKey, NULL, &rc);
         int changed = k && key_signature(k) != sig;

@@ -341,6 +341,8 @@ Partial Public Class FrmUninstall
                         MoveSelectedItemsToGroup(groupForm.Group)
                         SortSmartyGroupTabs()
                     End If
+                    ' As in LoadGroups: removing is offered while a non-default group exists.
+                    btnRemoveGroup.Enabled = SmartyGroups.Groups.Any(Function(g) Not g.IsDefault)
                 End If
                 Return
 

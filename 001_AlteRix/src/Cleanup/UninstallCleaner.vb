@@ -393,6 +393,7 @@ Namespace Cleanup
           ' Deleted depends only on the service key under HKEY_LOCAL_MACHINE being gone. Errors
           ' recorded above do not change it.
           serviceResult.Deleted = Not AlteRix.SmartyRegistry.KeyExists(AlteRix.RegistryClasses.HKEY_LOCAL_MACHINE, serviceResult.RegKey)
+          _cleanupResults.Add(serviceResult)
           RaiseEvent ItemProcessed(serviceResult, _currentItemPercentsDone)
         Next
       Catch e As Exception

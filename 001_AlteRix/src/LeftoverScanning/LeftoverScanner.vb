@@ -629,7 +629,7 @@ Namespace LeftoverScanning
                             ' the division.
                             Dim ratio As Double = If(filesWithComponents > 0, filesWithComponents / filesInDir.Count * 100, 0)
                             ' A folder holding at most this one file is taken whole.
-                            Dim removeSubitems As Boolean = filesInDir.Count <= 1 OrElse ratio > 60
+                            Dim removeSubitems As Boolean = (filesInDir.Count <= 1 AndAlso SmartyFiles.PathExists(component)) OrElse ratio > 60
 
                             If Not isDirectory AndAlso removeSubitems Then
                                 fixedComponent = dirComponent

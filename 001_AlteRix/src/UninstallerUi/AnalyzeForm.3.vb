@@ -428,8 +428,11 @@ EndMetro:
                     End If
                 Else
                     CloseWaitWindow()
+                    ' A regular uninstall scans for what the uninstaller left, and a snapshot
+                    ' uninstall scans and then cleans up; a forced one cleans up what its scan
+                    ' found before.
                     BeginInvoke(New MethodInvoker(Sub()
-                                                      StartAnalysis()
+                                                      If _cleanupMode OrElse SnapshotMode Then StartAnalysis() Else StartCleanup()
                                                   End Sub))
                 End If
             Else
@@ -438,9 +441,9 @@ EndMetro:
                     SmartySettings.RemoveSetting("NotCompleted", app.Key)
                 End If
                 BeginInvoke(New MethodInvoker(Sub()
-                                                  ShowFormInsideMyParent(New DialogForm(IconType.Exclamation, My.Resources.Uninstal_can_not_be_started,
-                                                                                        DialogButtons.OkOnly, False),
-                                                                         Nothing)
+                                                  ShowFormInsideMyParent(New DialogForm(IconType.Exclamation, My.Resources.Uninstal_can_not_be_started & Environment.NewLine & My.Resources.Would_you_like_to_continue,
+                                                                                        DialogButtons.YesNo, False) With {.Name = "DialogFormErrorUninstallError"},
+                                                                         AddressOf DialogFormClosed)
                                               End Sub))
             End If
         Catch ex As Exception

@@ -171,14 +171,16 @@ Partial Friend Class AnalyzeForm
             If removeParent Then
                 Dim parent = parentNode.Parent
                 Dim level = 0
+                Dim emptiedParent = parentNode
                 ' Climbs through ancestors that have no checkbox, at most one child and a name not
                 ' starting with "smarty".
                 Do While Not parent.CheckBoxVisible AndAlso (Not parent.HasChildNodes OrElse parent.Nodes.Count = 1) AndAlso Not parent.Name.StartsWith("smarty")
+                    emptiedParent = parent
                     parent = parent.Parent
                     level += 1
                 Loop
                 If level >= 1 Then
-                    parent.Remove()
+                    emptiedParent.Remove()
                 Else
                     parentNode.Remove()
                 End If

@@ -87,9 +87,11 @@ Public Class JunctionPoint
     End Function
 
     ''' <summary>
-    ''' The program writes Windows paths; under Mono on Unix the native calls need "/".
+    ''' The program writes Windows paths; under Mono on Unix the native calls need "/", and the
+    ''' drive letter is dropped as the Windows API stand-in does ("C:\Apps\x" is /Apps/x).
     ''' </summary>
     Private Shared Function NativePath(path As String) As String
+        If IsUnix AndAlso path.Length > 2 AndAlso Char.IsLetter(path(0)) AndAlso path(1) = ":"c AndAlso (path(2) = "\"c OrElse path(2) = "/"c) Then path = path.Substring(2)
         Return If(IsUnix, path.Replace("\"c, "/"c), path).TrimEnd(System.IO.Path.DirectorySeparatorChar)
     End Function
 
