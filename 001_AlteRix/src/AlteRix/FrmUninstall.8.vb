@@ -288,7 +288,7 @@ Namespace AlteRix
                 ' Watcher events are switched off before the snapshot form opens; nothing in this
                 ' handler turns them back on.
                 SetRegistryWatcherEventEnabled(False)
-                ShowFormInsideSlide(New SnapshotUi.FrmSnapshot(), True, 700)
+                ShowFormInsideSlide(New SnapshotUi.FrmSnapshot(), False, 700)
             Catch ex As Exception
                 ErrorLog.Handle(ex, Nothing, True, Nothing)
             End Try

@@ -230,7 +230,7 @@ Module HtmlReportWriter
     ''' <param name="reportFilePath">Full report file path</param>
     ''' <returns>Report files path</returns>
     Private Function GetReportFilesDirectory(reportFilePath As String) As String
-        Dim folderPath = SmartyFiles.GetPath(reportFilePath, False)
+        Dim folderPath = Path.GetDirectoryName(reportFilePath)
         Dim fileName = SmartyFiles.GetFileName(reportFilePath, True)
         Dim reportFilesDirectory = folderPath + "\" + fileName & "_files"
 
