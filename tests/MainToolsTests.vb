@@ -1,5 +1,4 @@
 Imports System.Reflection
-Imports System.Threading
 Imports System.Windows.Forms
 Imports AlteRix
 Imports AlteRix.Data
@@ -35,20 +34,11 @@ Public Class MainToolsTests
         SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, alpha, "HelpLink", "https://alpha.example/help", SmartyRegistry.RegistryTypes.REG_SZ)
         AddProgram(MsiKey, "Beta Tool", "Beta Inc", WinPath("Beta"), "MsiExec.exe /X" & MsiKey)
         AddProgram("GammaBroken", "Gamma Broken", "Gamma", WinPath("Gone"), "/bin/true")
-        ' No update check (it would call out), no thank-you prompt on closing, no registry watcher
-        ' unless a test asks for it.
-        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "CheckUpdates", False)
-        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "DetectApps", False)
-        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, $"DoNotShowThankYou_{Application.ProductVersion}", True)
-        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, $"DoNotShowThankYou_{Application.ProductVersion}_Date", DateTimeOffset.UtcNow.AddDays(1).ToUnixTimeSeconds())
-        ApplicationsRepository.DeleteDataFile()
+        SaveQuietSettings()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each form In _forms
-            If Not form.IsDisposed Then form.Close()
-            form.Dispose()
-        Next
+        CloseAll(_forms)
         Environment.CurrentDirectory = _currentDirectory
         CommentsRepository.SaveComment("AlphaEditor", "")
         Directory.Delete(_dir, True)
@@ -73,72 +63,6 @@ Public Class MainToolsTests
     End Function
 
 #Region "The main window"
-
-    ''' <summary>
-    ''' Starts the main window and waits until its start-up work is done. The test runner's own
-    ''' arguments reach the window as a command line naming no program: that message is closed.
-    ''' </summary>
-    Private Function OpenMainWindow() As FrmUninstall
-        Dim form As New FrmUninstall()
-        _forms.Add(form)
-        form.Show()
-        WaitUntilIdle(form)
-        Dim message = Hosted(Of DialogForm)(form)
-        Assert.Equal("DialogFormError", message.Name)
-        message.ButtonOK.PerformClick()
-        WaitFor(Function() Not SlidePanel(form).IsOpen)
-        Return form
-    End Function
-
-    Private Shared Sub WaitUntilIdle(form As FrmUninstall)
-        WaitFor(Function() CBool(Member(form, "_isInitialized")) AndAlso
-                           IsDone(Member(form, "_historyWorker")) AndAlso
-                           IsDone(Member(form, "_snapshotWorker")) AndAlso
-                           IsDone(Member(form, "_checkWorker")) AndAlso
-                           IsDone(Member(form, "_loadWorker")))
-    End Sub
-
-    Private Shared Function IsDone(worker As Object) As Boolean
-        Return worker IsNot Nothing AndAlso Not DirectCast(worker, System.ComponentModel.BackgroundWorker).IsBusy
-    End Function
-
-    Private Shared Sub WaitFor(condition As Func(Of Boolean))
-        Dim deadline = Date.Now.AddSeconds(30)
-        Do Until condition()
-            If Date.Now > deadline Then Throw New TimeoutException()
-            Application.DoEvents()
-            Thread.Sleep(10)
-        Loop
-        Application.DoEvents()
-    End Sub
-
-    ''' <summary>A private field or property, or the control behind a WithEvents name, of a form.</summary>
-    Private Shared Function Member(target As Object, name As String) As Object
-        Const flags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
-        Dim prop = target.GetType().GetProperty(name, flags)
-        If prop IsNot Nothing Then Return prop.GetValue(target)
-        Return target.GetType().GetField(name, flags).GetValue(target)
-    End Function
-
-    Private Shared Function Item(form As FrmUninstall, name As String) As ButtonItem
-        Return DirectCast(Member(form, name), ButtonItem)
-    End Function
-
-    Private Shared Function Click(target As Object, name As String) As Button
-        Dim button = DirectCast(Member(target, name), Button)
-        button.PerformClick()
-        Application.DoEvents()
-        Return button
-    End Function
-
-    Private Shared Function SlidePanel(form As FrmUninstall) As Controls.SlidePanel
-        Return DirectCast(Member(form, "SlidePanel"), Controls.SlidePanel)
-    End Function
-
-    ''' <summary>The dialog the slide panel shows now.</summary>
-    Private Shared Function Hosted(Of T As Form)(form As FrmUninstall) As T
-        Return SlidePanel(form).Controls.OfType(Of T)().Single()
-    End Function
 
     Private Shared Function App(key As String) As SmartyApp
         Return ApplicationsRepository.AllApps.Single(Function(a) a.Key = key)
@@ -191,7 +115,7 @@ Public Class MainToolsTests
     ' Job 1: Change runs the entry's ModifyPath; Repair is offered for a Windows Installer entry.
     <Fact>
     Public Sub Change_RunsTheModifyCommandOfTheSelectedProgram()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
 
         SelectApps(form, "AlphaEditor")
         Assert.True(Item(form, "buttonChange").Visible)
@@ -206,7 +130,7 @@ Public Class MainToolsTests
     Public Sub ChangeAndRepair_AreOfferedByTheEntrysValues()
         SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey & "\" & MsiKey, "ModifyPath", "/bin/true", SmartyRegistry.RegistryTypes.REG_SZ)
         SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey & "\" & MsiKey, "NoModify", 1, SmartyRegistry.RegistryTypes.REG_DWORD)
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
 
         SelectApps(form, MsiKey)
         Assert.False(Item(form, "buttonChange").Visible)
@@ -222,7 +146,7 @@ Public Class MainToolsTests
     ' to the key, and when the details close the program is read again.
     <Fact>
     Public Sub AdvancedDetails_EditedValueIsWrittenAndTheProgramReadAgain()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         SelectApps(form, "AlphaEditor")
 
         Item(form, "btnAdvancedDetails").RaiseClick()
@@ -248,7 +172,7 @@ Public Class MainToolsTests
     ' A new name in the value editor moves the data to that name.
     <Fact>
     Public Sub ValueEditor_RenameWritesTheNewNameAndDeletesTheOld()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         Dim editor As New RegistryValueEditor.RegistryValueEditForm(App("AlphaEditor"), "HelpLink")
         editor.Show()
 
@@ -262,7 +186,7 @@ Public Class MainToolsTests
     ' Job 3: the copy menu puts one field per selected program on the clipboard, or whole rows.
     <Fact>
     Public Sub Copy_PutsTheChosenFieldOfTheSelectedProgramsOnTheClipboard()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         SelectApps(form, "AlphaEditor", MsiKey)
 
         Item(form, "btnCPName").RaiseClick()
@@ -279,7 +203,7 @@ Public Class MainToolsTests
     ' call, which opens nothing here): the links they hand over are the program's entry values.
     <Fact>
     Public Sub Links_AreTheEntrysWebUpdateAndSupportValues()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         SelectApps(form, "AlphaEditor")
 
         ' The link under the list opens its own text; collapsed, the panel title carries it.
@@ -303,7 +227,7 @@ Public Class MainToolsTests
     <Fact>
     Public Sub OpenLocation_BrokenLocationIsRewrittenFromThePickedFolder()
         Directory.CreateDirectory(Path.Combine(_dir, "Gamma"))
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         SelectApps(form, "GammaBroken")
         Assert.True(App("GammaBroken").IsBroken)
 
@@ -321,7 +245,7 @@ Public Class MainToolsTests
     ' Job 5: Remove entry asks first; "No" keeps the key, "Yes" deletes it and the list entry.
     <Fact>
     Public Sub RemoveEntry_DeletesTheUninstallKeyOnlyAfterYes()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         SelectApps(form, MsiKey)
 
         Item(form, "btnDelEntry").RaiseClick()
@@ -341,7 +265,7 @@ Public Class MainToolsTests
     ' Job 6: the icon picker is the shell's (a host call); cancelled, as here, nothing is stored.
     <Fact>
     Public Sub ChangeIcon_CancelledPickerStoresNoIcon()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         SelectApps(form, "AlphaEditor")
 
         Item(form, "btnChangeAppIcon").RaiseClick()
@@ -353,7 +277,7 @@ Public Class MainToolsTests
     ' Job 6: comments are kept in the comments file (line breaks as "|") and shown again.
     <Fact>
     Public Sub Comments_AreKeptInTheCommentsFileAndShownAgain()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         SelectApps(form, "AlphaEditor")
         Dim comments = DirectCast(Member(form, "textComments"), Control)
 
@@ -371,7 +295,7 @@ Public Class MainToolsTests
     ' into it from the Groups menu; removing it returns them to no group and drops the tab.
     <Fact>
     Public Sub Groups_CreateMoveProgramsIntoAndRemove()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         SelectApps(form, "AlphaEditor")
 
         Item(form, "btnCreateNewGroup").RaiseClick()
@@ -403,7 +327,7 @@ Public Class MainToolsTests
     ' A second group of the same name is refused; the dialog stays open.
     <Fact>
     Public Sub Groups_ANameInUseIsRefused()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         Item(form, "btnCreateNewGroup").RaiseClick()
         Dim dialog = Hosted(Of GroupDialogs.GroupDialog)(form)
 
@@ -424,7 +348,7 @@ Public Class MainToolsTests
         Directory.Move(Path.Combine(_dir, "Alpha"), Path.Combine(_dir, "Target", "Alpha"))
         Junction.JunctionPoint.Create(WinPath("Alpha"), WinPath("Target\Alpha"), False)
         SmartySettings.SaveSetting("Junctions", "AlphaEditor", 1)
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         SelectApps(form, "AlphaEditor")
         Assert.Contains(" ➤ ", DirectCast(Member(form, "txtCommand"), Control).Text)
 
@@ -452,7 +376,7 @@ Public Class MainToolsTests
         SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "DetectApps", True)
         Directory.CreateDirectory(Path.Combine(_dir, "Delta"))
         File.Copy(GetType(FrmUninstall).Assembly.Location, Path.Combine(_dir, "Delta", "delta.exe"))
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
 
         Item(form, "btnAddManually").RaiseClick()
         Dim pick = Hosted(Of AddManuallyDialog.AddManuallyForm)(form)
@@ -478,7 +402,7 @@ Public Class MainToolsTests
     <Fact>
     Public Sub AddManually_AFolderOfAListedProgramIsRefused()
         Directory.CreateDirectory(Path.Combine(_dir, "Copy"))
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         Dim confirm As New AddAppManually.AddManuallyConfirmForm(Path.Combine(_dir, "Alpha", "modify.sh"))
         form.ShowFormInsideSlide(confirm)
         WaitFor(Function() confirm.txtTitle.Text <> "")

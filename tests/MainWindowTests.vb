@@ -33,20 +33,12 @@ Public Class MainWindowTests
         AddProgram(RegistryClasses.HKEY_LOCAL_MACHINE, "Software\Wow6432Node\Microsoft\Windows\CurrentVersion\Uninstall", "OldTool", "Old Tool", "Legacy Corp", 256, "20200301", "")
         ' The update check at start would call out, and the thank-you prompt on closing would wait
         ' for a click: both are the user's settings. Watching the registry is switched on where a
-        ' test needs it.
-        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "CheckUpdates", False)
-        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "DetectApps", False)
-        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, $"DoNotShowThankYou_{Application.ProductVersion}", True)
-        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, $"DoNotShowThankYou_{Application.ProductVersion}_Date", DateTimeOffset.UtcNow.AddDays(1).ToUnixTimeSeconds())
-        ' The program's data folder is shared by every test: each starts without the cached list.
-        ApplicationsRepository.DeleteDataFile()
+        ' test needs it. The program's data folder is shared by every test.
+        SaveQuietSettings()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each form In _forms
-            If Not form.IsDisposed Then form.Close()
-            form.Dispose()
-        Next
+        CloseAll(_forms)
         Thread.CurrentThread.CurrentUICulture = _uiCulture
         AppCore.ShellHelper.CurrentUiCulture = _uiCulture
         SmartyLang.AvailableCultures = _cultures
@@ -67,63 +59,11 @@ Public Class MainWindowTests
 
 #Region "The main window"
 
-    ''' <summary>
-    ''' Starts the main window and waits until the list, the sizes and the licence check are done.
-    ''' The test runner's own arguments reach the window as its command line, a path of no program:
-    ''' the "not found" message this gives is closed as a user would.
-    ''' </summary>
-    Private Function OpenMainWindow() As FrmUninstall
-        Dim form As New FrmUninstall()
-        _forms.Add(form)
-        form.Show()
-        WaitUntilIdle(form)
-        Dim slidePanel = DirectCast(Member(form, "SlidePanel"), DevComponents.DotNetBar.Controls.SlidePanel)
-        Dim message = slidePanel.Controls.OfType(Of DialogForm)().Single()
-        Assert.Equal("DialogFormError", message.Name)
-        message.ButtonOK.PerformClick()
-        WaitFor(Function() Not slidePanel.IsOpen)
-        Return form
-    End Function
-
-    Private Shared Sub WaitUntilIdle(form As FrmUninstall)
-        WaitFor(Function() CBool(Member(form, "_isInitialized")) AndAlso
-                           IsDone(Member(form, "_historyWorker")) AndAlso
-                           IsDone(Member(form, "_snapshotWorker")) AndAlso
-                           IsDone(Member(form, "_checkWorker")) AndAlso
-                           IsDone(Member(form, "_loadWorker")))
-    End Sub
-
-    Private Shared Function IsDone(worker As Object) As Boolean
-        Return worker IsNot Nothing AndAlso Not DirectCast(worker, System.ComponentModel.BackgroundWorker).IsBusy
-    End Function
-
     ''' <summary>Lets the window work for a while (the registry stand-in looks for changes each second).</summary>
     Private Shared Sub Pump(milliseconds As Integer)
         Dim deadline = Date.Now.AddMilliseconds(milliseconds)
         WaitFor(Function() Date.Now > deadline)
     End Sub
-
-    Private Shared Sub WaitFor(condition As Func(Of Boolean))
-        Dim deadline = Date.Now.AddSeconds(30)
-        Do Until condition()
-            If Date.Now > deadline Then Throw New TimeoutException()
-            Application.DoEvents()
-            Thread.Sleep(10)
-        Loop
-        Application.DoEvents()
-    End Sub
-
-    ''' <summary>A private field, or the control or component behind a WithEvents name, of the window.</summary>
-    Private Shared Function Member(form As FrmUninstall, name As String) As Object
-        Const flags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
-        Dim prop = GetType(FrmUninstall).GetProperty(name, flags)
-        If prop IsNot Nothing Then Return prop.GetValue(form)
-        Return GetType(FrmUninstall).GetField(name, flags).GetValue(form)
-    End Function
-
-    Private Shared Function Item(form As FrmUninstall, name As String) As ButtonItem
-        Return DirectCast(Member(form, name), ButtonItem)
-    End Function
 
     Private Shared Function Shown(form As FrmUninstall) As List(Of SmartyApp)
         Return form.ulist.FilteredObjects.OfType(Of SmartyApp)().OrderBy(Function(a) a.Name).ToList()
@@ -133,17 +73,13 @@ Public Class MainWindowTests
         Return Shown(form).Select(Function(a) a.Name).ToArray()
     End Function
 
-    Private Shared Function Setting(name As String) As String
-        Return SmartySettings.GetSetting(SmartySettings.SettingScope.Current, name)
-    End Function
-
 #End Region
 
     ' J1: at start the Uninstall keys of HKLM, HKCU and Wow6432Node are read; the list is kept
     ' for the next start, which shows it before it looks for changes.
     <Fact>
     Public Sub Start_ListsTheProgramsOfTheUninstallKeysWithTheirDetails()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
 
         Assert.Equal({"Music Player", "Old Tool", "Text Editor"}, ShownNames(form))
         Dim editor = Shown(form).First(Function(a) a.Name = "Text Editor")
@@ -157,7 +93,7 @@ Public Class MainWindowTests
         form.Close()
 
         Assert.True(File.Exists(ApplicationsRepository.ApplicationDataFile))
-        form = OpenMainWindow()
+        form = OpenMainWindow(_forms)
         Assert.Equal({"Music Player", "Old Tool", "Text Editor"}, ShownNames(form))
         Assert.All(Shown(form), Sub(a) Assert.True(a.IsRecovered))
     End Sub
@@ -166,7 +102,7 @@ Public Class MainWindowTests
     ' every entry again.
     <Fact>
     Public Sub Refresh_AddsNewProgramsAndDropsRemovedOnes()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         AddProgram(RegistryClasses.HKEY_CURRENT_USER, UninstallKey, "Notes", "Notes", "Paper Inc", 100, "20250101", "")
         SmartyRegistry.DeleteKeyWithSubKeys(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey & "\TextEditor")
 
@@ -202,7 +138,7 @@ Public Class MainWindowTests
         SmartyGroups.BoundAppToGroup("TextEditor", tools.Id)
         SmartyGroups.SaveAppToGroupsBounds()
 
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         Dim shownIn = Function(tabName As String) As String()
                           Dim tab = DirectCast(form.superTab.Tabs(tabName), SuperTabItem)
                           Assert.True(tab.Visible, tabName)
@@ -234,7 +170,7 @@ Public Class MainWindowTests
     ' J4: search by name or publisher, filter by size, clear the search.
     <Fact>
     Public Sub Search_FiltersByNameOrPublisherAndBySize()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
 
         form.cmbSearch.Text = "acme"
         Assert.Equal({"Music Player", "Text Editor"}, ShownNames(form))
@@ -261,7 +197,7 @@ Public Class MainWindowTests
     <Fact>
     Public Sub Search_APathFindsByInstallFolderAndSizeLimitsAreInclusive()
         AddProgram(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey, "NoSize", "No Size", "Acme Software", 0, "20240101", "")
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
 
         form.cmbSearch.Text = "C:" & _dir.Replace("/", "\")
         Assert.Equal({"Music Player", "Text Editor"}, ShownNames(form))
@@ -281,7 +217,7 @@ Public Class MainWindowTests
     Public Sub WindowsUpdates_AreShownWithTheirSwitch()
         AddProgram(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey, "KB500", "Update for Text Editor (KB500)", "Acme Software", 10, "20240201", "")
         SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey & "\KB500", "ParentKeyName", "TextEditor", SmartyRegistry.RegistryTypes.REG_SZ)
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         Assert.DoesNotContain("Update for Text Editor (KB500)", ShownNames(form))
 
         form.switchWinUpdates.Value = True
@@ -289,14 +225,14 @@ Public Class MainWindowTests
         Assert.Contains("Update for Text Editor (KB500)", ShownNames(form))
         Assert.Equal("False", Setting("NoWinUpdates"))
         form.Close()
-        Assert.Contains("Update for Text Editor (KB500)", ShownNames(OpenMainWindow()))
+        Assert.Contains("Update for Text Editor (KB500)", ShownNames(OpenMainWindow(_forms)))
     End Sub
 
     ' J2: the registry watcher is created after the first scan and switched by its toggle; a new
     ' Uninstall entry then lists the program without a click, and nothing does once it is off.
     <Fact>
     Public Sub DetectNewApps_TheWatcherListsANewProgramUntilItsToggleStopsIt()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         Assert.NotNull(Member(form, "_registryWatcherService"))
 
         form.switchDetectNewApps.Value = True
@@ -316,13 +252,13 @@ Public Class MainWindowTests
     ' J33: the view (small icons, no groups) and autosized columns are kept for the next start.
     <Fact>
     Public Sub View_ChosenViewAndAutosizeAreAppliedAtTheNextStart()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         Item(form, "btnAdvancedDetailsView4").RaiseClick()
         form.switchAutosizeColumns.Value = True
         Assert.False(form.ulist.ShowGroups)
         form.Close()
 
-        form = OpenMainWindow()
+        form = OpenMainWindow(_forms)
         Assert.Equal(View.Details, form.ulist.View)
         Assert.False(form.ulist.ShowGroups)
         Assert.Same(form.imgSmall, form.ulist.SmallImageList)
@@ -333,7 +269,7 @@ Public Class MainWindowTests
     ' J34: a theme and a Metro tint are kept for the next start.
     <Fact>
     Public Sub Theme_ChosenStyleAndTintAreAppliedAtTheNextStart()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         Item(form, "btnMetro").RaiseClick()
         Dim tint = Item(form, "customMetroTheme").SubItems.OfType(Of ButtonItem)().Last()
         tint.RaiseClick()
@@ -341,7 +277,7 @@ Public Class MainWindowTests
         form.Close()
         StyleManager.Style = eStyle.Office2010Blue
 
-        form = OpenMainWindow()
+        form = OpenMainWindow(_forms)
         Assert.Equal(eStyle.Metro, StyleManager.Style)
         Assert.Equal(tintName, StyleManager.MetroColorGeneratorParameters.ThemeName)
         Assert.True(Item(form, "btnMetro").Checked)
@@ -352,14 +288,14 @@ Public Class MainWindowTests
     ' start.
     <Fact>
     Public Sub Fonts_PickedListAndMenuFontsAreAppliedAtTheNextStart()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         PickFont(form, "btnListFont", New Font(FontFamily.GenericSerif, 11.0F))
         PickFont(form, "btnMenuFont", New Font(FontFamily.GenericMonospace, 9.0F))
         Dim serif = form.ulist.Font.Name
         Assert.Equal(FontFamily.GenericSerif.Name, serif)
         form.Close()
 
-        form = OpenMainWindow()
+        form = OpenMainWindow(_forms)
         Assert.Equal(serif, form.ulist.Font.Name)
         Assert.Equal(11.0F, form.ulist.Font.Size)
         Assert.Equal(FontFamily.GenericMonospace.Name, DirectCast(Member(form, "topRibbon"), Control).Font.Name)
@@ -384,14 +320,14 @@ Public Class MainWindowTests
     <Fact>
     Public Sub Language_ChosenLanguageIsTakenAtTheNextStart()
         SmartyLang.AvailableCultures = {CultureInfo.GetCultureInfo("en"), CultureInfo.GetCultureInfo("de")}
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         Dim combo = DirectCast(Member(form, "comboLanguage"), ComboBoxItem)
 
         combo.SelectedItem = combo.Items.OfType(Of ComboBoxItem)().Single(Function(i) i.Name = "deu")
 
         Assert.Equal("de", Setting("Language"))
         form.Close()
-        form = OpenMainWindow()
+        form = OpenMainWindow(_forms)
         Assert.Equal("de", AppCore.ShellHelper.CurrentUiCulture.Name)
         Assert.Equal("deu", DirectCast(DirectCast(Member(form, "comboLanguage"), ComboBoxItem).SelectedItem, ComboBoxItem).Name)
     End Sub
@@ -400,7 +336,7 @@ Public Class MainWindowTests
     ' its uninstall (the confirmation comes first), an unknown path ends in an error message.
     <Fact>
     Public Sub SecondStart_HandsItsArgumentsToTheRunningWindow()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         ' The program's own application class (this test assembly has a My.MyApplication too).
         Dim appType = GetType(FrmUninstall).Assembly.GetType("My.MyApplication")
         Dim app = Activator.CreateInstance(appType, True)
@@ -420,7 +356,7 @@ Public Class MainWindowTests
     ' does nothing.
     <Fact>
     Public Sub ProcessCommandLine_DropsTheFirstOfSeveralArguments()
-        Dim form = OpenMainWindow()
+        Dim form = OpenMainWindow(_forms)
         Dim slidePanel = DirectCast(Member(form, "SlidePanel"), Control)
 
         Assert.False(form.ProcessCommandLine({}))

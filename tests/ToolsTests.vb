@@ -1,7 +1,6 @@
 Imports System.ComponentModel
 Imports System.Net
 Imports System.Reflection
-Imports System.Threading
 Imports System.Windows.Forms
 Imports AlteRix
 Imports AlteRix.Data
@@ -38,20 +37,11 @@ Public Class ToolsTests
         WebRequest.RegisterPrefix("https://updates.example/", New UpdateServer())
         UpdateServer.Requests.Clear()
         AddProgram("ExampleApp", "Example App", "Example Co")
-        ' No update check (it would call out), no thank-you prompt on closing, no registry watcher
-        ' unless a test asks for it.
-        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "CheckUpdates", False)
-        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "DetectApps", False)
-        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, $"DoNotShowThankYou_{Application.ProductVersion}", True)
-        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, $"DoNotShowThankYou_{Application.ProductVersion}_Date", DateTimeOffset.UtcNow.AddDays(1).ToUnixTimeSeconds())
-        ApplicationsRepository.DeleteDataFile()
+        SaveQuietSettings()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each form In _forms
-            If Not form.IsDisposed Then form.Close()
-            form.Dispose()
-        Next
+        CloseAll(_forms)
         Environment.SetEnvironmentVariable("PATH", _path)
         Environment.SetEnvironmentVariable("ALTERIX_SHELL_LOG", Nothing)
         ' The program's data folder is shared by every test.
@@ -91,10 +81,6 @@ Public Class ToolsTests
         SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, path, "UninstallString", "/bin/true", SmartyRegistry.RegistryTypes.REG_SZ)
     End Sub
 
-    Private Shared Function Setting(name As String) As String
-        Return SmartySettings.GetSetting(SmartySettings.SettingScope.Current, name)
-    End Function
-
     ''' <summary>The folders this host lacks (Startup, System) are given by the test.</summary>
     Private Shared Sub SetSpecialFolder(field As String, folder As String)
         GetType(Library.SpecialFolders).GetField(field, BindingFlags.Static Or BindingFlags.NonPublic).SetValue(Nothing, folder)
@@ -110,7 +96,7 @@ Public Class ToolsTests
         Dim form As New FrmUninstall()
         _forms.Add(form)
         form.Show()
-        WaitUntilIdle(form)
+        WaitUntilIdle(form, withLoadWorker:=False)
         Dim message = SlidePanel(form).Controls.OfType(Of DialogForm)().SingleOrDefault()
         If message IsNot Nothing AndAlso message.Name = "DialogFormError" Then
             message.ButtonOK.PerformClick()
@@ -119,53 +105,10 @@ Public Class ToolsTests
         Return form
     End Function
 
-    Private Shared Sub WaitUntilIdle(form As FrmUninstall)
-        WaitFor(Function() CBool(Member(form, "_isInitialized")) AndAlso
-                           IsDone(Member(form, "_historyWorker")) AndAlso
-                           IsDone(Member(form, "_snapshotWorker")) AndAlso
-                           IsDone(Member(form, "_checkWorker")))
-    End Sub
-
-    Private Shared Function IsDone(worker As Object) As Boolean
-        Return worker IsNot Nothing AndAlso Not DirectCast(worker, BackgroundWorker).IsBusy
-    End Function
-
-    Private Shared Sub WaitFor(condition As Func(Of Boolean))
-        Dim deadline = Date.Now.AddSeconds(30)
-        Do Until condition()
-            If Date.Now > deadline Then Throw New TimeoutException()
-            Application.DoEvents()
-            Thread.Sleep(10)
-        Loop
-        Application.DoEvents()
-    End Sub
-
-    ''' <summary>A private field or property, or the control behind a WithEvents name.</summary>
-    Private Shared Function Member(target As Object, name As String) As Object
-        Const flags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
-        Dim prop = target.GetType().GetProperty(name, flags)
-        If prop IsNot Nothing Then Return prop.GetValue(target)
-        Return target.GetType().GetField(name, flags).GetValue(target)
-    End Function
-
     Private Shared Sub Raise(form As FrmUninstall, name As String)
         DirectCast(Member(form, name), ButtonItem).RaiseClick()
         Application.DoEvents()
     End Sub
-
-    Private Shared Sub Click(target As Object, name As String)
-        DirectCast(Member(target, name), Button).PerformClick()
-        Application.DoEvents()
-    End Sub
-
-    Private Shared Function SlidePanel(form As FrmUninstall) As Controls.SlidePanel
-        Return DirectCast(Member(form, "SlidePanel"), Controls.SlidePanel)
-    End Function
-
-    ''' <summary>The dialog the slide panel shows now.</summary>
-    Private Shared Function Hosted(Of T As Form)(form As FrmUninstall) As T
-        Return SlidePanel(form).Controls.OfType(Of T)().Single()
-    End Function
 
     Private Shared Sub SelectTab(form As FrmUninstall, name As String)
         form.superTab.SelectedTab = form.superTab.Tabs.OfType(Of SuperTabItem)().Single(Function(t) t.Name = name)

@@ -44,19 +44,12 @@ Public Class UninstallTests
         AddProgram(_name, _name, WindowsPath(_installDir), UninstallerScript(_installDir))
         SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, "SOFTWARE\Acme\" & _name, "Path", WindowsPath(_installDir), SmartyRegistry.RegistryTypes.REG_SZ)
         ' Nothing may call out or wait for a click on closing; both are the user's settings.
-        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "CheckUpdates", False)
-        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "DetectApps", False)
-        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, $"DoNotShowThankYou_{Application.ProductVersion}", True)
-        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, $"DoNotShowThankYou_{Application.ProductVersion}_Date", DateTimeOffset.UtcNow.AddDays(1).ToUnixTimeSeconds())
-        ApplicationsRepository.DeleteDataFile()
+        SaveQuietSettings()
         ExceptionChecker.InitExclusions()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each form In _forms
-            If Not form.IsDisposed Then form.Close()
-            form.Dispose()
-        Next
+        CloseAll(_forms)
         SmartyFiles.DeleteToRecycleBin = False
         Environment.SetEnvironmentVariable("PATH", _path)
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", _dataHome)
@@ -107,7 +100,7 @@ Public Class UninstallTests
 
     ''' <summary>Waits until the list, its sizes and the licence check are done.</summary>
     Private Shared Sub WaitUntilIdle(form As FrmUninstall)
-        WaitFor(Function() {"_historyWorker", "_snapshotWorker", "_checkWorker"}.All(Function(w) Member(form, w) IsNot Nothing AndAlso Not DirectCast(Member(form, w), BackgroundWorker).IsBusy))
+        WaitFor(Function() {"_historyWorker", "_snapshotWorker", "_checkWorker"}.All(Function(w) IsDone(Member(form, w))))
     End Sub
 
     ''' <summary>Waits until the analysis window has closed and the list is scanned again.</summary>
@@ -115,30 +108,6 @@ Public Class UninstallTests
         WaitFor(Function() Not Descendants(form).OfType(Of AnalyzeForm)().Any(Function(f) f.Visible))
         WaitUntilIdle(form)
     End Sub
-
-    Private Shared Sub WaitFor(condition As Func(Of Boolean), Optional seconds As Integer = 30)
-        Dim deadline = Date.Now.AddSeconds(seconds)
-        Do Until condition()
-            If Date.Now > deadline Then Throw New TimeoutException()
-            Application.DoEvents()
-            Thread.Sleep(10)
-        Loop
-        Application.DoEvents()
-    End Sub
-
-    ''' <summary>A private field, or the control behind a WithEvents name, of an object.</summary>
-    Private Shared Function Member(obj As Object, name As String) As Object
-        Const flags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.DeclaredOnly
-        Dim type = obj.GetType()
-        Do While type IsNot Nothing
-            Dim prop = type.GetProperty(name, flags)
-            If prop IsNot Nothing Then Return prop.GetValue(obj)
-            Dim field = type.GetField(name, flags)
-            If field IsNot Nothing Then Return field.GetValue(obj)
-            type = type.BaseType
-        Loop
-        Throw New MissingMemberException(obj.GetType().Name, name)
-    End Function
 
     Private Shared Sub Click(obj As Object, name As String)
         Dim item = Member(obj, name)
