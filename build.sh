@@ -9,4 +9,4 @@ work=$(mktemp -d)
 export MONO_IOMAP=all HOME="$work/home" ALTERIX_REGISTRY_DIR="$work/registry"
 mkdir -p "$HOME" "$ALTERIX_REGISTRY_DIR"
 cd tests/bin/Release/net48
-xvfb-run -a mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" Tests.dll -noshadow -parallel none "$@"
+xvfb-run -a timeout 900 mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" Tests.dll -noshadow -parallel none "$@"
