@@ -44,14 +44,5 @@ Public Class AppRegistryKeys
         End Get
     End Property
 
-    ''' <summary>
-    ''' True when that app's Uninstall entry is a system component (SystemComponent is "1").
-    ''' </summary>
-    Public ReadOnly Property SystemComponent As Boolean
-        Get
-            Return SmartyRegistry.GetRegValue(RootKey, SubKey & "\" & CustomName, "SystemComponent", "", False) = "1"
-        End Get
-    End Property
-
 End Class
 End Namespace
