@@ -228,6 +228,22 @@ Public Class MainWindowTests
         Assert.Contains("Update for Text Editor (KB500)", ShownNames(OpenMainWindow(_forms)))
     End Sub
 
+    ' J5: system components (SystemComponent=1) are hidden by default and shown with their switch.
+    <Fact>
+    Public Sub SystemComponents_AreShownWithTheirSwitch()
+        AddProgram(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey, "Runtime", "Editor Runtime", "Acme Software", 10, "20240201", "")
+        SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey & "\Runtime", "SystemComponent", 1, SmartyRegistry.RegistryTypes.REG_DWORD)
+        Dim form = OpenMainWindow(_forms)
+        Assert.DoesNotContain("Editor Runtime", ShownNames(form))
+
+        form.switchHiddenComponents.Value = True
+        WaitUntilIdle(form)
+        Assert.IsType(Of SystemHiddenSmartyApp)(Shown(form).Single(Function(a) a.Name = "Editor Runtime"))
+
+        form.switchHiddenComponents.Value = False
+        Assert.Equal({"Music Player", "Old Tool", "Text Editor"}, ShownNames(form))
+    End Sub
+
     ' J2: the registry watcher is created after the first scan and switched by its toggle; a new
     ' Uninstall entry then lists the program without a click, and nothing does once it is off.
     <Fact>

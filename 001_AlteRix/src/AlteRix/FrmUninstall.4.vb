@@ -199,10 +199,8 @@ Partial Public Class FrmUninstall
                                                                                                                         ' still run, but each returns at once.
                                                                                                                         If _hasChanges Then Exit Sub
 
-                                                                                                                        ' A registry key matches an app only by the same
-                                                                                                                        ' hive and a case-insensitive subkey name.
-                                                                                                                        Dim exists As Boolean = ApplicationsRepository.AllApps.Any(Function(a) a.HKey = appKeys.RegHive AndAlso a.UninstallSubKey.Equals(appKeys.Key, StringComparison.InvariantCultureIgnoreCase))
-                                                                                                                        Dim app As SmartyApp = AppDiscovery.GetAppData(appKeys.RegHive, appKeys.Key, appKeys.CustomName, isFullRefresh, exists)
+                                                                                                                        ' System components are read too; their switch hides or shows them.
+                                                                                                                        Dim app As SmartyApp = AppDiscovery.GetAppData(appKeys.RegHive, appKeys.Key, appKeys.CustomName, isFullRefresh, True)
 
                                                                                                                         If app IsNot Nothing Then
                                                                                                                             ' Keyed on UniqueKey, so when two registry entries

@@ -1580,8 +1580,9 @@ Friend Module AppDiscovery
     End Sub
 
     ''' <summary>
-    ''' Builds a SmartyApp from one Uninstall subkey. It gives Nothing for excluded product codes,
-    ''' for system components, for entries without a DisplayName, and on any error.
+    ''' Builds a SmartyApp from one Uninstall subkey, a SystemHiddenSmartyApp for a system component.
+    ''' It gives Nothing for excluded product codes, for system components unless
+    ''' scanSystemComponents is set, for entries without a DisplayName, and on any error.
     ''' </summary>
     Public Function GetAppData(rootHkey As RegistryClasses, uninstallKey As String, appKey As String, Optional isFullRefresh As Boolean = False, Optional scanSystemComponents As Boolean = False) As SmartyApp
         Try
@@ -1600,7 +1601,7 @@ Friend Module AppDiscovery
 
             Dim appName2 As String = GetRegValue(rootHkey, appRegPath, "DisplayName", "", False).ToString.Trim(""""c)
 
-            If isSystemComponent Then Return Nothing
+            If isSystemComponent AndAlso Not scanSystemComponents Then Return Nothing
 
             Dim cleanName As String
             If appName2 IsNot Nothing AndAlso appName2.Length > 0 Then
@@ -1752,7 +1753,7 @@ Friend Module AppDiscovery
                 End If
             End If
 
-            Dim appClass As New SmartyApp(rootHkey, uninstallKey, appKey, appName2, appLocation)
+            Dim appClass As SmartyApp = If(isSystemComponent, New SystemHiddenSmartyApp(rootHkey, uninstallKey, appKey, appName2, appLocation), New SmartyApp(rootHkey, uninstallKey, appKey, appName2, appLocation))
             With appClass
                 .Publisher = appPublisher
                 .UninstallCommand = uninstallerPath
