@@ -45,8 +45,8 @@ typedef uint16_t WCHAR;
 #define ERROR_CALL_NOT_IMPLEMENTED 120
 #define ERROR_MORE_DATA 234
 #define ERROR_NO_MORE_ITEMS 259
-#define ERROR_OPERATION_ABORTED 995
 #define ERROR_KEY_DELETED 1018
+#define ERROR_TIMEOUT 1460
 #define REG_SZ 1
 #define REG_EXPAND_SZ 2
 #define REG_BINARY 3
@@ -190,7 +190,8 @@ static void puts_(buf_t *o, const char *s) { put(o, s, strlen(s)); }
 
 #define HANDLE_BASE 0x1000
 enum { H_FREE, H_KEY, H_FIND };
-typedef struct { int kind; int root; char *path; void *find; } handle_t;
+/* watched/seen: the key state that RegNotifyChangeKeyValue last saw on this handle. */
+typedef struct { int kind; int root; char *path; void *find; int watched; uint64_t seen; } handle_t;
 static handle_t *handles;
 static int nhandles;
 static pthread_mutex_t lock = PTHREAD_MUTEX_INITIALIZER;
@@ -755,29 +756,43 @@ static uint64_t key_signature(key_t_ *k)
 }
 
 /*
- * The program calls this synchronously (no event), which on Windows waits until the key changes.
- * Here it waits, looking at the store once a second, until the key's subkeys or values change
- * (ERROR_SUCCESS), the key is deleted (ERROR_KEY_DELETED), the handle is closed or a signal
- * interrupts it (ERROR_OPERATION_ABORTED).
+ * The program calls this synchronously (no event) in a loop that looks at its stop request after
+ * each return and acts only on ERROR_SUCCESS. On Windows the wait has no end but a change, and a
+ * change made between two calls on one handle is reported by the next call at once. Here the
+ * first call on a handle takes the key as it is; each call returns ERROR_SUCCESS as soon as the
+ * key's subkeys or values differ from the state last seen on that handle (looking at the store
+ * once a second), ERROR_KEY_DELETED when the key is gone, ERROR_INVALID_HANDLE when the handle is
+ * closed and, unlike Windows, ERROR_TIMEOUT ("the timeout period expired") when nothing changed
+ * within a second. So no change is lost, and a stopped watcher's loop ends within a second: a
+ * wait without end keeps the process alive, since Mono at shutdown aborts a thread in native code
+ * only when the call returns, and waits for it (its signals cut sleep(1) short, but sleep then
+ * reports 0 whole seconds left).
  */
 API long RegNotifyChangeKeyValue(uintptr_t hKey, int32_t bWatchSubtree, uint32_t dwNotifyFilter, uintptr_t hEvent, int32_t fAsynchronous)
 {
     long rc = ERROR_SUCCESS;
+    uint64_t seen_here = 0;
+    int watched_here = 0;
     if (fAsynchronous || hEvent) return ERROR_CALL_NOT_IMPLEMENTED;
-    pthread_mutex_lock(&lock);
-    key_t_ *k = handle_key(hKey, NULL, &rc);
-    uint64_t sig = k ? key_signature(k) : 0;
-    pthread_mutex_unlock(&lock);
-    while (k) {
-        /* A signal (the runtime suspending threads, e.g. to shut down) ends the wait early. */
-        if (sleep(1) != 0) return ERROR_OPERATION_ABORTED;
+    for (int tick = 0; ; tick++) {
         pthread_mutex_lock(&lock);
-        k = handle_key(hKey, NULL, &rc);
-        int changed = k && key_signature(k) != sig;
+        key_t_ *k = handle_key(hKey, NULL, &rc);
+        handle_t *hd = handle_get(hKey, H_KEY);
+        /* A predefined root has no handle of its own: it compares within this call only. */
+        uint64_t *seen = hd ? &hd->seen : &seen_here;
+        int *watched = hd ? &hd->watched : &watched_here;
+        int changed = 0;
+        if (k) {
+            uint64_t sig = key_signature(k);
+            changed = *watched && sig != *seen;
+            *seen = sig;
+            *watched = 1;
+        }
         pthread_mutex_unlock(&lock);
-        if (changed) break;
+        if (!k || changed) return rc;
+        if (tick == 1) return ERROR_TIMEOUT;
+        sleep(1);
     }
-    return rc;
 }
 
 /* The service handle never comes from this library: FALSE, last error ERROR_INVALID_HANDLE. */
