@@ -204,6 +204,36 @@ Public Class UninstallTests
         Assert.Contains(UninstallHistoryRepository.History, Function(h) h.Key = _name)
     End Sub
 
+    ' Job 1: two programs selected at once are uninstalled one after the other in the same window,
+    ' each by its own uninstaller, scanned and cleaned up.
+    <Fact>
+    Public Sub Uninstall_TwoProgramsAtOnceAreEachUninstalledScannedAndCleanedUp()
+        Dim other = "Bar" & _name.Substring(3)
+        Dim otherDir = Path.Combine(_dir, "Programs", other)
+        Directory.CreateDirectory(otherDir)
+        AddProgram(other, other, WindowsPath(otherDir), UninstallerScript(otherDir))
+        Dim form = OpenMainWindow()
+
+        ClickFor(form, "btnUninstall", _name, other)
+        Hosted(Of DialogForm)(form).ButtonOK.PerformClick()
+        Dim analyze As AnalyzeForm = Nothing
+        For i = 1 To 2
+            ' The next program's uninstaller first shows its wait panel.
+            If analyze IsNot Nothing Then WaitFor(Function() analyze.labelActiveTask.Text <> Resource("Successfully_analyzed"))
+            analyze = Analyzed(form)
+            Click(analyze, "btnForceUninstall")
+            Dim cleanup = Hosted(Of CleanupProgressForm)(form)
+            WaitFor(Function() CBool(Member(cleanup, "_isFinished")))
+            Click(cleanup, "buttonClose")
+        Next
+        WaitUntilClosed(form)
+
+        Assert.Equal(2, File.ReadAllLines(Path.Combine(_dir, "uninstalled")).Length)
+        Assert.False(LeftoversRemain())
+        Assert.False(SmartyRegistry.KeyExists(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey & "\" & other))
+        Assert.All({_name, other}, Sub(n) Assert.Contains(UninstallHistoryRepository.History, Function(h) h.Key = n))
+    End Sub
+
     ' Job 1: programs installed in the same folder join the ones selected; more than five selected
     ' are refused.
     <Fact>
@@ -333,6 +363,20 @@ Public Class UninstallTests
         Assert.True(Uninstalled())
         Assert.False(LeftoversRemain())
         Assert.Equal("True", SmartySettings.GetSetting(SmartySettings.SettingScope.Current, "DoNotShowUnattendedWarning"))
+    End Sub
+
+    ' Job 4: unattended, a missing uninstaller asks nothing either: what the scan found is cleaned
+    ' up and the window closes by itself.
+    <Fact>
+    Public Sub ForceUninstallUnattended_WithAMissingUninstallerCleansUpWithoutAQuestion()
+        AddProgram(_name, _name, WindowsPath(_installDir), "/nowhere/uninstall")
+        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "DoNotShowUnattendedWarning", True)
+        Dim form = OpenMainWindow()
+        ClickFor(form, "btnForceUninstallUnatt", _name)
+        Hosted(Of AnalyzeForm)(form)
+
+        WaitUntilClosed(form)
+        Assert.False(LeftoversRemain())
     End Sub
 
     ' Job 5: an uninstall left unfinished (its NotCompleted record) is offered again; Continue opens

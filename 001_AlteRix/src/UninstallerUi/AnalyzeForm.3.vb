@@ -134,6 +134,9 @@ Partial Friend Class AnalyzeForm
             SmartyFormStyles.SetPanelBackColor(pnlLoading)
             lblWait.ForeColor = panelWaitUninstall.ForeColor
 EndMetro:
+            ' Each uninstall worker shows and hides the wait panel; its window is made here, on this
+            ' window's thread, so that the workers' calls are passed to this thread.
+            Dim waitPanelHandle = panelWaitUninstall.Handle
 
             LoadLanguage()
 
@@ -439,6 +442,11 @@ EndMetro:
                 CloseWaitWindow()
                 If Not app.IsModernApp Then
                     SmartySettings.RemoveSetting("NotCompleted", app.Key)
+                End If
+                ' Unattended mode asks nothing: it goes on as Yes does and cleans up what its scan found.
+                If _isReadOnlyMode Then
+                    BeginInvoke(New MethodInvoker(AddressOf StartCleanup))
+                    Exit Sub
                 End If
                 BeginInvoke(New MethodInvoker(Sub()
                                                   ShowFormInsideMyParent(New DialogForm(IconType.Exclamation, My.Resources.Uninstal_can_not_be_started & Environment.NewLine & My.Resources.Would_you_like_to_continue,
