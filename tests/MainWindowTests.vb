@@ -249,6 +249,26 @@ Public Class MainWindowTests
         Assert.Contains("Notes", ShownNames(form))
     End Sub
 
+    ' J2: closing the window stops the watcher started with detection on, and its worker leaves the
+    ' registry wait within seconds: one left waiting keeps the process alive after the window closes.
+    <Fact>
+    Public Sub DetectNewApps_ClosingTheWindowEndsTheWatchersWait()
+        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "DetectApps", True)
+        ' Counts the worker threads busy with work started from this test, the watcher's among them.
+        Dim busy = 0
+        Dim started As New AsyncLocal(Of Object)(Sub(e) If e.ThreadContextChanged Then Interlocked.Add(busy, If(e.CurrentValue Is Nothing, -1, 1)))
+        started.Value = Me
+        Dim form = OpenMainWindow(_forms)
+        Assert.True(Member(Member(form, "_registryWatcherService"), "_regWatcher").IsRunning)
+        WaitFor(Function() busy > 0)
+
+        form.Close()
+
+        Dim deadline = Date.Now.AddSeconds(5)
+        WaitFor(Function() busy = 0 OrElse Date.Now > deadline)
+        Assert.True(busy = 0, "The registry watcher still waits after the window closed.")
+    End Sub
+
     ' J33: the view (small icons, no groups) and autosized columns are kept for the next start.
     <Fact>
     Public Sub View_ChosenViewAndAutosizeAreAppliedAtTheNextStart()
