@@ -9,4 +9,6 @@ work=$(mktemp -d)
 export MONO_IOMAP=all HOME="$work/home" ALTERIX_REGISTRY_DIR="$work/registry"
 mkdir -p "$HOME" "$ALTERIX_REGISTRY_DIR"
 cd tests/bin/Release/net48
-xvfb-run -a timeout 900 mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" Tests.dll -noshadow -parallel none "$@"
+# -noappdomain: unloading the tests' AppDomain under Mono sometimes aborted the runner after the
+# last test (a heap error in libgdiplus while a finalizer freed a StringFormat).
+xvfb-run -a timeout 900 mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" Tests.dll -noshadow -noappdomain -parallel none "$@"
