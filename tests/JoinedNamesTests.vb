@@ -1,5 +1,3 @@
-Imports System.ComponentModel
-Imports System.Drawing
 Imports AlteRix
 Imports AlteRix.Library
 

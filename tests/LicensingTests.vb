@@ -1,5 +1,3 @@
-Imports System.ComponentModel
-Imports System.Reflection
 Imports AlteRix
 Imports Licensing
 Imports Licensing2

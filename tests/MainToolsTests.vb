@@ -1,5 +1,3 @@
-Imports System.Reflection
-Imports System.Windows.Forms
 Imports AlteRix
 Imports AlteRix.Data
 Imports DevComponents.DotNetBar

@@ -1,8 +1,4 @@
-Imports System.Drawing
 Imports System.Globalization
-Imports System.Reflection
-Imports System.Threading
-Imports System.Windows.Forms
 Imports AlteRix
 Imports AlteRix.Data
 Imports DevComponents.DotNetBar

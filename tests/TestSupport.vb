@@ -1,7 +1,3 @@
-Imports System.ComponentModel
-Imports System.Reflection
-Imports System.Threading
-Imports System.Windows.Forms
 Imports AlteRix
 Imports AlteRix.Data
 Imports DevComponents.DotNetBar

@@ -1,7 +1,4 @@
-Imports System.ComponentModel
 Imports System.Net
-Imports System.Reflection
-Imports System.Windows.Forms
 Imports AlteRix
 Imports AlteRix.Data
 Imports AlteRix.Models
