@@ -89,4 +89,39 @@ Public Class LicensingTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub LicenceKeyedWithThisMachine_IsRefused()
+        ' The machine's name, and its identity as the machine document's values joined by "|".
+        Dim machine As LicenseCodec.LicenseElement = LicenseCodec.BuildMachineDocument().GetElements().GetElement(0)
+        Dim identity As String = String.Join("|", Enumerable.Range(0, machine.GetValueCount()).Select(Function(i) machine.GetValue(i).GetText()))
+        For Each key As String In {Environment.MachineName, identity}
+            Dim data As New LicenseCodec.LicenseData With {
+                .PasswordKey = New LicenseCodec.KeyProvider(New Byte() {1}), .ExtraDocument = New LicenseCodec.LicenseDocument(),
+                .StoreData = New System.Collections.Hashtable(), .OldData = New Byte() {}, .IsRegistered = True,
+                .RequiresValidation = True, .LicenseKey = key, .RegisteredName = "Someone", .SerialNumber = "1"}
+            Dim path As String = System.IO.Path.GetTempFileName()
+            FileLicenseProvider.ActiveLicense = data
+            Try
+                data.WriteDataFileEx(path)
+                Assert.False(SmartyIo.LoadLicense(path, False))
+            Finally
+                FileLicenseProvider.ActiveLicense = Nothing
+                File.Delete(path)
+            End Try
+            ' The file holds no key token, so the provider refuses it before its key check. That
+            ' check compares the licence's key with what ValueCodec gives for the licence's four
+            ' options, under both names (GetIdentityPart1-9/MatchesMachineId in .2.vb, GetBaseKey,
+            ' ComputeKey1-7, GetAlternateKey/VerifyKey in .3.vb): none may admit this key.
+            Dim options As Object() = {data.RegisteredName, data.RegisteredCompany, data.ProductCode, data.SerialNumber}
+            For Each f As MethodInfo In GetType(LicenseCodec.ValueCodec).GetMethods(BindingFlags.Public Or BindingFlags.Static Or BindingFlags.DeclaredOnly)
+                If f.ReturnType Is GetType(Boolean) Then
+                    Assert.False(CBool(f.Invoke(Nothing, New Object() {key}.Concat(options).ToArray())), f.Name)
+                Else
+                    Assert.NotEqual(key, CStr(f.Invoke(Nothing, If(f.GetParameters().Length = 0, Nothing, options))))
+                End If
+            Next
+        Next
+        Assert.False(SmartyIo.IsValid())
+    End Sub
+
 End Class

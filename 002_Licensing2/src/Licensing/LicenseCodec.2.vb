@@ -108,51 +108,45 @@ Partial Friend NotInheritable Class LicenseCodec
     End Class
 
     ''' <summary>
-    ''' Identity values of this machine, compared with a hardware-locked licence's MachineId. They
-    ''' describe this machine only: the licence's four options are taken because the callers pass
-    ''' them, but no value is derived from them, and nothing here makes a key from a name.
-    ''' The F3 names (GetBaseKey, ComputeKey1-7, GetAlternateKey, VerifyKey) forward to these.
+    ''' The keys FileLicenseProvider compares with a hardware-locked licence's key (MachineId, also
+    ''' named LicenseKey). The maker's key algorithm is not known, so they compute nothing that any
+    ''' licence key can equal: parts 1-8 are empty texts, which the provider refuses as a key; part 9
+    ''' is the "unavailable" value, which the callers replace by part 7; MatchesMachineId is False.
+    ''' The licence's four options are taken because the callers pass them; nothing is derived from
+    ''' them or from this machine. The F3 names (GetBaseKey, ComputeKey1-7, GetAlternateKey,
+    ''' VerifyKey) forward to these and give the same.
     ''' </summary>
     Friend NotInheritable Class ValueCodec
-        Private Shared Function MachineIdentity() As String
-            Dim machine As LicenseElement = BuildMachineDocument().GetElements().GetElement(0)
-            Dim parts As New List(Of String)
-            For i As Integer = 0 To machine.GetValueCount() - 1
-                parts.Add(machine.GetValue(i).GetText())
-            Next
-            Return String.Join("|", parts)
-        End Function
-
         Public Shared Function GetIdentityPart1() As String
-            Return Environment.MachineName
+            Return ""
         End Function
 
         Public Shared Function GetIdentityPart2(ByVal o1 As Object, ByVal o2 As Object, ByVal o3 As Object, ByVal o4 As Object) As String
-            Return MachineIdentity()
+            Return ""
         End Function
 
         Public Shared Function GetIdentityPart3(ByVal o1 As Object, ByVal o2 As Object, ByVal o3 As Object, ByVal o4 As Object) As String
-            Return MachineIdentity()
+            Return ""
         End Function
 
         Public Shared Function GetIdentityPart4(ByVal o1 As Object, ByVal o2 As Object, ByVal o3 As Object, ByVal o4 As Object) As String
-            Return MachineIdentity()
+            Return ""
         End Function
 
         Public Shared Function GetIdentityPart5(ByVal o1 As Object, ByVal o2 As Object, ByVal o3 As Object, ByVal o4 As Object) As String
-            Return MachineIdentity()
+            Return ""
         End Function
 
         Public Shared Function GetCompanyName(ByVal o1 As Object, ByVal o2 As Object, ByVal o3 As Object, ByVal o4 As Object) As String
-            Return MachineIdentity()
+            Return ""
         End Function
 
         Public Shared Function GetIdentityPart7(ByVal o1 As Object, ByVal o2 As Object, ByVal o3 As Object, ByVal o4 As Object) As String
-            Return MachineIdentity()
+            Return ""
         End Function
 
         Public Shared Function GetIdentityPart8(ByVal o1 As Object, ByVal o2 As Object, ByVal o3 As Object, ByVal o4 As Object) As String
-            Return MachineIdentity()
+            Return ""
         End Function
 
         ''' <summary>
@@ -164,7 +158,7 @@ Partial Friend NotInheritable Class LicenseCodec
         End Function
 
         Public Shared Function MatchesMachineId(ByVal id As String, ByVal o1 As Object, ByVal o2 As Object, ByVal o3 As Object, ByVal o4 As Object) As Boolean
-            Return id = MachineIdentity()
+            Return False
         End Function
 
         Public Shared Function GetBaseKey() As String
