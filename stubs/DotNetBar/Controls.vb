@@ -179,6 +179,16 @@ Namespace DevComponents.DotNetBar
             Dim n = CInt(a)
             Return If(n < 16, StringAlignment.Near, If(n < 256, StringAlignment.Center, StringAlignment.Far))
         End Function
+
+        ''' <summary>Draws a text with markup tags as markup (Markup.Draw), any other as a Label does.</summary>
+        Protected Overrides Sub OnPaint(e As PaintEventArgs)
+            If Not Markup.IsMarkup(Text) Then
+                MyBase.OnPaint(e)
+                Return
+            End If
+            If Image IsNot Nothing Then DrawImage(e.Graphics, Image, ClientRectangle, ImageAlign)
+            Markup.Draw(e.Graphics, Text, Font, ForeColor, ClientSize, Padding, TextAlignment, TextLineAlignment)
+        End Sub
     End Class
 
     ''' <summary>A panel whose Style maps onto its colours and font, and that shows its Text (with link markup).</summary>
@@ -210,33 +220,13 @@ Namespace DevComponents.DotNetBar
             End Set
         End Property
 
-        ''' <summary>Draws the text: &lt;b&gt; bold, &lt;a href&gt; links, &amp;nbsp; spaces, other tags left out.</summary>
+        ''' <summary>Draws the text as markup (Markup.Draw).</summary>
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             MyBase.OnPaint(e)
             _links.Clear()
             If String.IsNullOrEmpty(Text) Then Return
-            Dim parts = Markup.Parse(Text)
-            Dim sizes = parts.Select(Function(p) TextRenderer.MeasureText(e.Graphics, p.Text, PartFont(p), Size.Empty, TextFormatFlags.NoPadding)).ToList()
-            Dim total = sizes.Sum(Function(s) s.Width)
-            Dim lineH = If(sizes.Count = 0, Font.Height, sizes.Max(Function(s) s.Height))
-            Dim x = Padding.Left
-            If Style.Alignment = StringAlignment.Center Then x = Math.Max(Padding.Left, (Width - total) \ 2)
-            If Style.Alignment = StringAlignment.Far Then x = Math.Max(Padding.Left, Width - total - Padding.Right)
-            Dim y = If(Style.LineAlignment = StringAlignment.Near, Padding.Top, If(Style.LineAlignment = StringAlignment.Far, Height - lineH, (Height - lineH) \ 2))
-            For i = 0 To parts.Count - 1
-                Dim r As New Rectangle(x, y, sizes(i).Width, lineH)
-                TextRenderer.DrawText(e.Graphics, parts(i).Text, PartFont(parts(i)), r,
-                    If(parts(i).HRef Is Nothing, ForeColor, Color.Blue), TextFormatFlags.NoPadding Or TextFormatFlags.VerticalCenter)
-                If parts(i).HRef IsNot Nothing Then _links.Add(New KeyValuePair(Of Rectangle, String)(r, parts(i).HRef))
-                x += sizes(i).Width
-            Next
+            _links = Markup.Draw(e.Graphics, Text, Font, ForeColor, Size, Padding, Style.Alignment, Style.LineAlignment)
         End Sub
-
-        Private Function PartFont(p As Markup.Part) As Font
-            If p.HRef IsNot Nothing Then Return New Font(Font, FontStyle.Underline)
-            If p.Bold Then Return New Font(Font, FontStyle.Bold)
-            Return Font
-        End Function
 
         Protected Overrides Sub OnMouseMove(e As MouseEventArgs)
             MyBase.OnMouseMove(e)
@@ -254,14 +244,19 @@ Namespace DevComponents.DotNetBar
         End Sub
     End Class
 
-    ''' <summary>Reads the small text markup of panel titles.</summary>
+    ''' <summary>Reads and draws the small text markup of panel titles and labels.</summary>
     Friend Module Markup
 
         Friend Class Part
             Public Text As String
             Public Bold As Boolean
             Public HRef As String
+            Public Break As Boolean
         End Class
+
+        Friend Function IsMarkup(text As String) As Boolean
+            Return text IsNot Nothing AndAlso System.Text.RegularExpressions.Regex.IsMatch(text, "<(/?)(\w+)([^>]*)>")
+        End Function
 
         Friend Function Parse(markupText As String) As List(Of Part)
             Dim parts As New List(Of Part)
@@ -269,7 +264,8 @@ Namespace DevComponents.DotNetBar
             Dim href As String = Nothing
             For Each m As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(markupText, "<(/?)(\w+)([^>]*)>|[^<]+")
                 If Not m.Value.StartsWith("<") Then
-                    Dim t = System.Net.WebUtility.HtmlDecode(m.Value.Replace("&nbsp;", " "))
+                    ' A line end is white space; only <br> breaks the line.
+                    Dim t = System.Net.WebUtility.HtmlDecode(m.Value.Replace(vbCrLf, " ").Replace(vbLf, " ").Replace("&nbsp;", " "))
                     parts.Add(New Part With {.Text = t, .Bold = bold > 0, .HRef = href})
                     Continue For
                 End If
@@ -285,10 +281,48 @@ Namespace DevComponents.DotNetBar
                             href = If(h.Success, h.Groups(1).Value, "")
                         End If
                     Case "br"
-                        parts.Add(New Part With {.Text = " "})
+                        If Not closing Then parts.Add(New Part With {.Break = True})
                 End Select
             Next
             Return parts
+        End Function
+
+        ''' <summary>
+        ''' Draws the text in a control of the given size: &lt;b&gt; bold, &lt;a href&gt; links,
+        ''' &lt;br&gt; (&lt;br/&gt;) line breaks, &amp;nbsp; spaces, other tags left out. Gives back
+        ''' where the links are.
+        ''' </summary>
+        Friend Function Draw(g As Graphics, markupText As String, font As Font, foreColor As Color, area As Size, padding As Padding,
+                             alignment As StringAlignment, lineAlignment As StringAlignment) As List(Of KeyValuePair(Of Rectangle, String))
+            Dim links As New List(Of KeyValuePair(Of Rectangle, String))
+            Dim lines As New List(Of List(Of Part)) From {New List(Of Part)}
+            For Each p In Parse(markupText)
+                If p.Break Then lines.Add(New List(Of Part)) Else lines.Last().Add(p)
+            Next
+            Dim sizes = lines.Select(Function(l) l.Select(Function(p) TextRenderer.MeasureText(g, p.Text, PartFont(font, p), Size.Empty, TextFormatFlags.NoPadding)).ToList()).ToList()
+            Dim heights = sizes.Select(Function(s) If(s.Count = 0, font.Height, s.Max(Function(z) z.Height))).ToList()
+            Dim y = If(lineAlignment = StringAlignment.Near, padding.Top, If(lineAlignment = StringAlignment.Far, area.Height - heights.Sum(), (area.Height - heights.Sum()) \ 2))
+            For n = 0 To lines.Count - 1
+                Dim total = sizes(n).Sum(Function(s) s.Width)
+                Dim x = padding.Left
+                If alignment = StringAlignment.Center Then x = Math.Max(padding.Left, (area.Width - total) \ 2)
+                If alignment = StringAlignment.Far Then x = Math.Max(padding.Left, area.Width - total - padding.Right)
+                For i = 0 To lines(n).Count - 1
+                    Dim p = lines(n)(i)
+                    Dim r As New Rectangle(x, y, sizes(n)(i).Width, heights(n))
+                    TextRenderer.DrawText(g, p.Text, PartFont(font, p), r, If(p.HRef Is Nothing, foreColor, Color.Blue), TextFormatFlags.NoPadding Or TextFormatFlags.VerticalCenter)
+                    If p.HRef IsNot Nothing Then links.Add(New KeyValuePair(Of Rectangle, String)(r, p.HRef))
+                    x += sizes(n)(i).Width
+                Next
+                y += heights(n)
+            Next
+            Return links
+        End Function
+
+        Private Function PartFont(font As Font, p As Part) As Font
+            If p.HRef IsNot Nothing Then Return New Font(font, FontStyle.Underline)
+            If p.Bold Then Return New Font(font, FontStyle.Bold)
+            Return font
         End Function
     End Module
 

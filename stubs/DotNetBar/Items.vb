@@ -614,6 +614,11 @@ Namespace DevComponents.DotNetBar
             v.Visible = Visible
             v.Enabled = Enabled
         End Sub
+
+        ''' <summary>What a combo box that holds this item shows.</summary>
+        Public Overrides Function ToString() As String
+            Return Text
+        End Function
     End Class
 
     Public Class SystemCaptionItem
