@@ -9,9 +9,10 @@ Imports DevComponents.DotNetBar
 ' reports and the uninstall history, backup and System Restore, updates, help/about/support-us and
 ' the message dialog. Each test starts the main window on its own registry store and works it as a
 ' user would; dialogs come back through the slide panel as in the program. Host calls are seen
-' where they land: ShellExecute adds to the file $ALTERIX_SHELL_LOG names, the host's programs
-' (regedit, powershell, the System Restore wizard) are scripts of the test that note their call, and
-' requests to the update server are taken by the test before they reach the network.
+' where they land: ShellExecute and the host's programs (regedit, powershell, the System Restore
+' wizard: the stand-ins in stubs/host, which build.sh puts on PATH) add to the file
+' $ALTERIX_SHELL_LOG names, and requests to the update server are taken by the test before they
+' reach the network.
 Public Class ToolsTests
     Implements IDisposable
 
@@ -20,17 +21,11 @@ Public Class ToolsTests
 
     Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "tools-tests-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly _forms As New List(Of FrmUninstall)
-    Private ReadOnly _path As String = Environment.GetEnvironmentVariable("PATH")
 
     Public Sub New()
-        Directory.CreateDirectory(Path.Combine(_dir, "bin"))
+        Directory.CreateDirectory(_dir)
         Environment.SetEnvironmentVariable("ALTERIX_REGISTRY_DIR", Path.Combine(_dir, "registry"))
         Environment.SetEnvironmentVariable("ALTERIX_SHELL_LOG", Path.Combine(_dir, "shell.log"))
-        ' The host's programs that the tools start: each notes its arguments in host.log.
-        Script(Path.Combine(_dir, "bin", "powershell"), "echo ""powershell $*"" >> " & HostLogFile)
-        Script(Path.Combine(_dir, "bin", "regedit"), "echo ""regedit $*"" >> " & HostLogFile & vbLf &
-               "printf '#!/bin/sh\necho restored >> " & HostLogFile & "\n' > ""$2""; chmod +x ""$2""")
-        Environment.SetEnvironmentVariable("PATH", Path.Combine(_dir, "bin") & ":" & _path)
         WebRequest.RegisterPrefix("https://updates.example/", New UpdateServer())
         UpdateServer.Requests.Clear()
         AddProgram("ExampleApp", "Example App", "Example Co")
@@ -39,7 +34,6 @@ Public Class ToolsTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         CloseAll(_forms)
-        Environment.SetEnvironmentVariable("PATH", _path)
         Environment.SetEnvironmentVariable("ALTERIX_SHELL_LOG", Nothing)
         ' The program's data folder is shared by every test.
         For Each file In {SmartySettings.SmartyBackupFileName, Path.Combine(SmartySettings.SmartyAppDataDirectory, "update.exe"),
@@ -64,11 +58,6 @@ Public Class ToolsTests
         Dim file = Path.Combine(_dir, "shell.log")
         Return If(IO.File.Exists(file), IO.File.ReadAllText(file), "")
     End Function
-
-    Private Shared Sub Script(file As String, body As String)
-        IO.File.WriteAllText(file, "#!/bin/sh" & vbLf & body & vbLf)
-        Process.Start("chmod", "+x """ & file & """").WaitForExit()
-    End Sub
 
     Private Shared Sub AddProgram(key As String, name As String, publisher As String)
         Dim path = UninstallKey & "\" & key
@@ -397,15 +386,16 @@ Public Class ToolsTests
     End Sub
 
     ' Job 14: a restore point (PowerShell's Checkpoint-Computer) and a registry export (regedit /e)
-    ' are made from the backup dialog; Restore then opens the export, which imports it.
+    ' are made from the backup dialog; Restore then opens the export, which puts its keys back.
     <Fact>
-    Public Sub Backup_RestorePointAndRegistryExportThenRestoreOpensTheExport()
+    Public Sub Backup_RestorePointAndRegistryExportThenRestoreImportsTheExport()
         Dim form = OpenMainWindow()
         Raise(form, "buttonBackupOnRibbon")
         Dim backup = Hosted(Of BackupDialogs.BackupForm)(form)
         Click(backup, "cmdCreate")
         WaitFor(Function() Not backup.CircularProgress1.Visible)
-        Assert.Matches("^powershell -ExecutionPolicy Bypass -Command Checkpoint-Computer -Description 'AlteRix [0-9-]+ [0-9:]+' -RestorePointType 'MODIFY_SETTINGS'$", HostLog().Trim())
+        Assert.Matches("^powershell\t-ExecutionPolicy Bypass -Command Checkpoint-Computer -Description 'AlteRix [0-9-]+ [0-9:]+' -RestorePointType 'MODIFY_SETTINGS'$", ShellLog().Trim())
+        Assert.Contains(backup.txtRName.Text, backup.labelProcess.Text)
         Assert.Equal("0", CStr(SmartyRegistry.GetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, "SOFTWARE\Microsoft\Windows NT\CurrentVersion\SystemRestore", "SystemRestorePointCreationFrequency", "", False)))
         Click(backup, "buttonClose")
 
@@ -414,26 +404,27 @@ Public Class ToolsTests
         backup.switchBackupType.Value = True
         Click(backup, "cmdCreate")
         WaitFor(Function() Not backup.CircularProgress1.Visible)
-        Assert.Contains("regedit /e " & SmartySettings.SmartyBackupFileName, HostLog())
+        Assert.Contains("regedit" & vbTab & "/e " & SmartySettings.SmartyBackupFileName, ShellLog())
+        Assert.Contains("[HKEY_LOCAL_MACHINE\" & UninstallKey & "\ExampleApp]" & vbLf & """DisplayName""=""Example App""", File.ReadAllText(SmartySettings.SmartyBackupFileName))
         Assert.Equal(SmartySettings.SmartyBackupFileName, backup.textPath.Text)
         Click(backup, "buttonClose")
 
+        SmartyRegistry.DeleteKey(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey & "\ExampleApp")
         Assert.True(DirectCast(Member(form, "buttonRestoreRegOnRibbon"), ButtonItem).Enabled)
         Raise(form, "buttonRestoreRegOnRibbon")
-        WaitFor(Function() HostLog().Contains("restored"))
+        WaitFor(Function() SmartyRegistry.KeyExists(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey & "\ExampleApp"))
+        Assert.Equal("Example App", SmartyRegistry.GetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey & "\ExampleApp", "DisplayName", "", False))
     End Sub
 
-    ' Job 14: System Restore is the wizard of the system folder (a host program).
+    ' Job 14: System Restore is the wizard of the system folder (a host program; Mono gives no
+    ' system folder, so the test names the stand-ins' folder, stubs/host on PATH).
     <Fact>
     Public Sub SystemRestore_StartsTheWizardOfTheSystemFolder()
         Dim form = OpenMainWindow()
-        Dim system = Path.Combine(_dir, "System32")
-        Directory.CreateDirectory(Path.Combine(system, "Restore"))
-        Script(Path.Combine(system, "Restore", "rstrui.exe"), "echo rstrui >> " & HostLogFile)
-        SetSpecialFolder("_SystemFolder", system)
+        SetSpecialFolder("_SystemFolder", Environment.GetEnvironmentVariable("PATH").Split(":"c).First(Function(d) File.Exists(Path.Combine(d, "rstrui.exe"))))
 
         Raise(form, "buttonRestorePointOnRibbon")
-        WaitFor(Function() HostLog().Contains("rstrui"))
+        WaitFor(Function() ShellLog().Contains("rstrui.exe" & vbTab))
     End Sub
 
     ''' <summary>A version record as the update server gives it, for a setup at a local path.</summary>

@@ -24,12 +24,12 @@ Public Class UninstallTests
     Private ReadOnly _installDir As String
     Private ReadOnly _appData As String
     Private ReadOnly _forms As New List(Of Form)
-    Private ReadOnly _path As String = Environment.GetEnvironmentVariable("PATH")
     Private ReadOnly _dataHome As String = Environment.GetEnvironmentVariable("XDG_DATA_HOME")
 
     Public Sub New()
         Directory.CreateDirectory(_dir)
         Environment.SetEnvironmentVariable("ALTERIX_REGISTRY_DIR", Path.Combine(_dir, "registry"))
+        Environment.SetEnvironmentVariable("ALTERIX_SHELL_LOG", Path.Combine(_dir, "shell.log"))
         SpecialFolders.Init()
         _installDir = Path.Combine(_dir, "Programs", _name)
         _appData = SpecialFolders.ApplicationData & "\" & _name
@@ -47,7 +47,7 @@ Public Class UninstallTests
     Public Sub Dispose() Implements IDisposable.Dispose
         CloseAll(_forms)
         SmartyFiles.DeleteToRecycleBin = False
-        Environment.SetEnvironmentVariable("PATH", _path)
+        Environment.SetEnvironmentVariable("ALTERIX_SHELL_LOG", Nothing)
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", _dataHome)
         If Directory.Exists(_appData) Then Directory.Delete(_appData, True)
         Directory.Delete(_dir, True)
@@ -72,17 +72,6 @@ Public Class UninstallTests
         SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, path, "Publisher", "Acme", SmartyRegistry.RegistryTypes.REG_SZ)
         SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, path, "InstallLocation", location, SmartyRegistry.RegistryTypes.REG_SZ)
         SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, path, "UninstallString", uninstallString, SmartyRegistry.RegistryTypes.REG_SZ)
-    End Sub
-
-    ''' <summary>Programs the cleanup calls on Windows (powershell, sc.exe) that note their arguments in "host.log".</summary>
-    Private Sub AddHostCommands()
-        Dim bin = Path.Combine(_dir, "bin")
-        Directory.CreateDirectory(bin)
-        For Each command In {"powershell", "sc.exe"}
-            File.WriteAllText(Path.Combine(bin, command), $"#!/bin/sh{vbLf}echo ""{command} $*"" >> '{Path.Combine(_dir, "host.log")}'{vbLf}")
-            Process.Start("chmod", "+x " & Path.Combine(bin, command)).WaitForExit()
-        Next
-        Environment.SetEnvironmentVariable("PATH", bin & ":" & _path)
     End Sub
 
     Private Function OpenMainWindow() As FrmUninstall
@@ -296,11 +285,11 @@ Public Class UninstallTests
     End Sub
 
     ' Job 3: the cleanup makes the restore point first (PowerShell's Checkpoint-Computer), stops
-    ' and deletes the program's service (sc.exe), moves folders to the recycle bin when that is
-    ' switched on, deletes keys and values, and writes its log.
+    ' and deletes the program's service (sc.exe, whose stand-in in stubs/host removes its key),
+    ' moves folders to the recycle bin when that is switched on, deletes keys and values, and
+    ' writes its log. The host's programs note their calls in the file $ALTERIX_SHELL_LOG names.
     <Fact>
     Public Sub Cleanup_RestorePointServiceRecycleBinRegistryAndLog()
-        AddHostCommands()
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(_dir, "data"))
         Dim service = "SYSTEM\CurrentControlSet\Services\" & _name & "Svc"
         SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, service, "ImagePath", WindowsPath(_installDir) & "\foo.exe", SmartyRegistry.RegistryTypes.REG_SZ)
@@ -315,14 +304,15 @@ Public Class UninstallTests
         Click(analyze, "btnForceUninstall")
         FinishCleanup(form)
 
-        Dim host = File.ReadAllLines(Path.Combine(_dir, "host.log"))
-        Assert.Equal($"powershell -ExecutionPolicy Bypass -Command Checkpoint-Computer -Description '{Resource("Uninstall")} {_name}' -RestorePointType 'APPLICATION_UNINSTALL'", host(0))
-        Assert.Contains($"sc.exe delete {_name}Svc", host)
+        Dim host = File.ReadAllLines(Path.Combine(_dir, "shell.log"))
+        Assert.Equal($"powershell{vbTab}-ExecutionPolicy Bypass -Command Checkpoint-Computer -Description '{Resource("Uninstall")} {_name}' -RestorePointType 'APPLICATION_UNINSTALL'", host(0))
+        Assert.Contains($"sc.exe{vbTab}delete {_name}Svc", host)
+        Assert.False(SmartyRegistry.KeyExists(RegistryClasses.HKEY_LOCAL_MACHINE, service))
         Assert.True(Directory.Exists(Path.Combine(_dir, "data", "Trash", "files", _name)))
         Assert.False(LeftoversRemain())
         Assert.False(SmartyRegistry.RegValueExists(RegistryClasses.HKEY_LOCAL_MACHINE, "SOFTWARE\Microsoft\Windows\CurrentVersion\Run", _name))
         Dim log = File.ReadAllText(Path.Combine(SmartySettings.UninstallLogsDirectory, _name & ".log"))
-        Assert.Contains("[Services]" & Environment.NewLine & "Not Removed:" & _name & " Service", log)
+        Assert.Contains("[Services]" & Environment.NewLine & "Removed:" & _name & " Service", log)
         Assert.Contains("Removed:" & _appData, log)
     End Sub
 
