@@ -260,6 +260,26 @@ Public Class MainToolsTests
         Assert.DoesNotContain(ApplicationsRepository.AllApps, Function(a) a.Key = MsiKey)
     End Sub
 
+    ' Issue 19: a question without a program list (its button panel then fills the box) shows its
+    ' buttons inside the window, the box and the button panel, and not under the text panel.
+    <Fact>
+    Public Sub Question_WithoutAListShowsItsButtonsBelowTheText()
+        Dim form = OpenMainWindow(_forms)
+        SelectApps(form, MsiKey)
+        Item(form, "btnDelEntry").RaiseClick()
+        Dim question = Hosted(Of DialogForm)(form)
+
+        Dim screenRect = Function(c As Control) c.RectangleToScreen(c.ClientRectangle)
+        For Each button In {question.ButtonOK, question.ButtonCancel}
+            Dim r = screenRect(button)
+            Assert.True(button.Visible)
+            Assert.True(screenRect(form).Contains(r), r.ToString())
+            Assert.True(screenRect(question).Contains(r), r.ToString())
+            Assert.True(screenRect(question.panelFloatBottom).Contains(r), r.ToString())
+            Assert.False(screenRect(question.panelFloatTop).IntersectsWith(r), r.ToString())
+        Next
+    End Sub
+
     ' Job 6: the icon picker is the shell's (a host call); cancelled, as here, nothing is stored.
     <Fact>
     Public Sub ChangeIcon_CancelledPickerStoresNoIcon()
