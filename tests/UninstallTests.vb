@@ -329,6 +329,9 @@ Public Class UninstallTests
         Click(analyze, "btnForceUninstall")
         Dim question = Hosted(Of DialogForm)(form)
         Assert.Equal("DialogFormErrorUninstallError", question.Name)
+        ' The box and its buttons lie inside the window.
+        Dim box = question.RectangleToScreen(question.ClientRectangle)
+        Assert.True(form.RectangleToScreen(form.ClientRectangle).Contains(box), box.ToString())
         question.ButtonOK.PerformClick()
         FinishCleanup(form)
 

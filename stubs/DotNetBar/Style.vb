@@ -255,8 +255,24 @@ End Namespace
 
 Namespace DevComponents.DotNetBar.Metro
 
+    ''' <summary>
+    ''' A Metro form draws its own caption and frame inside its client area, so its Width and Height,
+    ''' by which the program lays out its panels, are those of the client area.
+    ''' </summary>
     Public Class MetroAppForm
         Inherits Form
+
+        Public Shadows ReadOnly Property Width As Integer
+            Get
+                Return ClientSize.Width
+            End Get
+        End Property
+
+        Public Shadows ReadOnly Property Height As Integer
+            Get
+                Return ClientSize.Height
+            End Get
+        End Property
     End Class
 
 End Namespace
