@@ -97,7 +97,7 @@ Public Class LicensingTests
         For Each key As String In {Environment.MachineName, identity}
             Dim data As New LicenseCodec.LicenseData With {
                 .PasswordKey = New LicenseCodec.KeyProvider(New Byte() {1}), .ExtraDocument = New LicenseCodec.LicenseDocument(),
-                .StoreData = New System.Collections.Hashtable(), .OldData = New Byte() {}, .IsRegistered = True,
+                .StoreData = New System.Collections.Hashtable(), .OldData = New Byte() {},
                 .RequiresValidation = True, .LicenseKey = key, .RegisteredName = "Someone", .SerialNumber = "1"}
             Dim path As String = System.IO.Path.GetTempFileName()
             FileLicenseProvider.ActiveLicense = data
