@@ -3,22 +3,22 @@ Imports Licensing
 Imports Licensing2
 
 ''' <summary>
-''' The licence check through Licensing2 and SmartyIo. No licence or licence key is made here: the
+''' The license check through Licensing2 and SmartyIo. No license or license key is made here: the
 ''' only template used is a blank one, and every file offered must be refused.
 ''' </summary>
 Public Class LicensingTests
 
     <Fact>
-    Public Sub GetLicense_WithoutLicence_GivesNone()
+    Public Sub GetLicense_WithoutLicense_GivesNone()
         Assert.Null(New FileLicenseProvider().GetLicense(Nothing, GetType(Object), Nothing, False))
         Dim validator As Type = GetType(FileLicenseProvider).GetNestedType("LicenseValidator", BindingFlags.NonPublic)
         Assert.Throws(Of LicenseException)(Sub() LicenseManager.Validate(validator))
     End Sub
 
     <Fact>
-    Public Sub LoadLicense_RefusesFileThatIsNoLicence_ProgramStaysUnlicensed()
+    Public Sub LoadLicense_RefusesFileThatIsNoLicense_ProgramStaysUnlicensed()
         Dim path As String = System.IO.Path.GetTempFileName()
-        File.WriteAllText(path, "not a licence")
+        File.WriteAllText(path, "not a license")
         FileLicenseProvider.ActiveLicense = New LicenseCodec.LicenseData()
         Try
             Assert.False(SmartyIo.LoadLicense(path, True))
@@ -34,7 +34,7 @@ Public Class LicensingTests
     End Sub
 
     <Fact>
-    Public Sub DataFile_ReadsBackFieldForField_ButIsNoLicence()
+    Public Sub DataFile_ReadsBackFieldForField_ButIsNoLicense()
         Dim extra As New LicenseCodec.LicenseDocument()
         Dim extraElement As New LicenseCodec.LicenseElement("extra")
         extraElement.SetValue("colour", "blue", "")
@@ -74,7 +74,7 @@ Public Class LicensingTests
             Assert.Equal(New Byte() {9, 8, 7}, read.OldData)
 
             ' The file carries no key token, so even with its own data as the template the
-            ' check refuses it, and the program does not take it as a licence.
+            ' check refuses it, and the program does not take it as a license.
             Assert.Empty(read.KeyInfo.GetPublicKeyToken())
             FileLicenseProvider.ActiveLicense = data
             Try
@@ -90,7 +90,7 @@ Public Class LicensingTests
     End Sub
 
     <Fact>
-    Public Sub LicenceKeyedWithThisMachine_IsRefused()
+    Public Sub LicenseKeyedWithThisMachine_IsRefused()
         ' The machine's name, and its identity as the machine document's values joined by "|".
         Dim machine As LicenseCodec.LicenseElement = LicenseCodec.BuildMachineDocument().GetElements().GetElement(0)
         Dim identity As String = String.Join("|", Enumerable.Range(0, machine.GetValueCount()).Select(Function(i) machine.GetValue(i).GetText()))
@@ -109,7 +109,7 @@ Public Class LicensingTests
                 File.Delete(path)
             End Try
             ' The file holds no key token, so the provider refuses it before its key check. That
-            ' check compares the licence's key with what ValueCodec gives for the licence's four
+            ' check compares the license's key with what ValueCodec gives for the license's four
             ' options, under both names (GetIdentityPart1-9/MatchesMachineId in .2.vb, GetBaseKey,
             ' ComputeKey1-7, GetAlternateKey/VerifyKey in .3.vb): none may admit this key.
             Dim options As Object() = {data.RegisteredName, data.RegisteredCompany, data.ProductCode, data.SerialNumber}

@@ -76,4 +76,12 @@ Public Class ModelTests
         Assert.False(component.IsInRegistry)
     End Sub
 
+    ' Without InstallDate the install folder's creation time counts; where .NET cannot read it (it
+    ' gives 01/01/1601: the stand-in finds "C:\<folder>", .NET does not), the date is unknown.
+    <Fact>
+    Public Sub SmartyApp_WhoseFolderTimeCannotBeRead_HasNoInstallDate()
+        Dim app As New SmartyApp(RegistryClasses.HKEY_CURRENT_USER, Uninstall, "Foo", "Foo", "C:" & _dir.Replace("/", "\"))
+        Assert.Null(app.InstalledDate)
+    End Sub
+
 End Class

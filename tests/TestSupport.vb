@@ -19,7 +19,7 @@ Friend Module TestSupport
     End Sub
 
     ''' <summary>
-    ''' Starts the main window and waits until the list, the sizes and the licence check are done.
+    ''' Starts the main window and waits until the list, the sizes and the license check are done.
     ''' The test runner's own arguments reach the window as its command line, a path of no program:
     ''' the "not found" message this gives is closed as a user would.
     ''' </summary>
@@ -43,7 +43,7 @@ Friend Module TestSupport
     End Sub
 
     ''' <summary>
-    ''' Waits until the main window has started and its history, snapshot and licence-check workers
+    ''' Waits until the main window has started and its history, snapshot and license-check workers
     ''' are done, and its last-use worker too unless the caller leaves it out.
     ''' </summary>
     Friend Sub WaitUntilIdle(form As FrmUninstall, Optional withLoadWorker As Boolean = True)

@@ -502,7 +502,7 @@ Public Class ToolsTests
         Assert.Equal("False", Setting("CheckUpdates"))
     End Sub
 
-    ' Job 16: About shows the free-user text, as no licence is loaded; Help (without the local
+    ' Job 16: About shows the free-user text, as no license is loaded; Help (without the local
     ' manual), the web site and contact open their pages (host calls).
     <Fact>
     Public Sub About_ShowsTheFreeUserAndHelpWebAndContactOpenTheirPages()

@@ -83,7 +83,7 @@ Public Class UninstallTests
         Return form
     End Function
 
-    ''' <summary>Waits until the list, its sizes and the licence check are done.</summary>
+    ''' <summary>Waits until the list, its sizes and the license check are done.</summary>
     Private Shared Sub WaitUntilIdle(form As FrmUninstall)
         WaitFor(Function() {"_historyWorker", "_snapshotWorker", "_checkWorker"}.All(Function(w) IsDone(Member(form, w))))
     End Sub

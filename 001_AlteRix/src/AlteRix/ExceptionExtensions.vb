@@ -1,4 +1,3 @@
-' The ex.Handle(...) extension the callers use, written from them (it was missing).
 Imports System.Runtime.CompilerServices
 
 Namespace AlteRix

@@ -1,5 +1,3 @@
-' Finds the processes that hold files open, through the Windows Restart Manager; written from its
-' callers (the class was missing).
 Imports System.ComponentModel
 Imports System.Runtime.InteropServices
 Imports System.Text

@@ -1,5 +1,3 @@
-' Binary serialization of an object graph to a file, written from its callers (the class was
-' missing): the app list, the disabled startup items and the snapshot list.
 Imports System.IO
 Imports System.Runtime.Serialization.Formatters.Binary
 

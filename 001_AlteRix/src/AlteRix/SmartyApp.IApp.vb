@@ -1,6 +1,3 @@
-' SmartyApp as a Models.IApp, written from its callers: the report of the installed list
-' (FrmUninstall.8.vb buttonReport_Click) takes the main list's SmartyApps as IApp for
-' ReportExport.HtmlReportWriter.AppsToHtmlFile, as the history report takes its entries.
 Namespace AlteRix
 Partial Public Class SmartyApp
     Implements Models.IApp

@@ -524,6 +524,7 @@ Partial Public Class SmartyApp
             ElseIf SmartyFiles.PathExists(InstallLocation) Then
                 installDate = IO.Directory.GetCreationTime(InstallLocation)
             End If
+            If installDate = Date.FromFileTime(0) Then installDate = Nothing
         End If
         _installedDate = installDate
     End Sub

@@ -1,7 +1,3 @@
-' The list of app groups and the app-to-group bindings, written from their callers (the class was
-' missing). The built-in groups give the main window its fixed tabs; the user's groups are kept in
-' the settings section "Groups" (group id = the group as XML), the bindings in "GroupsApplications"
-' (app key = group id) and the collapsed state of list groups in "CollapsedGroups".
 Imports System.IO
 Imports System.Xml.Serialization
 Imports AlteRix.UI

@@ -1,14 +1,6 @@
-' SmartyIo and LicenseType: the program's licence questions, written from their callers
-' (AboutDialogs/AboutForm.vb, AlteRix/FormUpdater.vb, AlteRix/FrmUninstall.7.vb and .11.vb).
-' They are answered through the licensing library Licensing2: a licence file counts only when
-' FileLicenseProvider accepts it, and every answer comes from that accepted licence. Without one
-' the program is unlicensed.
-' They live in namespace AlteRix, where all these callers find them: a namespace SmartyApp would
-' hide the class AlteRix.SmartyApp from the files outside namespace AlteRix that name it.
-
 Namespace AlteRix
 
-    ''' <summary>The licence kinds the About box names; anything else is shown as trial.</summary>
+    ''' <summary>The license kinds the About box names; anything else is shown as trial.</summary>
     Public Enum LicenseType
         Trial
         Standard
@@ -17,11 +9,11 @@ Namespace AlteRix
 
     Public NotInheritable Class SmartyIo
 
-        ' The licence Licensing2 accepted; Nothing while the program is unlicensed.
+        ' The license Licensing2 accepted; Nothing while the program is unlicensed.
         Private Shared _license As Licensing.LicenseCodec.LicenseData
 
         ''' <summary>
-        ''' Looks for the licence through the library's provider (GetLicense) unless one is already
+        ''' Looks for the license through the library's provider (GetLicense) unless one is already
         ''' held.
         ''' </summary>
         Public Shared Sub Init()
@@ -33,7 +25,7 @@ Namespace AlteRix
         End Sub
 
         ''' <summary>
-        ''' Reads the file and hands its bytes to Licensing2; the licence is kept only when the
+        ''' Reads the file and hands its bytes to Licensing2; the license is kept only when the
         ''' library accepts it. An unreadable or refused file leaves the state as it was. The program
         ''' passes True from the open-file dialog and False from the command line; the check is the
         ''' same for both.
@@ -51,12 +43,12 @@ Namespace AlteRix
             Return True
         End Function
 
-        ''' <summary>A registered, non-evaluation licence that covers this build.</summary>
+        ''' <summary>A registered, non-evaluation license that covers this build.</summary>
         Public Shared Function IsValid() As Boolean
             Return _license IsNot Nothing AndAlso _license.IsRegistered AndAlso Not _license.IsEvaluation AndAlso Not IsUpgradeRequired
         End Function
 
-        ''' <summary>An evaluation licence whose days have not run out.</summary>
+        ''' <summary>An evaluation license whose days have not run out.</summary>
         Public Shared Function IsValidDays() As Boolean
             Return _license IsNot Nothing AndAlso _license.IsEvaluation AndAlso DateTime.Now < _license.RegistrationDate.AddDays(_license.EvaluationDays)
         End Function
@@ -76,7 +68,7 @@ Namespace AlteRix
         End Property
 
         ''' <summary>
-        ''' Owner and order details of the accepted licence: RegName, Company and Date from its own
+        ''' Owner and order details of the accepted license: RegName, Company and Date from its own
         ''' fields, the others (Email, OrderId, Seller, Quantity) from its stored data. "" without.
         ''' </summary>
         Public Shared Function GetAdvancedInfo(ByVal name As String) As String
@@ -95,15 +87,15 @@ Namespace AlteRix
         End Function
 
         ''' <summary>
-        ''' Whether a release of this date needs a new licence: always without one; a Lifetime
-        ''' licence covers every release, any other only those released by its registration date.
+        ''' Whether a release of this date needs a new license: always without one; a Lifetime
+        ''' license covers every release, any other only those released by its registration date.
         ''' </summary>
         Public Shared Function IsNewLicenseRequired(ByVal releaseDate As Date) As Boolean
             If _license Is Nothing Then Return True
             Return Type <> LicenseType.Lifetime AndAlso releaseDate > _license.RegistrationDate
         End Function
 
-        ''' <summary>The held licence does not cover this build's release date (when it is known).</summary>
+        ''' <summary>The held license does not cover this build's release date (when it is known).</summary>
         Public Shared ReadOnly Property IsUpgradeRequired As Boolean
             Get
                 Return _license IsNot Nothing AndAlso VersionInfo.ReleaseDate.HasValue AndAlso IsNewLicenseRequired(VersionInfo.ReleaseDate.Value)

@@ -1,6 +1,3 @@
-' The program's settings store and data paths, written from their callers (the class was missing).
-' Settings live in the registry through SmartyRegistry: HKCU\Software\AlteRix holds the values of
-' the Current scope, its subkeys are the named sections (NotCompleted, Groups, Junctions, ...).
 Imports System.IO
 
 Namespace AlteRix

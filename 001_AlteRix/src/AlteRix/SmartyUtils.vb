@@ -1,5 +1,3 @@
-' Text and conversion helpers, written from their callers (the module was missing). It is a
-' module, so callers in and importing AlteRix also call ToBool, ToInt and ContainsNoCase unqualified.
 Imports System.IO
 Imports System.Runtime.CompilerServices
 Imports System.Text

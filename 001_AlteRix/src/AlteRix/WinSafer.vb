@@ -1,5 +1,3 @@
-' Starts a program with a restricted token from the Windows SAFER API, written from its caller
-' (the class was missing); the SaferLevel* enums beside it are its arguments.
 Imports System.Runtime.InteropServices
 
 Namespace AlteRix

@@ -1,7 +1,3 @@
-' The file and registry exclusion lists that scans and cleanups must leave alone, written from their
-' callers (the class was missing). An entry covers itself and everything below it. The lists are
-' kept in the settings sections "FileExclusions" and "RegistryExclusions" (entry = value name) and
-' start as the defaults below until the user changes them.
 Imports System.IO
 Imports AlteRix
 

@@ -1,4 +1,3 @@
-' File helpers the secure deleter calls, written from its callers (the class was missing).
 Imports System.IO
 
 Namespace FileTools

@@ -17,6 +17,50 @@ Partial Class AnalyzeForm
     'Required by the Windows Form Designer
     Private _components As System.ComponentModel.IContainer
 
+    Friend WithEvents _appList As BrightIdeasSoftware.FastObjectListView
+    Friend WithEvents _imageList As System.Windows.Forms.ImageList
+    Friend WithEvents _bottomInfoPanel As DevComponents.DotNetBar.PanelEx = New DevComponents.DotNetBar.PanelEx()
+    Friend WithEvents _nodeConnector As DevComponents.AdvTree.NodeConnector
+    Friend WithEvents _elementStyle As DevComponents.DotNetBar.ElementStyle
+    Friend WithEvents _advTree As AdvTreeEx
+    Friend WithEvents _contextMenuBar As DevComponents.DotNetBar.ContextMenuBar
+    Friend WithEvents _contextButton As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents _openLocationButton As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents _includeButton As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents _loadingPanel As DevComponents.DotNetBar.PanelEx
+    Friend WithEvents _addToExceptionsButton As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents _copyButton As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents _searchOnlineButton As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents _containerPanel As DevComponents.DotNetBar.PanelEx
+    Friend WithEvents _queryLabel As DevComponents.DotNetBar.LabelX
+    Friend WithEvents _logoPictureBox As System.Windows.Forms.PictureBox
+    Friend WithEvents _analyzeBar As DevComponents.DotNetBar.ItemPanel
+    Friend WithEvents _saveSnapshotButton As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents _forceUninstallButton As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents _reportButton As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents _nextAppButton As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents _listViewButton As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents _treeViewButton As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents _stopButton As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents _firstLabel As DevComponents.DotNetBar.LabelX
+    Friend WithEvents _elapsedTotalLabel As DevComponents.DotNetBar.LabelX
+    Friend WithEvents _activeTaskLabel As DevComponents.DotNetBar.LabelX
+    Friend WithEvents _serviceCountLabel As DevComponents.DotNetBar.LabelX
+    Friend WithEvents _registryCountLabel As DevComponents.DotNetBar.LabelX
+    Friend WithEvents _fileCountLabel As DevComponents.DotNetBar.LabelX
+    Friend WithEvents _applicationTitleLabel As DevComponents.DotNetBar.LabelX
+    Friend WithEvents _waitUninstallPanel As DevComponents.DotNetBar.PanelEx
+    Friend WithEvents _waitLabel As DevComponents.DotNetBar.LabelX
+    Friend WithEvents _startTimer As Timer
+    Friend WithEvents _bottomSplitPanel As Panel
+    Friend WithEvents _bottomFillerPanel As Panel
+    Friend WithEvents _topPanel As DevComponents.DotNetBar.PanelEx
+    Friend WithEvents _uninstallOptionsPanel As DevComponents.DotNetBar.ItemPanel
+    Friend WithEvents _createRestorePointSwitch As DevComponents.DotNetBar.SwitchButtonItem
+    Friend WithEvents _recycleBinSwitch As DevComponents.DotNetBar.SwitchButtonItem
+    Friend WithEvents _restoreLabel As DevComponents.DotNetBar.LabelItem
+    Friend WithEvents _recycleLabel As DevComponents.DotNetBar.LabelItem
+    Friend WithEvents _stateImageList As ImageList
 
     Private ReadOnly _allApps As List(Of SmartyApp)
     Private _workTimer As System.Threading.Timer

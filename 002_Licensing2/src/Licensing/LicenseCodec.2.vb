@@ -49,7 +49,7 @@ Partial Friend NotInheritable Class LicenseCodec
     End Function
 
     ''' <summary>
-    ''' Describes this machine, the same on every call on one machine. A hardware-locked licence
+    ''' Describes this machine, the same on every call on one machine. A hardware-locked license
     ''' carries such a document, compared value by value with this one.
     ''' </summary>
     Public Shared Function BuildMachineDocument() As LicenseDocument
@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class LicenseCodec
     End Function
 
     Friend NotInheritable Class License
-        ''' <summary>The kind of licence a data file records; the member name is what the file holds.</summary>
+        ''' <summary>The kind of license a data file records; the member name is what the file holds.</summary>
         Public Enum EvaluationType
             Trial
             Standard
@@ -108,11 +108,11 @@ Partial Friend NotInheritable Class LicenseCodec
     End Class
 
     ''' <summary>
-    ''' The keys FileLicenseProvider compares with a hardware-locked licence's key (MachineId, also
+    ''' The keys FileLicenseProvider compares with a hardware-locked license's key (MachineId, also
     ''' named LicenseKey). The maker's key algorithm is not known, so they compute nothing that any
-    ''' licence key can equal: parts 1-8 are empty texts, which the provider refuses as a key; part 9
+    ''' license key can equal: parts 1-8 are empty texts, which the provider refuses as a key; part 9
     ''' is the "unavailable" value, which the callers replace by part 7; MatchesMachineId is False.
-    ''' The licence's four options are taken because the callers pass them; nothing is derived from
+    ''' The license's four options are taken because the callers pass them; nothing is derived from
     ''' them or from this machine. The F3 names (GetBaseKey, ComputeKey1-7, GetAlternateKey,
     ''' VerifyKey) forward to these and give the same.
     ''' </summary>

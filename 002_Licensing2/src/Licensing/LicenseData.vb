@@ -4,9 +4,9 @@ Namespace Licensing
 Partial Friend NotInheritable Class LicenseCodec
     Partial Friend NotInheritable Class LicenseData
 
-#Region "Licence parts"
+#Region "License parts"
 
-        ' What the program sets on its licence template, and what a licence brings for the
+        ' What the program sets on its license template, and what a license brings for the
         ' validation in FileLicenseProvider. The document this library writes (CreateDocument) holds
         ' none of these, so a file read by LoadFromBytes keeps them as here: an empty key token,
         ' which the validation rejects.
@@ -101,7 +101,7 @@ Partial Friend NotInheritable Class LicenseCodec
 #End Region
 
         ''' <summary>
-        ''' Wipes a rejected or replaced licence: its key material, registration and stored data.
+        ''' Wipes a rejected or replaced license: its key material, registration and stored data.
         ''' </summary>
         Public Sub Clear()
             If KeyBytes IsNot Nothing Then Array.Clear(KeyBytes, 0, KeyBytes.Length)

@@ -5,7 +5,7 @@ Namespace Licensing
 Partial Friend NotInheritable Class LicenseCodec
 
     ''' <summary>
-    ''' The licence, settings and machine documents: a root element holding named elements, each
+    ''' The license, settings and machine documents: a root element holding named elements, each
     ''' with named text values. Written and read as XML, every element as
     ''' &lt;element name=".."&gt; and each of its values as &lt;value name=".."&gt;text&lt;/value&gt;.
     ''' A value whose text is Nothing is written as an empty tag and read back as Nothing.
