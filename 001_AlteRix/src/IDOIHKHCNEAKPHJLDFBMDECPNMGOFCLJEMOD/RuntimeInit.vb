@@ -1,7 +1,5 @@
-' The start-up hook that ProxyDelegateLoader calls as RuntimeInit.Instance.Initialize(), written from
-' its callers (the class was missing). Like the other obfuscator stubs (RequestSingletonConsumer
-' .SetPublisher), it has nothing to do.
 Namespace HGKDLJCHEJFCNBHBIPMIEJGOFNCJGKGIAIEB
+''' <summary>The start-up hook ProxyDelegateLoader calls; like RequestSingletonConsumer.SetPublisher, it has nothing to do.</summary>
 Friend Class RuntimeInit
 
     Friend Shared ReadOnly Instance As New RuntimeInit
