@@ -186,6 +186,23 @@ Public Class ToolsTests
         Assert.Contains(comparer.Results.RegistryResults, Function(r) r.ValueName = "HelpLink")
     End Sub
 
+    ' An installer that writes only under HKEY_CURRENT_USER is seen through the user's hive, which
+    ' the snapshot reads as HKEY_USERS\<SID>.
+    <Fact>
+    Public Sub InstallMonitor_FindsAProgramInstalledForTheUserOnly()
+        Dim comparer As New RegistrySnapshots.SnapshotComparer()
+        comparer.MakeSnapshot1()
+        SmartyRegistry.SetRegValue(RegistryClasses.HKEY_CURRENT_USER, UninstallKey & "\UserTool", "DisplayName", "User Tool", SmartyRegistry.RegistryTypes.REG_SZ)
+        SmartyRegistry.SetRegValue(RegistryClasses.HKEY_CURRENT_USER, "Software\UserInc\UserTool", "Path", "C:\UserTool", SmartyRegistry.RegistryTypes.REG_SZ)
+        comparer.MakeSnapshot2()
+        comparer.CompareShots()
+
+        Assert.False(comparer.AppInstallIsNotDetected)
+        Assert.Equal("UserTool", comparer.SnapshotAppKey)
+        Assert.Contains(comparer.Results.RegistryResults, Function(r) r.Hkey = RegistryClasses.HKEY_USERS AndAlso r.ValueName = "Path" AndAlso
+                            r.SubKey.EndsWith("\Software\UserInc\UserTool", StringComparison.OrdinalIgnoreCase))
+    End Sub
+
     ' Job 11: the startup list holds the Run entries and the Startup folder's shortcuts; items are
     ' added, edited (moved to another Run key) and deleted after the question.
     <Fact>

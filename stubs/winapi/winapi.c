@@ -508,6 +508,42 @@ static int store_save(root_t *r)
     return ok ? ERROR_SUCCESS : ERROR_ACCESS_DENIED;
 }
 
+/*
+ * HKEY_USERS\<the current user's SID> is the HKEY_CURRENT_USER store, as on Windows, for every call
+ * below. The program learns the SIDs by listing HKEY_USERS (Mono's WindowsIdentity has no User),
+ * so the root lists this SID among its own keys: "S-1-22-1-<uid>", the SID Samba gives a Unix
+ * user. A key of that name in HKEY_USERS.txt is hidden by it.
+ */
+static const char *user_sid(void)
+{
+    static char sid[32];
+    if (!*sid) snprintf(sid, sizeof sid, "S-1-22-1-%u", (unsigned)getuid());
+    return sid;
+}
+static root_t *map_user(root_t *r, char **path)
+{
+    const char *p = *path, *sid = user_sid();
+    size_t n = strlen(sid);
+    while (*p == '\\') p++;
+    if (r != &roots[3] || strncasecmp(p, sid, n) || (p[n] && p[n] != '\\')) return r;
+    char *rest = strdup(p + n);
+    free(*path);
+    *path = rest;
+    return &roots[1];
+}
+/* The name of subkey i of k in root r (NULL past the last). */
+static const char *kid_name(root_t *r, key_t_ *k, uint32_t i)
+{
+    const char *sid = user_sid();
+    uint32_t at = 0, n = k->nkids;
+    if (r == &roots[3] && k == r->top && !key_child(k, sid, 0)) {
+        while (at < n && ci_cmp(k->kids[at]->name, sid) < 0) at++;
+        if (i == at) return sid;
+        if (i > at) i--;
+    }
+    return i < n ? k->kids[i]->name : NULL;
+}
+
 /* Resolves a handle (a predefined root or an opened key) to its root and path. */
 static root_t *resolve(uintptr_t h, const char **path)
 {
@@ -549,7 +585,7 @@ static long open_key(uintptr_t hKey, const char *sub, uintptr_t *phk, int create
     char *path = join_path(base, sub);
     long rc = ERROR_SUCCESS;
     if (!key_walk(top, base, 0)) rc = ERROR_KEY_DELETED;
-    else if (!key_walk(top, path, 0)) {
+    else if (r = map_user(r, &path), !key_walk(top = store_load(r), path, 0)) {
         if (!create) rc = ERROR_FILE_NOT_FOUND;
         else { key_walk(top, path, 1); rc = store_save(r); if (disp) *disp = 1; }
     } else if (disp) *disp = 2;
@@ -664,9 +700,11 @@ static long put_name(const char *s, WCHAR *buf, uint32_t cch, uint32_t *outcch)
 API long RegEnumKeyW(uintptr_t hKey, uint32_t dwIndex, WCHAR *lpName, uint32_t cchName)
 {
     long rc = ERROR_SUCCESS;
+    root_t *r;
     pthread_mutex_lock(&lock);
-    key_t_ *k = handle_key(hKey, NULL, &rc);
-    if (k) rc = dwIndex >= (uint32_t)k->nkids ? ERROR_NO_MORE_ITEMS : put_name(k->kids[dwIndex]->name, lpName, cchName, NULL);
+    key_t_ *k = handle_key(hKey, &r, &rc);
+    const char *name = k ? kid_name(r, k, dwIndex) : NULL;
+    if (k) rc = !name ? ERROR_NO_MORE_ITEMS : put_name(name, lpName, cchName, NULL);
     pthread_mutex_unlock(&lock);
     return rc;
 }
@@ -698,6 +736,7 @@ API long RegDeleteKeyW(uintptr_t hKey, const WCHAR *lpSubKey)
     else {
         char *path = join_path(base, sub), *last;
         for (size_t n = strlen(path); n && path[n - 1] == '\\'; ) path[--n] = 0;
+        r = map_user(r, &path);
         last = strrchr(path, '\\');
         key_t_ *top = store_load(r), *parent = last ? (*last = 0, key_walk(top, path, 0)) : top;
         key_t_ *k = parent ? key_child(parent, last ? last + 1 : path, 0) : NULL;
