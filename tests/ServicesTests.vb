@@ -122,7 +122,7 @@ Public Class ServicesTests
 
         Assert.True(JunctionPoint.Exists(link))
         Assert.False(JunctionPoint.Exists(target))
-        Assert.Equal(target, JunctionPoint.GetTarget(link))
+        Assert.Equal("C:" & target.Replace("/", "\"), JunctionPoint.GetTarget(link))
         Assert.True(File.Exists(Path.Combine(link, "app.exe")))
         Assert.Throws(Of IOException)(Sub() JunctionPoint.Create(link, target, False))
 

@@ -18,6 +18,7 @@
 #define _GNU_SOURCE
 #include <ctype.h>
 #include <errno.h>
+#include <fcntl.h>
 #include <dirent.h>
 #include <ftw.h>
 #include <limits.h>
@@ -1139,17 +1140,89 @@ API int32_t FindClose(intptr_t hFindFile)
     return hd != NULL;
 }
 
-/* CharSet.Unicode: INVALID_FILE_ATTRIBUTES (-1) for a missing path. */
+/* CharSet.Unicode: INVALID_FILE_ATTRIBUTES (-1) for a missing path. A symbolic link is
+   FILE_ATTRIBUTE_REPARSE_POINT besides its target's attributes, as a Windows directory link. */
 API int32_t GetFileAttributesW(const WCHAR *lpFileName)
 {
     struct stat st;
     if (!lpFileName) return -1;
     char *s = u16to8(lpFileName), *p = unix_path(s);
-    int rc = stat(p, &st) == 0 ? (int)attributes(&st) : -1;
+    int rc = lstat(p, &st) != 0 ? -1 : !S_ISLNK(st.st_mode) ? (int)attributes(&st) : stat(p, &st) == 0 ? (int)attributes(&st) | 0x400 : 0x400;
     free(s);
     free(p);
     if (rc == -1) errno = ERROR_FILE_NOT_FOUND;
     return rc;
+}
+
+/* Directory links (CharSet.Unicode): CreateSymbolicLinkW makes a symbolic link, CreateFileW opens
+   a path (following a link unless FILE_FLAG_OPEN_REPARSE_POINT) for GetFinalPathNameByHandleW,
+   which gives the opened path as "\\?\C:\x\y", and RemoveDirectoryW removes a link or an
+   empty folder. A file handle is its descriptor plus FILE_HANDLE_BASE, closed by CloseHandle. */
+#define FILE_HANDLE_BASE 0x40000000
+API int32_t CreateSymbolicLinkW(const WCHAR *lpSymlinkFileName, const WCHAR *lpTargetFileName, uint32_t dwFlags)
+{
+    if (!lpSymlinkFileName || !lpTargetFileName) { errno = ERROR_INVALID_PARAMETER; return 0; }
+    char *l8 = u16to8(lpSymlinkFileName), *t8 = u16to8(lpTargetFileName), *link = unix_path(l8), *target = unix_path(t8);
+    int ok = symlink(target, link) == 0;
+    int err = errno;
+    free(l8); free(t8); free(link); free(target);
+    if (!ok) errno = err == EEXIST ? 183 : err == ENOENT ? ERROR_PATH_NOT_FOUND : ERROR_ACCESS_DENIED;  /* 183: ERROR_ALREADY_EXISTS */
+    return ok;
+}
+
+API intptr_t CreateFileW(const WCHAR *lpFileName, uint32_t dwDesiredAccess, uint32_t dwShareMode, void *lpSecurityAttributes,
+                         uint32_t dwCreationDisposition, uint32_t dwFlagsAndAttributes, intptr_t hTemplateFile)
+{
+    if (!lpFileName || dwCreationDisposition != 3) { errno = ERROR_INVALID_PARAMETER; return -1; }  /* OPEN_EXISTING only */
+    char *s = u16to8(lpFileName), *p = unix_path(s);
+    int fd = open(p, O_PATH | O_CLOEXEC | (dwFlagsAndAttributes & 0x200000 ? O_NOFOLLOW : 0));  /* FILE_FLAG_OPEN_REPARSE_POINT */
+    free(s);
+    free(p);
+    if (fd < 0) { errno = ERROR_FILE_NOT_FOUND; return -1; }
+    return FILE_HANDLE_BASE + fd;
+}
+
+API uint32_t GetFinalPathNameByHandleW(intptr_t hFile, WCHAR *lpszFilePath, uint32_t cchFilePath, uint32_t dwFlags)
+{
+    char proc[64], path[PATH_MAX], *win;
+    ssize_t n = -1;
+    if (hFile >= FILE_HANDLE_BASE) {
+        snprintf(proc, sizeof proc, "/proc/self/fd/%ld", (long)(hFile - FILE_HANDLE_BASE));
+        n = readlink(proc, path, sizeof path - 1);
+    }
+    if (n <= 0) { errno = ERROR_INVALID_HANDLE; return 0; }
+    path[n] = 0;
+    if (asprintf(&win, "\\\\?\\C:%s", path) < 0) return 0;
+    for (char *c = win + 6; *c; c++) if (*c == '/') *c = '\\';
+    size_t len;
+    WCHAR *w = u8to16n(win, strlen(win), &len);
+    free(win);
+    uint32_t rc = (uint32_t)len;
+    if (len < cchFilePath && lpszFilePath) memcpy(lpszFilePath, w, (len + 1) * sizeof *w);
+    else rc = (uint32_t)len + 1;
+    free(w);
+    return rc;
+}
+
+API int32_t CloseHandle(intptr_t hObject)
+{
+    if (hObject < FILE_HANDLE_BASE || close(hObject - FILE_HANDLE_BASE) != 0) { errno = ERROR_INVALID_HANDLE; return 0; }
+    return 1;
+}
+
+API int32_t RemoveDirectoryW(const WCHAR *lpPathName)
+{
+    struct stat st;
+    if (!lpPathName) { errno = ERROR_INVALID_PARAMETER; return 0; }
+    char *s = u16to8(lpPathName), *p = unix_path(s);
+    size_t n = strlen(p);
+    while (n > 1 && p[n - 1] == '/') p[--n] = 0;
+    int ok = lstat(p, &st) == 0 && (S_ISLNK(st.st_mode) ? unlink(p) : rmdir(p)) == 0;
+    int err = errno;
+    free(s);
+    free(p);
+    if (!ok) errno = err == ENOENT ? ERROR_FILE_NOT_FOUND : err == ENOTEMPTY ? 145 : ERROR_ACCESS_DENIED;  /* 145: ERROR_DIR_NOT_EMPTY */
+    return ok;
 }
 
 /* CharSet.Auto (UTF-8). There are no short names here: an existing path is its own long form. */
