@@ -484,6 +484,24 @@ Public Class UninstallTests
         Assert.DoesNotContain(found, Function(r) r.Contains("\Microsoft\Shared\") OrElse r.Contains("\Classes\" & _name))
     End Sub
 
+    ' Issue 27: the HKEY_CURRENT_USER exclusions (the program's own settings key, one the user added)
+    ' hold for the current user's hive, which the scan walks as HKEY_USERS\<SID>.
+    <Fact>
+    Public Sub RegistryScan_LeavesTheUsersExcludedKeysInHisHiveUnderHkeyUsers()
+        SmartySettings.SaveSetting("NotCompleted", _name, _name)
+        SmartyRegistry.SetRegValue(RegistryClasses.HKEY_CURRENT_USER, "Software\Kept\" & _name, "Last", "1", SmartyRegistry.RegistryTypes.REG_SZ)
+        SmartyRegistry.SetRegValue(RegistryClasses.HKEY_CURRENT_USER, "Software\Other\" & _name, "Last", "1", SmartyRegistry.RegistryTypes.REG_SZ)
+        ExceptionChecker.AddToRegistryExceptions(RegistryClasses.HKEY_CURRENT_USER, "Software\Kept")
+        Dim app As New SmartyApp(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey, _name, _name, WindowsPath(_installDir))
+
+        Dim found = New LeftoverScanning.LeftoverScanner().GetRegistryLeftovers({app}.ToList(), {WindowsPath(_installDir)}.ToList(), CancellationToken.None).
+            Select(Function(r) r.ToString()).ToList()
+
+        Dim user = "HKEY_USERS\" & LeftoverScanning.LeftoverScanner.GetUserSids().Single() & "\SOFTWARE\"
+        Assert.Contains(user & "Other\" & _name, found)
+        Assert.DoesNotContain(found, Function(r) r.StartsWith(user & "AlteRix") OrElse r.StartsWith(user & "Kept"))
+    End Sub
+
     ' Rule: the cleanup leaves a folder on the exclusion list and queues it for the delete-later
     ' list; what it can remove goes.
     <Fact>

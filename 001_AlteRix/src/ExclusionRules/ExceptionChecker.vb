@@ -170,7 +170,8 @@ Friend Class ExceptionChecker
     ''' <summary>
     ''' The registry counterpart of FileItemIsException: checkProtectedKeys stands for the special
     ''' folders and checkSubKeys for the sub-items. Scans that walk down from SOFTWARE pass False for
-    ''' both and check each key on the way.
+    ''' both and check each key on the way. A key in a user's hive under HKEY_USERS (<SID>\...) is
+    ''' also checked against the HKEY_CURRENT_USER entries, as the same key of that user.
     ''' </summary>
     Public Shared Function RegItemIsException(hkey As RegistryClasses, subKey As String, checkProtectedKeys As Boolean, checkSubKeys As Boolean) As Boolean
         If String.IsNullOrEmpty(subKey) Then Return False
@@ -178,8 +179,9 @@ Friend Class ExceptionChecker
 
         If checkProtectedKeys AndAlso ProtectedKeys.Any(Function(k) IsSameOrBelow(k, subKey)) Then Return True
 
-        Return _registryExclusions.Any(Function(k) k.Key = hkey AndAlso
-                                           (IsSameOrBelow(subKey, k.Value) OrElse (checkSubKeys AndAlso IsSameOrBelow(k.Value, subKey))))
+        Dim userHive = If(hkey = RegistryClasses.HKEY_USERS, subKey.Split("\"c)(0) & "\", Nothing)
+        Return _registryExclusions.Select(Function(k) If(k.Key = hkey, k.Value, If(userHive IsNot Nothing AndAlso k.Key = RegistryClasses.HKEY_CURRENT_USER, userHive & k.Value, Nothing))).
+            Any(Function(v) v IsNot Nothing AndAlso (IsSameOrBelow(subKey, v) OrElse (checkSubKeys AndAlso IsSameOrBelow(v, subKey))))
     End Function
 
     ''' <summary>
