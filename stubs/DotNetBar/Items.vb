@@ -195,7 +195,18 @@ Namespace DevComponents.DotNetBar
         Public Property ImageSmall As Image
         Public Property Icon As Icon
         Public Property ButtonStyle As eButtonStyle
+        Private _subItemsExpandWidth As Integer
+
         Public Property SubItemsExpandWidth As Integer
+            Get
+                Return _subItemsExpandWidth
+            End Get
+            Set(value As Integer)
+                _subItemsExpandWidth = value
+                UpdateViews()
+            End Set
+        End Property
+
         Public Property OptionGroup As String = ""
         Public Property AutoExpandOnClick As Boolean
         Public Property AutoCheckOnClick As Boolean
@@ -325,8 +336,22 @@ Namespace DevComponents.DotNetBar
                 .FlatStyle = FlatStyle.Flat, .UseVisualStyleBackColor = False, .MinimumSize = New Size(24, 24)}
             b.FlatAppearance.BorderSize = 0
             AddHandler b.Click, Sub() ViewClicked(b)
+            AddHandler b.Paint, Sub(s, e) PaintExpandArrow(b, e.Graphics)
             Return b
         End Function
+
+        ''' <summary>The width of the split button's expand part at the right (0: no split).</summary>
+        Private Function ExpandWidth() As Integer
+            Return If(SubItems.Count > 0 AndAlso Not AutoExpandOnClick, SubItemsExpandWidth, 0)
+        End Function
+
+        Private Sub PaintExpandArrow(b As Button, g As Graphics)
+            Dim w = ExpandWidth()
+            If w = 0 Then Return
+            Dim x = b.Width - w \ 2, y = b.Height \ 2
+            g.FillPolygon(If(b.Enabled, SystemBrushes.ControlText, SystemBrushes.GrayText),
+                          {New Point(x - 4, y - 2), New Point(x + 4, y - 2), New Point(x, y + 2)})
+        End Sub
 
         Friend Overrides Sub UpdateView(v As Control)
             MyBase.UpdateView(v)
@@ -335,13 +360,16 @@ Namespace DevComponents.DotNetBar
             b.TextImageRelation = If(_imagePosition = eImagePosition.Top, TextImageRelation.ImageAboveText, TextImageRelation.ImageBeforeText)
             b.BackColor = If(_checked, SystemColors.GradientInactiveCaption, Color.Transparent)
             b.FlatAppearance.BorderSize = If(_checked, 1, 0)
+            b.Padding = New Padding(0, 0, ExpandWidth(), 0)
         End Sub
 
+        ''' <summary>A split button opens its drop-down from the expand part and clicks from the rest.</summary>
         Private Sub ViewClicked(v As Control)
-            If SubItems.Count > 0 Then
+            Dim w = ExpandWidth()
+            If SubItems.Count > 0 AndAlso (w = 0 OrElse v.PointToClient(Control.MousePosition).X >= v.Width - w) Then
                 RaiseEvent PopupOpen(Me, New PopupOpenEventArgs())
                 ItemBars.ShowMenu(Me, v)
-                If AutoExpandOnClick Then Return
+                If AutoExpandOnClick OrElse w > 0 Then Return
             End If
             PerformClick()
         End Sub
