@@ -117,11 +117,20 @@ Namespace DevComponents.DotNetBar
         Public Event ItemClick As EventHandler
         Public Event LocalizeString(sender As Object, e As LocalizeEventArgs)
 
+        ''' <summary>Stands in the ribbon panel for the bar while it does not fit; opens its items.</summary>
+        Friend ReadOnly FoldButton As New Button() With {.AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink,
+            .FlatStyle = FlatStyle.Flat, .Text = ChrW(&H25BE), .Visible = False}
+
         Public Sub New()
             Items = New SubItemsCollection(Me)
             AutoSize = True
             AutoSizeMode = AutoSizeMode.GrowAndShrink
             Padding = New Padding(2, 2, 2, 18)
+            AddHandler FoldButton.Click, Sub()
+                                             Dim menu As New ContextMenuStrip()
+                                             ItemBars.FillMenu(menu.Items, Items)
+                                             menu.Show(FoldButton, New Point(0, FoldButton.Height))
+                                         End Sub
         End Sub
 
         Public ReadOnly Property Items As SubItemsCollection
@@ -182,6 +191,7 @@ Namespace DevComponents.DotNetBar
 
         Protected Overrides Sub OnTextChanged(e As EventArgs)
             MyBase.OnTextChanged(e)
+            FoldButton.Text = Text & " " & ChrW(&H25BE)
             Invalidate()
         End Sub
 
@@ -447,7 +457,10 @@ Namespace DevComponents.DotNetBar
         End Sub
     End Class
 
-    ''' <summary>The page of a ribbon tab; holds the RibbonBars side by side.</summary>
+    ''' <summary>
+    ''' The page of a ribbon tab; holds the RibbonBars side by side. Bars that do not fit fold, the
+    ''' last first, each into its button.
+    ''' </summary>
     Public Class RibbonPanel
         Inherits FlowLayoutPanel
 
@@ -459,6 +472,27 @@ Namespace DevComponents.DotNetBar
         Public ReadOnly Property Style As New ElementStyle(Me)
         Public ReadOnly Property StyleMouseOver As New ElementStyle()
         Public ReadOnly Property StyleMouseDown As New ElementStyle()
+
+        Protected Overrides Sub OnControlAdded(e As ControlEventArgs)
+            MyBase.OnControlAdded(e)
+            If TypeOf e.Control Is RibbonBar Then Controls.Add(DirectCast(e.Control, RibbonBar).FoldButton)
+        End Sub
+
+        Protected Overrides Sub OnLayout(e As LayoutEventArgs)
+            Dim bars = Controls.OfType(Of RibbonBar)().Reverse().ToList()
+            Dim r = DisplayRectangle
+            ' Each bar's width as the flow measures it: any width, the panel's height.
+            Dim widths = bars.Select(Function(b) b.Margin.Horizontal +
+                b.GetPreferredSize(New Size(Integer.MaxValue, r.Height - b.Margin.Vertical)).Width).ToList()
+            Dim over = widths.Sum() - r.Width
+            For i = 0 To bars.Count - 1
+                Dim fold = bars(i).FoldButton
+                bars(i).Visible = over <= 0
+                fold.Visible = over > 0
+                If over > 0 Then over -= widths(i) - fold.PreferredSize.Width - fold.Margin.Horizontal
+            Next
+            MyBase.OnLayout(e)
+        End Sub
     End Class
 
     ''' <summary>The row of a ribbon that shows its tabs and quick-access items.</summary>
