@@ -382,6 +382,8 @@ Namespace DevComponents.DotNetBar
             Dim mi = DirectCast(MyBase.CreateMenuItem(), ToolStripMenuItem)
             mi.Checked = _checked
             If SubItems.Count > 0 Then ItemBars.FillMenu(mi.DropDownItems, SubItems)
+            ' In a menu a split button's sub-menu is its expand part; a click on it clicks and closes the menu.
+            If ExpandWidth() > 0 Then AddHandler mi.Click, Sub() TryCast(mi.Owner, ToolStripDropDown)?.Close()
             Return mi
         End Function
     End Class
