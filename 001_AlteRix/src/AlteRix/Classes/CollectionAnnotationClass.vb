@@ -69,6 +69,8 @@ Public Class CollectionAnnotationClass
                         ' The old exclusion is removed only after the new one was added, so a
                         ' failed add keeps the old entry.
                         If m_editMode Then StubAnnotationClass.RemovePathFromExceptions(DirectCast(m_result, FileResult).PathToFile)
+                    Else
+                        cancel = True
                     End If
                 Else
                     ' Splits at the first backslash, so "HKEY_LOCAL_MACHINE\Software\X" gives root
@@ -87,7 +89,11 @@ Public Class CollectionAnnotationClass
                                 End With
                             End If
                             Result = New RegistryResult(hklm, subKey, Nothing, "", "", False, "")
+                        Else
+                            cancel = True
                         End If
+                    Else
+                        cancel = True
                     End If
                 End If
             End If
