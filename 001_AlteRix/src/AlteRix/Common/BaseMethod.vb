@@ -129,7 +129,8 @@ Friend Class BaseMethod
             ' lock.
             SyncLock _syncRoot
 
-                Dim dirsize = ListenerSingletonConsumer.GetSizeOf(_App.InstallLocation)
+                Dim app = _App
+                Dim dirsize = ListenerSingletonConsumer.GetSizeOf(app.InstallLocation)
                 Dim formattedSize = ListenerSingletonConsumer.FormatByteSize(dirsize, "")
 
                 ' The check comes after the directory scan, so a slow scan still runs to the end
@@ -139,10 +140,10 @@ Friend Class BaseMethod
                 ' A measured size that differs from the stored one wins. For example, a stored
                 ' 1,000 and a measured 1,200 shows the formatted 1,200. With no stored size,
                 ' FormattedSize is shown.
-                If (_App.Size.HasValue AndAlso _App.Size.Value <> dirsize) Then
+                If (app.Size.HasValue AndAlso app.Size.Value <> dirsize) Then
                     ProductItem.SetLabelText(labelSize, formattedSize)
                 Else
-                    ProductItem.SetLabelText(labelSize, _App.FormattedSize)
+                    ProductItem.SetLabelText(labelSize, app.FormattedSize)
                 End If
             End SyncLock
 
@@ -358,11 +359,11 @@ Friend Class BaseMethod
     End Sub
 
     Private Sub lblWeb_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles labelWebSite.LinkClicked
-        IndexerItem.ExecuteLink(labelWebSite.Text)
+        IndexerItem.ExecuteLink(Convert.ToString(labelWebSite.Tag))
     End Sub
 
     Private Sub lblHelp_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles labelHelp.LinkClicked
-        IndexerItem.ExecuteLink(labelHelp.Text)
+        IndexerItem.ExecuteLink(Convert.ToString(labelHelp.Tag))
     End Sub
 
 #End Region
