@@ -177,6 +177,9 @@ Partial Public Class FacadeMethod
 
         Catch ex As Exception
             AlgoSingletonProducer.Handle(ex, Nothing, True, Nothing)
+            buttonVersion.Enabled = True
+            buttonCheckUpdate.Enabled = True
+            switchCheckUpdates.Enabled = True
         End Try
     End Sub
 
@@ -318,6 +321,7 @@ Partial Public Class FacadeMethod
         txtCommand.Visible = textComments.Visible
         textComments.Text = String.Empty
         txtCommand.ButtonCustom.Text = "..."
+        txtCommand.ButtonCustom.Enabled = True
         labelAppName.Text = String.Empty
 
         If ulist.SelectedObjects.Count = 1 Then
