@@ -280,7 +280,7 @@ Partial Public Class FacadeMethod
                         app.Name = data.Name
                         app.Publisher = data.Publisher
                         app.Icon32 = data.Icon32
-                        app.Icon16 = data.Icon32
+                        app.Icon16 = data.Icon16
                         app.InstallLocation = data.InstallLocation
                         app.InstalledDate = data.InstalledDate
                         app.UninstallCommand = data.UninstallCommand
@@ -341,10 +341,10 @@ Partial Public Class FacadeMethod
                 ' The day display is refreshed whether or not the upgrade link was opened.
                 Me.ShowDays(False, True, Nothing)
             Case "resetfileexclusions"
-                GetterCollection.ResetFileExclusions()
+                If res = DialogResult.Yes Then GetterCollection.ResetFileExclusions()
                 Me.ShowExclusions(True)
             Case "resetregistryexclusions"
-                GetterCollection.ResetRegExclusions()
+                If res = DialogResult.Yes Then GetterCollection.ResetRegExclusions()
                 Me.ShowExclusions(False)
             Case "changelocation"
                 If res = DialogResult.Yes Then Me.StartChangeInstallLocation(Me.InterruptMethod())
@@ -479,6 +479,7 @@ Partial Public Class FacadeMethod
                         String.Empty)
         ' With more than one argument, the first is dropped and the rest are joined with spaces.
         ' For example, {"x", "C:\Program", "Files\a.exe"} gives "C:\Program Files\a.exe".
+        ' The app lookup below takes all of them joined.
         If lineArgs IsNot Nothing AndAlso lineArgs.Length > 1 Then _
             lineArgs2 = lineArgs.Skip(1).Aggregate(
                     Function(a As String, b As String) a + " " + b)
@@ -500,7 +501,7 @@ Partial Public Class FacadeMethod
                                         End Sub
             Me.ShowDays(False, True, showNewsTab)
         Else
-            Me.UninstallFromCommandLine(lineArgs2)
+            Me.UninstallFromCommandLine(If(lineArgs.Length > 1, String.Join(" ", lineArgs), lineArgs2))
         End If
         Return True
     End Function
