@@ -89,7 +89,7 @@ Partial Public Class FacadeMethod
                 ' The themes form a structure array, so when no name matches, SingleOrDefault
                 ' returns the default structure rather than an empty Nullable, and customTheme has
                 ' a value from here on. Two matching names would throw.
-                customTheme = m_TemplateListener.SingleOrDefault(Function(t) t.ThemeName.ToLower = metroTintString.ToLower.TrimStart("alterix"))
+                customTheme = m_TemplateListener.SingleOrDefault(Function(t) t.ThemeName.ToLower = If(metroTintString.ToLower.StartsWith("alterix"), metroTintString.ToLower.Substring("alterix".Length), metroTintString.ToLower))
                 defaultItem.Checked = customTheme.Value.Equals(DevComponents.DotNetBar.Metro.ColorTables.MetroColorGeneratorParameters.VisualStudio2012Light)
             Else
                 defaultItem.Checked = True
@@ -535,7 +535,7 @@ Partial Public Class FacadeMethod
                                                                          If (selected = False) Then
                                                                              ' Without a requested key, the selected app that
                                                                              ' comes first by name is used.
-                                                                             If appKeyToSelect = String.Empty AndAlso (Struct.MapSpecification().Count > 0) Then
+                                                                             If appKeyToSelect = String.Empty AndAlso (Struct.MapSpecification().Count > 0) AndAlso OrderedApps.Any() Then
                                                                                  appKeyToSelect = OrderedApps(0).Key
                                                                              End If
                                                                              If Not String.IsNullOrEmpty(appKeyToSelect) Then
