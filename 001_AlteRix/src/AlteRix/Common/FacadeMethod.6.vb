@@ -71,6 +71,10 @@ Partial Public Class FacadeMethod
             ' RunWorkerCompleted is raised on the thread that called RunWorkerAsync, so the labels
             ' are set on the UI thread.
             AddHandler bckWorker.RunWorkerCompleted, Sub(sender, args)
+                                                         If args.Error IsNot Nothing Then
+                                                             AlgoSingletonProducer.Handle(args.Error, Nothing, True, Nothing)
+                                                             Return
+                                                         End If
                                                          lblApplicationsInstalled.Visible = True
                                                          lblApplicationsInstalled.Text = FacadeCollection.m_CollectionItem & ": " & mockListener.ToString
                                                          lblWindowsUpdates.Visible = _TestsListener > 0
