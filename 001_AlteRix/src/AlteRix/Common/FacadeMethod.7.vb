@@ -158,12 +158,12 @@ Partial Public Class FacadeMethod
         End If
     End Sub
 
-    ''' <param name="groupName">system name of super tab. (not name)</param>
+    ''' <param name="groupName">group id of super tab. (not name)</param>
     ''' <param name="isVisible">true/false</param>
     ''' <param name="selectTab">Activate this tab or not</param>
     Private Sub SetSuperTabItemVisible(groupName As String, Optional isVisible As Boolean = True, Optional selectTab As Boolean = False)
 
-        Dim tabItem = superTab.Tabs.OfType(Of SuperTabItem).SingleOrDefault(Function(t) t.Name = groupName)
+        Dim tabItem = superTab.Tabs.OfType(Of SuperTabItem).SingleOrDefault(Function(t) t.Name = "TABGRP" & groupName)
         If tabItem IsNot Nothing Then
             If tabItem.Visible <> isVisible Then
                 ' If the tab being hidden is the selected one, selection moves to the installed
