@@ -280,7 +280,7 @@ Partial Public Class FacadeMethod
     End Sub
 
     Private Sub btnCQuickSupport_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCQuickSupport.Click
-        StartQuickUpdateLink()
+        If String.IsNullOrEmpty(InterruptMethod.WebHelpLink) Then StartQuickUpdateLink() Else StartQuickSupportLink()
     End Sub
 
     Private Sub btnCQuickHelp_Click(ByVal sender As Object, ByVal e As EventArgs)
