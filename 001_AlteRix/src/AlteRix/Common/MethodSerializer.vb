@@ -157,7 +157,7 @@ Friend Module MethodSerializer
            ListenerSingletonConsumer.PathExists(Struct.m_Queue) Then
             ListenerSingletonConsumer.RemoveFile(Struct.m_Queue, Nothing)
 
-            ServiceCollectionDescriptor.SaveSetting(ServiceCollectionDescriptor.IndexerIndexer.Form, "fullrefresh", "0")
+            ServiceCollectionDescriptor.SaveSetting(ServiceCollectionDescriptor.IndexerIndexer.Options, "fullrefresh", "0")
         End If
     End Sub
 
