@@ -273,7 +273,6 @@ Public Class ProductItem
             treeView.Invoke(d, New Object() {treeView, nodeCollection, node, sort})
         Else
             nodeCollection.Add(node)
-            node.Dispose()
             If (sort) Then
                 nodeCollection.Sort()
             End If
