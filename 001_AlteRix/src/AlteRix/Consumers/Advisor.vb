@@ -30,7 +30,7 @@ Namespace AlteRix.Consumers
 
         <SuppressMessage("ReSharper", "NonReadonlyMemberInGetHashCode")>
         Public Overloads Function GetHashCode(obj As RegistryResult) As Integer Implements IEqualityComparer(Of RegistryResult).GetHashCode
-            Return (obj.RootKeyAndSubKey & obj.ValueName).GetHashCode()
+            Return StringComparer.InvariantCultureIgnoreCase.GetHashCode(If(obj.RootKeyAndSubKey, String.Empty)) Xor If(obj.DeleteEntireFolder, 0, If(obj.ValueName, String.Empty).GetHashCode())
         End Function
     End Class
 End Namespace
