@@ -15,6 +15,9 @@ Friend Class ErrorCollection
     Private m_FirstSnapshotCreated As Date
 
     Public m_Snapshot As AlteRix.Properties.VisitorWrapperProperty
+
+    Private m_PreSnapshotFailed As Boolean
+
     Public Sub New()
 
         RequestSingletonConsumer.SetPublisher()
@@ -123,6 +126,7 @@ Friend Class ErrorCollection
             m_Snapshot.StartMonitor()
         Catch ex As Exception
             Producers.AlgoSingletonProducer.Handle(ex, Nothing, True, Nothing)
+            m_PreSnapshotFailed = True
         End Try
     End Sub
 
@@ -208,6 +212,10 @@ Friend Class ErrorCollection
     Private Sub FirstSnapshotDoWorkCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
 
         tmrSnapshot.Stop()
+        If m_PreSnapshotFailed Then
+            CloseMe()
+            Exit Sub
+        End If
         Common.ProductItem.SetControlText(lblAction, My.Resources.Pre_install_system_snapshot_cr, Nothing)
         Common.ProductItem.SetControlEnabled(btnOK, True)
         Common.ProductItem.SetControlVisible(ProgressBar, False)
