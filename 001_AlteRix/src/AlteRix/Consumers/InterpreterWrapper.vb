@@ -18,6 +18,10 @@ Namespace AlteRix.Consumers
         Private Shared Function RegNotifyChangeKeyValue(hKey As IntPtr, watchSubtree As Boolean, dwNotifyFilter As WorkflowManagementErrorCode,
             hEvent As IntPtr, fAsynchronous As Boolean) As Int32
         End Function
+
+        <DllImport("advapi32.dll", EntryPoint:="RegCloseKey", SetLastError:=True)>
+        Private Shared Function RegCloseKey(hKey As IntPtr) As Int32
+        End Function
 #End Region
 
         Public Event KeyChanged As EventHandler(Of DispatcherWrapper)
@@ -48,20 +52,21 @@ Namespace AlteRix.Consumers
                 ' new source and new tasks are created.
                 If _cancelSource IsNot Nothing AndAlso Not _cancelSource.IsCancellationRequested Then Return
                 _cancelSource = New CancellationTokenSource()
+                Dim token As CancellationToken = _cancelSource.Token
 
                 ' One task runs per watched key. Each task blocks inside the synchronous notify
                 ' call.
                 For Each item In _watchKeys
                     '仅在任务完成token发出停止信号时才退出线程
-                    Task.Factory.StartNew(Sub() WatchKey(item.Key, item.Value, _cancelSource.Token), Nothing,
-                        _cancelSource.Token)
+                    Task.Factory.StartNew(Sub() WatchKey(item.Key, item.Value, token), Nothing,
+                        token)
                 Next
             End SyncLock
         End Sub
 
         Public Sub StopWatcher()
-            SyncLock _stopLock
-                ' Start and Stop hold separate locks, so they do not exclude each other.
+            SyncLock _startLock
+                ' Start and Stop hold the same lock, so they exclude each other.
                 If _cancelSource Is Nothing OrElse _cancelSource.IsCancellationRequested Then Return
 
                 Using _cancelSource
@@ -100,6 +105,8 @@ Namespace AlteRix.Consumers
 
             Catch ex As Exception
                 AlgoSingletonProducer.Handle(ex, Nothing, True, Nothing)
+            Finally
+                If handle <> IntPtr.Zero Then RegCloseKey(handle)
             End Try
         End Sub
 
