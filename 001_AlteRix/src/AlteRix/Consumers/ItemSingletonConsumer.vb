@@ -33,7 +33,7 @@ Public NotInheritable Class ItemSingletonConsumer
                 Dim rect = Screen.FromPoint(point)
                 ' Centres the splash on the saved window rectangle, e.g. X 100, width 800, splash
                 ' width 246 gives 100 + 400 - 123 = 377.
-                If rect IsNot Nothing Then Me.Location = New Point(CInt(point.X + MappingItemStrategy.ToInt(FrmUninstall_Width) / 2 - Me.Width / 2), CInt(point.Y + MappingItemStrategy.ToInt(FrmUninstall_Height) / 2 - Me.Height / 2))
+                If rect IsNot Nothing AndAlso rect.Bounds.Contains(point) Then Me.Location = New Point(CInt(point.X + MappingItemStrategy.ToInt(FrmUninstall_Width) / 2 - Me.Width / 2), CInt(point.Y + MappingItemStrategy.ToInt(FrmUninstall_Height) / 2 - Me.Height / 2))
             End If
         Catch ex As Exception
             AlgoSingletonProducer.Handle(ex, Nothing, True, Nothing)
