@@ -265,9 +265,9 @@ Namespace AlteRix.Consumers
             Dim intMAXINT As Int64 = Int32.MaxValue
             intMAXINT = intMAXINT + Int32.MaxValue
             intMAXINT = intMAXINT + 1
-            ' The multiplier works out to 2147483647 + 2147483647 + 1 = 4294967295 and is applied
-            ' to the high word.
-            intNewLow = intMAXINT * longHigh
+            ' intMAXINT works out to 2147483647 + 2147483647 + 1 = 4294967295, so the high word is
+            ' multiplied by one more, 4294967296.
+            intNewLow = (intMAXINT + 1) * longHigh
             ' A low word read as signed is mapped back to its unsigned value, e.g. -1 gives
             ' 4294967295 + (-1 + 1) = 4294967295. The UInteger fields passed in are never
             ' negative.
@@ -320,7 +320,7 @@ Namespace AlteRix.Consumers
                             ' With no mask, an empty mask, or "*.*" in it, everything matches.
                             ' Otherwise each entry is tested against the patterns with the VB Like
                             ' operator. Directory names are filtered the same way.
-                            Dim matchesMask As Boolean = mask Is Nothing OrElse mask.Length = 0 OrElse mask.Any(Function(m) m = "*.*") OrElse mask.Any(Function(m) strFileName Like m)
+                            Dim matchesMask As Boolean = mask Is Nothing OrElse mask.Length = 0 OrElse mask.Any(Function(m) m = "*.*") OrElse mask.Any(Function(m) strFileName.ToLowerInvariant() Like m.ToLowerInvariant())
                             If (f._WatcherSerializer And IO.FileAttributes.Directory) <> 0 Then
                                 Dim strCurrent As String = (path + strFileName)
                                 If type = ColumnEncryptionKeyAlterType.Directories AndAlso matchesMask Then output.Add(strCurrent)
@@ -619,11 +619,11 @@ NextIteration:
                 If PathExists(path) Then
                     Return path
                 End If
-                If path.ToLower.Contains("%programfiles%") Then path = StrategySingletonProducer.ReadSpecification() & path.Substring(16)
+                If path.ToLower.Contains("%programfiles%") Then path = StrategySingletonProducer.ReadSpecification() & path.Substring(14)
                 If PathExists(path) Then
                     Return path
                 End If
-                If path.ToLower.Contains("%systemroot%") Then path = path.Replace("%systemroot%", StrategySingletonProducer.DefineWrapper())
+                If path.ToLower.Contains("%systemroot%") Then path = Replace(path, "%systemroot%", StrategySingletonProducer.DefineWrapper(), , , CompareMethod.Text)
                 Return path.Trim(""""c)
             Catch ex As Exception
                 AlgoSingletonProducer.Handle(ex, Nothing, True, Nothing)
@@ -760,6 +760,7 @@ NextIteration:
                     If appName.ContainsNoCase(GetFileName(file, True)) OrElse ProcDeSerializer.AreSimilar(appName, GetFileName(file, True), 0.6) Then
                         IconPtr = ExtractIcon(IntPtr.Zero, file, 0)
                         If IconPtr.ToInt64 > 0 Then
+                            DestroyIcon(IconPtr)
                             Return file
                         End If
                     End If
@@ -769,12 +770,14 @@ NextIteration:
                 For Each file As String In files.Where(Function(f) GetFileName(f).Substring(0, 1).Equals(temp, StringComparison.InvariantCultureIgnoreCase))
                     IconPtr = ExtractIcon(IntPtr.Zero, file, 0)
                     If IconPtr.ToInt64 > 0 Then
+                        DestroyIcon(IconPtr)
                         Return file
                     End If
                 Next
                 For Each file In files
                     IconPtr = ExtractIcon(IntPtr.Zero, file, 0)
                     If IconPtr.ToInt64 > 0 Then
+                        DestroyIcon(IconPtr)
                         Return file
                     End If
                 Next
@@ -785,6 +788,7 @@ NextIteration:
                 For Each file In files
                     IconPtr = ExtractIcon(IntPtr.Zero, file, 0)
                     If IconPtr.ToInt64 > 0 Then
+                        DestroyIcon(IconPtr)
                         Return file
                     End If
                 Next
@@ -825,7 +829,7 @@ NextIteration:
                     .WindowStyle = 1
                     .Description = String.Empty
                     .WorkingDirectory = folder
-                    .IconLocation = target
+                    .IconLocation = If(String.IsNullOrEmpty(iconfile), target, iconfile)
                     .Arguments = arguments
                     .Save()
                 End With
