@@ -29,8 +29,8 @@ Public Class PropertySingletonConsumer
         ' Apps with no location share the Nothing key, which gets the fallback title.
         If app.InstallLocation Is Nothing OrElse String.IsNullOrEmpty(app.InstallLocation) Then Return Nothing
 
-        ' Keeps the drive root, so the location must be at least three characters long.
-        Return app.InstallLocation.Substring(0, 3).ToUpperInvariant()
+        ' Keeps the drive root, or the whole location when it is shorter than three characters.
+        Return app.InstallLocation.Substring(0, Math.Min(3, app.InstallLocation.Length)).ToUpperInvariant()
     End Function
 
     Public Shared Function GetFormattedSize(o As Object) As String
@@ -78,6 +78,7 @@ Public Class PropertySingletonConsumer
         If groupKey Is Nothing Then Return FacadeCollection.RemoveItem()
 
         ' The drive is queried when the title is built, so sizes reflect its current state.
+        Try
         Dim drive As New System.IO.DriveInfo(groupKey.ToString())
         Dim name As String = drive.Name
         If Not String.IsNullOrEmpty(drive.VolumeLabel) Then name = name + " (" + drive.VolumeLabel + ")"
@@ -85,6 +86,11 @@ Public Class PropertySingletonConsumer
         Return String.Format("{0} " + My.Resources._0_Total_Size_1_Free_Space_2, name,
                              ListenerSingletonConsumer.FormatByteSize(drive.TotalSize, ""),
                              ListenerSingletonConsumer.FormatByteSize(drive.AvailableFreeSpace, ""))
+        Catch ex As Exception
+            AlgoSingletonProducer.Handle(ex, Nothing, True, Nothing)
+        End Try
+
+        Return FacadeCollection.RemoveItem()
     End Function
 
     Public Shared Function SizeGroupKeyToTitle(groupKey As Object) As String
