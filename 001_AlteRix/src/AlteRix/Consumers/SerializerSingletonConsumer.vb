@@ -64,7 +64,7 @@ Public Class SerializerSingletonConsumer
         If String.IsNullOrEmpty(searchStringString) Then
             result = True
         ElseIf MappingItemStrategy.IsPath(searchStringString) Then
-            result = app.InstallLocation.StartsWith(searchStringString, StringComparison.OrdinalIgnoreCase)
+            result = app.InstallLocation IsNot Nothing AndAlso app.InstallLocation.StartsWith(searchStringString, StringComparison.OrdinalIgnoreCase)
         Else
             result = app.Name.IndexOf(searchStringString, StringComparison.OrdinalIgnoreCase) >= 0
         End If
