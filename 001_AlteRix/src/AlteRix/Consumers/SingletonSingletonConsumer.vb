@@ -61,6 +61,7 @@ Public Class SingletonSingletonConsumer
                 If added = True AndAlso m_EditMode = True Then
                     Dim removed = Common.GetterCollection.RemovePathFromExceptions(fileResult.PathToFile)
                 End If
+                If added = False Then addFailed = True
             Else
                 ' Text is split at the first backslash, e.g. "HKCU\Software\X" gives root "HKCU"
                 ' and subkey "Software\X". Without a backslash, IndexOf returns -1 and Substring
@@ -81,10 +82,15 @@ Public Class SingletonSingletonConsumer
                         End If
                         ' Only registry entries set Result; the file branch leaves it Nothing.
                         Result = New RegistryResult(hkey, subKey, Nothing, "", "", False, "")
+                    Else
+                        addFailed = True
                     End If
+                Else
+                    addFailed = True
                 End If
             End If
         Catch ex As Exception
+            addFailed = True
             Producers.AlgoSingletonProducer.Handle(ex, Nothing, True, Nothing)
         End Try
         If addFailed = False Then
