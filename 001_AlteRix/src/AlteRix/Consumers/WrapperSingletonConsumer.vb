@@ -400,7 +400,8 @@ Namespace AlteRix.Consumers
                 keyNameOrValueItems = keyNameOrValueItems.Where(Function(m) m.Length >= 5).ToList()
 
                 ' Must run after every prefix scan above and before the SOFTWARE sweep. From here
-                ' on only the reduced drive-path set is matched and returned.
+                ' on the sweeps match only the reduced drive-path set, which is also returned.
+                Dim unfilteredComponentsLocations = componentsLocationCollection
                 componentsLocationCollection = FilterComponents(componentsLocationCollection)
 
                 ' Recursive sweep of all of SOFTWARE. Every value is tested by name, by data and
@@ -418,7 +419,7 @@ Namespace AlteRix.Consumers
                     Return componentsInstallerLeftovers
                 End If
 
-                Dim registryLocations As List(Of RegistryResult) = GetRegistryLocationsFromComponents(componentsLocationCollection, ownerSids)
+                Dim registryLocations As List(Of RegistryResult) = GetRegistryLocationsFromComponents(unfilteredComponentsLocations, ownerSids)
 
                 Dim componentsLeftovers = New List(Of RegistryResult)
                 ' Component keys are reported whole, keyed by component code, without the product
