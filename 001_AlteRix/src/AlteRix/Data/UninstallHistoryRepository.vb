@@ -15,6 +15,7 @@ Namespace AlteRix.Data
         Private UninstallHistory As New List(Of UninstallHistoryEntry)
         Private _isInitialized As Boolean
         Private _changesWereMade As Boolean
+        Private _historyLoadFailed As Boolean
 
         Public ReadOnly Property IsInitialized As Boolean
             Get
@@ -66,7 +67,9 @@ Namespace AlteRix.Data
                     If (Not String.IsNullOrEmpty(historyJson)) Then
                         UninstallHistory = JsonConvert.DeserializeObject(Of List(Of UninstallHistoryEntry))(historyJson)
                     End If
+                    _historyLoadFailed = False
                 Catch ex As Exception
+                    _historyLoadFailed = True
                     ErrorHandling.ErrorLog.Handle(ex, Nothing, True, Nothing)
                 End Try
             End If
@@ -101,9 +104,10 @@ Namespace AlteRix.Data
         End Sub
 
         Public Sub Save()
-            ' Skips the disk write when nothing changed since the last load or save.
+            ' Skips the disk write when nothing changed since the last load or save, or when the
+            ' existing file could not be loaded and would otherwise be overwritten.
             If Not _changesWereMade Then Return
-            _changesWereMade = False
+            If _historyLoadFailed Then Return
 
             ' Keeps only the newest 1000 entries by UninstallDate. For example, with 1005 entries
             ' the 5 oldest are dropped.
@@ -113,6 +117,7 @@ Namespace AlteRix.Data
 
             Dim s = JsonConvert.SerializeObject(UninstallHistory)
             File.WriteAllText(UninstallHistoryFile, s)
+            _changesWereMade = False
         End Sub
 
         ''' <summary>
