@@ -44,6 +44,7 @@ Friend Partial Class AttrCollectionDescriptor
 
     Private Sub OKButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles buttonOK.Click
 
+        Dim restoreOld As Boolean = False
         Try
 
             ' Indices 0 and 1 are the startup folders and 2 to 5 the registry keys, matching the
@@ -51,12 +52,13 @@ Friend Partial Class AttrCollectionDescriptor
             Dim isRegistryAutostart As Boolean = cmbStart.SelectedIndex >= 2 And cmbStart.SelectedIndex <= 5
 
             ' The old item is deleted before the new one is built. If building or enabling the new
-            ' one throws, the handler runs, the dialog stays open and the old item remains
-            ' deleted.
+            ' one throws, the old item is enabled again, the handler runs and the dialog stays
+            ' open.
             If Me.oldItem IsNot Nothing Then
                 Me.previousItem = Me.oldItem
                 'Disable the previous one and delete it
                 oldItem.Delete()
+                restoreOld = True
             End If
 
             'Add the new one
@@ -95,9 +97,18 @@ Friend Partial Class AttrCollectionDescriptor
                 Me.newItem.Enable()
             End If
 
+            restoreOld = False
             MessageWrapper.Add(Me.newItem)
             Close(True)
         Catch ex As Exception
+            If restoreOld Then
+                Try
+                    Me.oldItem.Enable()
+                    Me.previousItem = Nothing
+                Catch restoreEx As Exception
+                    AlgoSingletonProducer.Handle(restoreEx, Nothing, True, Nothing)
+                End Try
+            End If
             AlgoSingletonProducer.Handle(ex, Nothing, True, Nothing)
         End Try
     End Sub
