@@ -79,7 +79,7 @@ Friend Module IdentifierSerializer
                 End If
             Next
 
-            sb.AppendLine("<tr>")
+            sb.AppendLine("</tr>")
             index += 1
         Next
 
@@ -105,8 +105,10 @@ Friend Module IdentifierSerializer
         If app.HasIcon Then
             app.Icon32.Save(appIconPath, Imaging.ImageFormat.Png)
         Else
-            ' An empty path makes GetHeader fall back to its default logo path.
-            appIconPath = String.Empty
+            ' Without an icon the logo is written to the report folder and shown instead.
+            appIconPath = reportFilesDirectory & "\logo.png"
+            Dim logoWidth = ThreadDeSerializer.ScaleIntToCurrentDpi(48)
+            BridgeSingletonProducer.ResizeImage(My.Resources.logo_128_72, New Size(logoWidth, logoWidth)).Save(appIconPath, Imaging.ImageFormat.Png)
         End If
 
         Dim sb As New StringBuilder
