@@ -146,6 +146,10 @@ Friend Class ProductCollectionDescriptor
 #Region "Initialization"
 
     Private Sub FrmCleanUpFormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        If Not m_RoleMethod Is Nothing Then
+            m_RoleMethod.Stop()
+            m_RoleMethod.Dispose()
+        End If
         ' Hands back the same two callbacks given in FrmCleanUpShown before disposing the cleanup
         ' object.
         _ParserMethod.SortMethod(AddressOf AfterResultCleanup)
@@ -295,7 +299,7 @@ Friend Class ProductCollectionDescriptor
                                                       backGroundw.ReportProgress(0, String.Format("{0} {1}", My.Resources.Restore_point_is_beign_created, My.Resources.Please_wait))
                                                       Dim bCreatedRestorePoint As Boolean = MethodWrapperDeSerializer.CreateRestorePoint(String.Format("{0} {1}", My.Resources.Uninstall, _PolicyMethod.Name), True)
                                                       If Not bCreatedRestorePoint Then
-                                                          args.Cancel = True
+                                                          args.Cancel = False
                                                           args.Result = False
                                                           Return
                                                       End If
