@@ -104,13 +104,18 @@ Public Class TemplateCollectionDescriptor
         Dim processes As New List(Of Process)()
 
         ' Queries WMI for processes whose parent is process.Id.
-        Dim searcher As New ManagementObjectSearcher($"Select * From Win32_Process Where ParentProcessID={process.Id}")
-
-        For Each managementObj As ManagementObject In searcher.Get()
-            ' GetProcessById throws ArgumentException if a child exits between the query and this
-            ' lookup.
-            processes.Add(Diagnostics.Process.GetProcessById(Convert.ToInt32(managementObj("ProcessID"))))
-        Next
+        Using searcher As New ManagementObjectSearcher($"Select * From Win32_Process Where ParentProcessID={process.Id}")
+            Using results As ManagementObjectCollection = searcher.Get()
+                For Each managementObj As ManagementObject In results
+                    ' GetProcessById throws ArgumentException if a child exits between the query and this
+                    ' lookup.
+                    Try
+                        processes.Add(Diagnostics.Process.GetProcessById(Convert.ToInt32(managementObj("ProcessID"))))
+                    Catch ex As ArgumentException
+                    End Try
+                Next
+            End Using
+        End Using
         Return processes
 
     End Function
