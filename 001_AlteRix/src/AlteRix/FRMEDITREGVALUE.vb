@@ -87,13 +87,11 @@ Friend Class frmEditRegValue
     End Sub
 
     ''' <summary>
-    ''' TheNewValue keeps the last non-empty text, the same as TheNewName.
+    ''' TheNewValue follows the text exactly, so an empty box stores an empty value.
     ''' </summary>
     Private Sub txtValue_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtValue.TextChanged
         Try
-            If txtValue.Text <> "" Then
-                TheNewValue = txtValue.Text
-            End If
+            TheNewValue = txtValue.Text
 
 
         Catch ex As Exception
@@ -148,7 +146,9 @@ Friend Class frmEditRegValue
 
             ElseIf TheNewName <> Me.WhatValue And TheNewName <> "" And TheNewValue = Me.OrigValue Then
                 RegistryClasses.SetRegValue(Me.Hkey, Me.RegKeytoEdit, TheNewName, Me.OrigValue, RegistryValueTypes.REG_SZ)
-                RegistryClasses.DeleteRegValue(Me.Hkey, Me.RegKeytoEdit, Me.WhatValue)
+                If Not String.Equals(TheNewName, Me.WhatValue, StringComparison.OrdinalIgnoreCase) Then
+                    RegistryClasses.DeleteRegValue(Me.Hkey, Me.RegKeytoEdit, Me.WhatValue)
+                End If
 
             ElseIf TheNewName <> Me.WhatValue And OrigValue <> TheNewValue Then
                 RegistryClasses.SetRegValue(Me.Hkey, Me.RegKeytoEdit, TheNewName, TheNewValue, RegistryValueTypes.REG_SZ)
