@@ -135,6 +135,10 @@ Namespace AlteRix.Forms
     End Sub
 
     Private Sub CleanUpResultsForm_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+      If DeepThinkTimer IsNot Nothing Then
+        DeepThinkTimer.Stop()
+        DeepThinkTimer.Dispose()
+      End If
       RemoveHandler analysisUtil.AnalysisComplete, AddressOf analysEngine_AnalysisComplete
       RemoveHandler analysisUtil.CleanCanceled, AddressOf CancelCleanup
       analysisUtil.Dispose()
@@ -286,11 +290,9 @@ Namespace AlteRix.Forms
                                              Try
                                                If _createRestorePoint Then
                                                  worker.ReportProgress(0, $"{My.Resources.Restore_point_is_beign_created} {My.Resources.Please_wait}")
-                                                 ' With e.Cancel set, RunWorkerCompleted sees
-                                                 ' Cancelled and the run ends as canceled without any
-                                                 ' cleanup.
+                                                 ' With a False result, RunWorkerCompleted asks
+                                                 ' whether to continue without a restore point.
                                                  If Not RestorePointProvider.CreateRestorePoint($"{My.Resources.Uninstall} {_appToAnalyze.Name}", True) Then
-                                                   e.Cancel = True
                                                    e.Result = False
                                                    Return
                                                  End If
