@@ -57,6 +57,8 @@ Public Class FrmAddToExcludeList
                             ' a rejected add leaves it in place.
                             ExclusionRules.ExceptionChecker.RemovePathFromExceptions(DirectCast(mResult, FileResult).PathToFile)
                         End If
+                    Else
+                        hasError = True
                     End If
                 Else
                     ' Splits at the first backslash, e.g. "HKEY_CURRENT_USER\Software\App" gives
@@ -74,11 +76,14 @@ Public Class FrmAddToExcludeList
                         ' AddedExclusion is set only here, so it stays Nothing after a file
                         ' exclusion.
                         AddedExclusion = New RegistryResult(hkey, subkey, Nothing, "", "", False, "")
+                    Else
+                        hasError = True
                     End If
                 End If
             End If
         Catch ex As Exception
             ErrorHandling.ErrorLog.Handle(ex, Nothing, True, Nothing)
+            hasError = True
         End Try
         If Not hasError Then
             DialogResult = DialogResult.OK
