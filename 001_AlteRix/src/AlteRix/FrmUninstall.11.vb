@@ -373,7 +373,7 @@ Partial Public Class FrmUninstall
                         app.Publisher = newApp.Publisher
 
                         app.Icon32 = newApp.Icon32
-                        app.Icon16 = newApp.Icon32
+                        app.Icon16 = newApp.Icon16
 
                         app.InstallLocation = newApp.InstallLocation
                         app.InstalledDate = newApp.InstalledDate
@@ -624,7 +624,8 @@ Partial Public Class FrmUninstall
     ''' <returns>true if an argument was given, otherwise false</returns>
     Public Function ProcessCommandLine(ByVal lineArgs As String()) As Boolean
         ' With a single argument it becomes the command. With more than one, the first is dropped
-        ' and the rest are joined with spaces, e.g. {"a", "b", "c"} gives "b c".
+        ' and the rest are joined with spaces, e.g. {"a", "b", "c"} gives "b c". The app lookup
+        ' below takes all of them joined.
         Dim command As String = If((lineArgs IsNot Nothing AndAlso lineArgs.Length > 0),
                                    lineArgs(0),
                                    String.Empty)
@@ -656,7 +657,7 @@ Partial Public Class FrmUninstall
             Return True
         End If
 
-        UninstallFromCommandLine(command)
+        UninstallFromCommandLine(If(lineArgs.Length > 1, String.Join(" ", lineArgs), command))
 
 
         Return True
@@ -698,8 +699,8 @@ Partial Public Class FrmUninstall
     Private Sub UninstallFromCommandLine(ByVal pathToApp As String)
         Dim installLocation As String = pathToApp
 
-        ' This check is case-sensitive, so a name ending in ".LNK" is not resolved as a shortcut.
-        If installLocation.EndsWith(".lnk") Then
+        ' This check ignores case, so a name ending in ".LNK" is also resolved as a shortcut.
+        If installLocation.EndsWith(".lnk", StringComparison.InvariantCultureIgnoreCase) Then
             installLocation = SmartyFiles.GetTargetPath(installLocation, "")
         End If
         installLocation = SmartyFiles.GetPath(installLocation, False)
