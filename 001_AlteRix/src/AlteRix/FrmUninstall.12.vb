@@ -561,6 +561,7 @@ Partial Public Class FrmUninstall
             Next
             itemPanelSelectedApps.Refresh()
         Catch ex As Exception
+            ErrorHandling.ErrorLog.Handle(ex, Nothing, True, Nothing)
         End Try
     End Sub
 
