@@ -79,7 +79,7 @@ Partial Public Class FrmUninstall
             SetControlColors()
             SmartyFormStyles.SetTabStyle(superTab)
         Catch ex As Exception
-
+            ErrorLog.Handle(ex, Nothing, True, Nothing)
         End Try
     End Sub
 
@@ -383,7 +383,14 @@ Partial Public Class FrmUninstall
 
     Private Sub AfterRefreshDatesAndSizes(isFullRefresh As Boolean, silentRefresh As Boolean, appKeyToSelect As String)
         Try
-            If _hasChanges Then Return
+            If _hasChanges Then
+                TaskbarProgress.TaskbarHelper.SetState(TaskbarProgressBarState.NoProgress)
+                btnRefresh.Enabled = True
+                btnFullRefresh.Enabled = True
+                btnCRefresh.Enabled = True
+                ribbonHiddenComponents.Enabled = True
+                Return
+            End If
 
             ' The key is taken before the list is updated, so the current selection can be
             ' restored if no other app is picked.
