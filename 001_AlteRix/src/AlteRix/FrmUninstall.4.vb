@@ -151,7 +151,6 @@ Partial Public Class FrmUninstall
 
             footerWorker.ReportProgress(CircularProgress.Maximum, DpiScaler.GetImage("green_confirm", UiImageSize.Regular_32))
 
-            CircularProgress.IsRunning = False
             ' Result carries only desktop apps as new. Modern apps are handled in the repository
             ' above.
             args.Result = New AppRefreshResult(newDesktopApps.ToList(), removedApps)
@@ -209,8 +208,8 @@ Partial Public Class FrmUninstall
                                                                                                                             newDesktopApps.TryAdd(app.UniqueKey, app)
                                                                                                                         End If
 
-                                                                                                                        progressIndex += 1
-                                                                                                                        worker.ReportProgress(progressIndex)
+                                                                                                                        Dim currentIndex As Integer = Interlocked.Increment(progressIndex)
+                                                                                                                        worker.ReportProgress(currentIndex)
                                                                                                                     End Sub)
         Catch ex As Exception
             ErrorLog.Handle(ex, Nothing, True, Nothing)
@@ -259,6 +258,7 @@ Partial Public Class FrmUninstall
             End If
 
             TaskbarHelper.SetState(TaskbarProgressBarState.NoProgress)
+            CircularProgress.IsRunning = False
             CircularProgress.Visible = False
             CircularProgress.Value = 0
             picAppLogo.Visible = False
