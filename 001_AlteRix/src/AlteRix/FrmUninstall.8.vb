@@ -221,6 +221,7 @@ Namespace AlteRix
             Try
                 ' A help link containing "@" is taken as an e-mail address and opened with a
                 ' "mailto:" prefix.
+                If String.IsNullOrEmpty(SelectedApp.WebHelpLink) Then Exit Sub
                 If SelectedApp.WebHelpLink.Contains("@") Then
                     SmartyNet.ExecuteLink("mailto:" & SelectedApp.WebHelpLink)
                 Else
