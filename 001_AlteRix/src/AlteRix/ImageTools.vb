@@ -10,7 +10,7 @@ Public Class ImageTools
 
 #Region "API"
     Private Declare Function RemoveMenu Lib "user32" ( _
-    ByVal hMenu As IntPtr, ByVal nPosition As Integer, ByVal wFlags As Long) As IntPtr
+    ByVal hMenu As IntPtr, ByVal nPosition As Integer, ByVal wFlags As Integer) As IntPtr
 
     Private Declare Function GetSystemMenu Lib "user32" ( _
     ByVal hWnd As IntPtr, ByVal bRevert As Boolean) As IntPtr
@@ -39,6 +39,8 @@ Public Class ImageTools
     ''' <param name="iconIndex">Contains the index of the icon selected by the user in the filename returned.</param>
     ''' <returns>Dialog Result</returns>
     Public Shared Function ShowIconDialog(ByVal hwndOwner As IntPtr, ByRef iconfile As String, ByRef iconIndex As Integer) As DialogResult
+        ' The dialog needs a buffer of at least MAX_PATH (260) characters for the returned path.
+        iconfile = iconfile.PadRight(260, ControlChars.NullChar)
         ' The buffer length counts the terminating null.
         Dim nLen As Integer = iconfile.Length + 1
 
@@ -193,6 +195,7 @@ Public Class ImageTools
             sizeOfBitmap.Height = bitmap1.Height
             sizeOfBitmap.Width = bitmap1.Width
             Dim b As New Bitmap(bitmap1, sizeOfBitmap)
+            bitmap1.Dispose()
             ' Create 3rd image for result
             'Create graphic object to draw on third image
             Using g As Graphics = Graphics.FromImage(b)
