@@ -57,13 +57,18 @@ Public Class ServiceManager
         Dim result As New List(Of Diagnostics.Process)
         ' Uses WMI, since Process exposes no parent or child links. Children that exit before
         ' GetProcessById, or cannot be opened, are skipped.
-        Dim mos As New Management.ManagementObjectSearcher($"Select * From Win32_Process Where ParentProcessID={process.Id}")
-        For Each mo As Management.ManagementObject In mos.Get()
-            Try
-                result.Add(Diagnostics.Process.GetProcessById(Convert.ToInt32(mo("ProcessID"))))
-            Catch
-            End Try
-        Next
+        Using mos As New Management.ManagementObjectSearcher($"Select * From Win32_Process Where ParentProcessID={process.Id}")
+            Using moc As Management.ManagementObjectCollection = mos.Get()
+                For Each mo As Management.ManagementObject In moc
+                    Try
+                        result.Add(Diagnostics.Process.GetProcessById(Convert.ToInt32(mo("ProcessID"))))
+                    Catch
+                    Finally
+                        mo.Dispose()
+                    End Try
+                Next
+            End Using
+        End Using
         Return result
     End Function
 
