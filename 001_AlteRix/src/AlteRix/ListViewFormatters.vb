@@ -28,9 +28,9 @@ Public Class ListViewFormatters
         If app.InstallLocation Is Nothing OrElse String.IsNullOrEmpty(app.InstallLocation) Then
             Return Nothing
         Else
-            ' InstallLocation must have at least three characters. The drive root is kept, e.g.
+            ' At most the first three characters are kept as the drive root, e.g.
             ' "c:\Games\X" gives "C:\".
-            Return app.InstallLocation.Substring(0, 3).ToUpperInvariant()
+            Return app.InstallLocation.Substring(0, Math.Min(3, app.InstallLocation.Length)).ToUpperInvariant()
         End If
     End Function
 
@@ -90,18 +90,22 @@ Public Class ListViewFormatters
         If groupKey Is Nothing Then
             Return SmartyLang.NaMessage
         Else
-            ' DriveInfo reads live volume data. TotalSize and AvailableFreeSpace throw for a drive
-            ' that is not ready.
-            Dim d = New DriveInfo(groupKey.ToString())
-            Dim driveName As String = d.Name
+            ' DriveInfo reads live volume data. A key that is no drive, or a drive that is not
+            ' ready, throws, and the key itself becomes the title.
+            Try
+                Dim d = New DriveInfo(groupKey.ToString())
+                Dim driveName As String = d.Name
 
-            If Not String.IsNullOrEmpty(d.VolumeLabel) Then
-                driveName += " (" & d.VolumeLabel & ")"
-            End If
+                If Not String.IsNullOrEmpty(d.VolumeLabel) Then
+                    driveName += " (" & d.VolumeLabel & ")"
+                End If
 
-            ' The drive name fills {0}, so the resource's {1} and {2} receive total and free
-            ' space.
-            Return String.Format("{0} " & My.Resources._0_Total_Size_1_Free_Space_2, driveName, SmartyFiles.FormatByteSize(d.TotalSize, ""), SmartyFiles.FormatByteSize(d.AvailableFreeSpace, ""))
+                ' The drive name fills {0}, so the resource's {1} and {2} receive total and free
+                ' space.
+                Return String.Format("{0} " & My.Resources._0_Total_Size_1_Free_Space_2, driveName, SmartyFiles.FormatByteSize(d.TotalSize, ""), SmartyFiles.FormatByteSize(d.AvailableFreeSpace, ""))
+            Catch ex As Exception
+                Return groupKey.ToString()
+            End Try
         End If
     End Function
 
