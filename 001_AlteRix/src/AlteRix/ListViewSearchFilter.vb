@@ -29,7 +29,8 @@ Public Class ListViewStartupItemSearchFilter
 			shouldBeIncluded = True
 		ElseIf Not String.IsNullOrEmpty(uem.Name) Then
 			shouldBeIncluded = uem.Name.IndexOf(_filterString, StringComparison.OrdinalIgnoreCase) >= 0
-		ElseIf Not String.IsNullOrEmpty(uem.Target) Then
+		End If
+		If Not shouldBeIncluded AndAlso Not String.IsNullOrEmpty(uem.Target) Then
 			shouldBeIncluded = uem.Target.StartsWith(_filterString, StringComparison.OrdinalIgnoreCase)
 		End If
 		Return shouldBeIncluded
