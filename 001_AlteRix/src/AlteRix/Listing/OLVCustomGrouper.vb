@@ -20,6 +20,7 @@ Public Class OLVCustomGrouper
         ' Apps without an install location get a Nothing key, which DriveToTitle shows as Unknown.
         If lpath Is Nothing OrElse String.IsNullOrEmpty(lpath) Then Return Nothing
         ' Keeps the drive root, so "c:\Apps\x" gives "C:\".
+        If lpath.Length < 3 OrElse lpath(1) <> ":"c Then Return Nothing
         Return lpath.Substring(0, 3).ToUpperInvariant()
     End Function
 
@@ -69,6 +70,7 @@ Public Class OLVCustomGrouper
         ' Total and free space are read from the drive each time the title is built.
         Dim dri = New System.IO.DriveInfo(a.ToString)
         Dim volname As String = dri.Name
+        If Not dri.IsReady Then Return volname
         If Not String.IsNullOrEmpty(dri.VolumeLabel) Then volname &= " (" & dri.VolumeLabel & ")"
         Return String.Format("{0} " & My.Resources._0_Total_Size_1_Free_Space_2, volname, Utilities.FormatSize(CLng(dri.TotalSize)), Utilities.FormatSize(CLng(dri.AvailableFreeSpace)))
     End Function
