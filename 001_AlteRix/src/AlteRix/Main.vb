@@ -43,7 +43,7 @@ Partial Public Class Main
             If Not String.IsNullOrEmpty(Current_StyleV) AndAlso Not Current_StyleV.Contains("2007") Then
                 Dim BtnName As String = "btn" & Current_StyleV
                 If buttonChangeStyle.SubItems.Contains(BtnName) Then CType(buttonChangeStyle.SubItems(BtnName), DevComponents.DotNetBar.ButtonItem).Checked = True
-                ' Enum.Parse throws on a name that is not an eStyle member; the empty Catch below
+                ' Enum.Parse throws on a name that is not an eStyle member; the Catch below
                 ' then skips every remaining step, including the recolouring.
                 Current_Style = CType([Enum].Parse(GetType(eStyle), Current_StyleV), eStyle)
                 StyleManager.ChangeStyle(Current_Style, Color.Empty)
@@ -82,6 +82,7 @@ Partial Public Class Main
             CHANGE_ALL_COLORS(superTab)
 
         Catch ex As Exception
+            ErrorHandler.Current.Handle(ex)
         End Try
 
 
