@@ -125,7 +125,7 @@ Partial Public Class MainForm
                             focusApp = groupedApps.Items.Select(Function(item) item.RowObject).OfType(Of SmartyApp)().FirstOrDefault(Function(app) Not app.IsSystemComponent AndAlso Not app.IsWindowsUpdate)
                         End If
                     End If
-                    If focusApp Is Nothing Then
+                    If focusApp Is Nothing AndAlso result.ModifiedApps IsNot Nothing Then
                         focusApp = result.ModifiedApps.FirstOrDefault(Function(app) Not app.IsSystemComponent AndAlso Not app.IsWindowsUpdate)
                     End If
 
@@ -158,16 +158,17 @@ Partial Public Class MainForm
     Private Sub UpdateObjects(a As SmartyAppListLoader)
         Try
             ulist.BeginUpdate()
-            If a.ModifiedApps.Any Then
+            If a.ModifiedApps IsNot Nothing AndAlso a.ModifiedApps.Any Then
                 ulist.UpdateObjects(a.ModifiedApps)
             End If
 
             If a.RemovedApps.Any Then
                 ulist.RemoveObjects(a.RemovedApps)
             End If
-            ulist.EndUpdate()
         Catch ex As Exception
             Log.Handle(ex)
+        Finally
+            ulist.EndUpdate()
         End Try
     End Sub
     Private Sub ResetUIState()
