@@ -57,6 +57,7 @@ Friend Class AttrAnnotationManager
             End If
 
             ' Save new item
+            Try
             If isRegistryItem Then
 
                 Dim subKey As String = String.Empty
@@ -93,6 +94,11 @@ Friend Class AttrAnnotationManager
                 createdItem.Save()
 
             End If
+            Catch
+                ' Put the original entry back when the new one could not be saved.
+                If editItem IsNot Nothing Then editItem.Save()
+                Throw
+            End Try
 
             ' The item is registered only after Save has succeeded. A failure jumps to the handler
             ' and leaves the dialog open.
