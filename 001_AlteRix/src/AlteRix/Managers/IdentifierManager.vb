@@ -103,7 +103,10 @@ Public Module IdentifierManager
         If Resolver.MerchantThreadResolver.Exists(junctionPath) Then Throw New InvalidOperationException(FailedToDeleteTheJunctionPoint)
 
         ' Basically moving it back to its original location.
-        Return MoveDirectoryToNewLocation(targetPath, junctionPath, moveDirectoryUi)
+        If MoveDirectoryToNewLocation(targetPath, junctionPath, moveDirectoryUi) Then Return True
+        ' If the move back did not complete, the junction is created again so the original path still resolves.
+        If CollectionThread.PathExists(targetPath) AndAlso Not CollectionThread.PathExists(junctionPath) Then Resolver.MerchantThreadResolver.Create(junctionPath, targetPath, True)
+        Return False
     End Function
 
     ''' <summary>
