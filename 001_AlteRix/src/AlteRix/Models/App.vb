@@ -7,21 +7,21 @@ Namespace AlteRix.Models
         Implements IApp
 
 
-        Public Property Key As String Implements IApp.Key
-        Public Property Name As String Implements IApp.Name
-        Public Property Publisher As String Implements IApp.Publisher
-        Public Property Version As String Implements IApp.Version
-        Public Property InstallLocation As String Implements IApp.InstallLocation
-        Public Property WebInformationLink As String Implements IApp.WebInformationLink
-        Public Property UninstallCommand As String Implements IApp.UninstallCommand
+        <DataMember> Public Property Key As String Implements IApp.Key
+        <DataMember> Public Property Name As String Implements IApp.Name
+        <DataMember> Public Property Publisher As String Implements IApp.Publisher
+        <DataMember> Public Property Version As String Implements IApp.Version
+        <DataMember> Public Property InstallLocation As String Implements IApp.InstallLocation
+        <DataMember> Public Property WebInformationLink As String Implements IApp.WebInformationLink
+        <DataMember> Public Property UninstallCommand As String Implements IApp.UninstallCommand
         ''' <summary>
         ''' Nullable, so an app can have no install date.
         ''' </summary>
-        Public Property InstalledDate As Date? Implements IApp.InstalledDate
+        <DataMember> Public Property InstalledDate As Date? Implements IApp.InstalledDate
         ''' <summary>
         ''' Non-nullable, so it reads as Date.MinValue until it is set.
         ''' </summary>
-        Public Property UninstallDate As Date Implements IApp.UninstallDate
+        <DataMember> Public Property UninstallDate As Date Implements IApp.UninstallDate
 
         ''' <summary>
         ''' Both icons may stay Nothing; nothing here loads them.
