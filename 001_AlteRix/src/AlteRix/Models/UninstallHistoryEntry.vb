@@ -31,7 +31,7 @@ Namespace AlteRix.Models
         <JsonIgnore()>
         Public Property Icon16 As Image Implements IApp.Icon16
             Get
-                ' Decodes the bytes only on first read and returns the same Image after that.
+                ' Decodes the bytes only on first read and returns the same Image until it is set.
                 If _icon16 IsNot Nothing Then
                     Return _icon16
                 End If
@@ -40,6 +40,7 @@ Namespace AlteRix.Models
             End Get
             Set(value As Image)
                 SmallIconBytes = ImageToArray(value)
+                _icon16 = Nothing
             End Set
         End Property
 
@@ -59,6 +60,7 @@ Namespace AlteRix.Models
             End Get
             Set(value As Image)
                 BigIconBytes = ImageToArray(value)
+                _icon32 = Nothing
             End Set
         End Property
 
