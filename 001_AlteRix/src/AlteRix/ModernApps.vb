@@ -308,14 +308,13 @@ Namespace AlteRix
                     ' exception is logged and the result stays empty.
                     base = fileName.Substring(0, fileName.Length - 4)
                     fileExt = fileName.Substring(fileName.Length - 3)
-                    Dim scale150 = String.Format("{0}.scale-150.{1}", base, fileExt)
                     Dim dir As String = SmartyFiles.GetDirectoryName(logo)
                     Dim dirNEW As String = String.Format("{0}\{1}", directory, dir)
                     ' A logo folder that is not under Assets is also looked for beneath Assets.
                     If Not dir.StartsWith("Assets") AndAlso SmartyFiles.PathExists(String.Format("{0}\Assets\{1}", directory, dir)) Then dirNEW = String.Format("{0}\Assets\{1}", directory, dir)
                     If SmartyFiles.PathExists(dirNEW) Then
                         For size As Double = 100 To 400 Step 25
-                            Dim pLogoNew = String.Format("{0}\{1}", dirNEW, scale150)
+                            Dim pLogoNew = String.Format("{0}\{1}.scale-{2}.{3}", dirNEW, base, CInt(size), fileExt)
                             If SmartyFiles.PathExists(pLogoNew) Then
                                 Return pLogoNew
                             End If
