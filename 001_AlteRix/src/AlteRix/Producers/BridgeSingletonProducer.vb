@@ -11,7 +11,7 @@ Namespace AlteRix.Producers
 ''' </summary>
 Public Class BridgeSingletonProducer
 
-    Private Declare Function RemoveMenu Lib "user32" (ByVal hMenu As IntPtr, ByVal nPosition As Integer, ByVal wFlags As Long) As IntPtr
+    Private Declare Function RemoveMenu Lib "user32" (ByVal hMenu As IntPtr, ByVal nPosition As Integer, ByVal wFlags As Integer) As IntPtr
     Private Declare Function GetSystemMenu Lib "user32" (ByVal hWnd As IntPtr, ByVal bRevert As Boolean) As IntPtr
     Private Declare Function GetMenuItemCount Lib "user32" (ByVal hMenu As IntPtr) As Integer
     Private Declare Function DrawMenuBar Lib "user32" (ByVal hwnd As IntPtr) As Boolean
@@ -167,6 +167,7 @@ Public Class BridgeSingletonProducer
             myImageSize.Height = myCleanImage.Height
             myImageSize.Width = myCleanImage.Width
             Dim myNewBitmap As Bitmap = New Bitmap(myCleanImage, myImageSize)
+            myCleanImage.Dispose()
 
             Using g As Graphics = Graphics.FromImage(myNewBitmap)
                 g.DrawImage(myImage, imagePosition)
