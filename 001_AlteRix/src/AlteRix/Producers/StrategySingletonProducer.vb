@@ -367,9 +367,9 @@ Namespace AlteRix.Library
                 ' The Temp folder under Windows, for example "C:\Windows\Temp".
                 Temp = Windows & "\Temp"
                 _ProgramFiles = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles)
-                ' Derived by suffix, so "C:\Program Files" gives "C:\Program Files (x86)". It is
+                ' Taken from the system, so it is right whichever folder ProgramFiles names. It is
                 ' added to All whether or not that folder exists.
-                _ProgramFilesX86 = _ProgramFiles & " (x86)"
+                _ProgramFilesX86 = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFilesX86)
                 _LocalApps = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\Apps"
                 ' SpecialFolder has no Downloads value, so the path is built from the profile, for
                 ' example "C:\Users\x\Downloads".
@@ -447,7 +447,7 @@ Namespace AlteRix.Library
 
         ''' <summary>
         ''' Maps a known-folder identifier, written without braces as in the cases below, to a path
-        ''' set by Init. An unknown identifier gives String.Empty. Before Init, results are Nothing
+        ''' set by Init. An unknown identifier gives String.Empty. Before Init, most results are Nothing
         ''' or a bare suffix such as "\Common Files".
         ''' </summary>
         Public Shared Function GetPathFromGuid(ByVal guid As String) As String
@@ -465,11 +465,11 @@ Namespace AlteRix.Library
                     Return Desktop
                 Case "FDD39AD0-238F-46AF-ADB4-6C85480369C7"
                     Return Documents
-                ' This identifier and the next both resolve to AppData.
+                ' Local application data is read directly, as no property stores it.
                 Case "F1B32785-6FBA-4FCF-9D55-7B8E7F157091"
-                    Return AppData
+                    Return Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
                 Case "62AB5D82-FDC1-4DC3-A9DD-070D1D495D97"
-                    Return AppData
+                    Return CommonAppData
                 Case "905E63B6-C1BF-494E-B29C-65B732D3D21A"
                     Return ProgramFiles
                 ' Several identifiers share a path here, so changing one target may call for
@@ -493,7 +493,7 @@ Namespace AlteRix.Library
                 Case "1AC14E77-02E7-4E5D-B744-2EB1AE5198B7"
                     Return SystemFolder
                 Case "D65231B0-B2F1-4857-A4CE-A8E7C6EA7D27"
-                    Return SystemFolder
+                    Return Environment.GetFolderPath(Environment.SpecialFolder.SystemX86)
                 Case "F38BF404-1D43-42F2-9305-67DE0B28FC23"
                     Return Windows
             End Select
