@@ -90,7 +90,11 @@ Public Module ValSingletonProducer
             Throw New InvalidOperationException(My.Resources.Resources.FailedToDeleteTheJunctionPoint)
         End If
 
-        Return MoveDirectoryToNewLocation(targetLocation, junctionPath, moveDirectoryUi)
+        Dim movedBack As Boolean = MoveDirectoryToNewLocation(targetLocation, junctionPath, moveDirectoryUi)
+        If Not movedBack AndAlso Not Consumers.ListenerSingletonConsumer.PathExists(junctionPath) Then
+            Common.Broadcaster.Create(junctionPath, targetLocation, True)
+        End If
+        Return movedBack
     End Function
 
     ''' <summary>
@@ -134,7 +138,9 @@ Public Module ValSingletonProducer
             Dim executables As List(Of String) = Consumers.ListenerSingletonConsumer.GetFiles(sourcePath, "*.exe", System.IO.SearchOption.AllDirectories)
             If executables.Any() Then
                 For Each process As Process In Consumers.RecordSingletonConsumer.GetProcessesUsingFiles(executables)
-                    process.Kill()
+                    Using process
+                        process.Kill()
+                    End Using
                 Next
             End If
 
