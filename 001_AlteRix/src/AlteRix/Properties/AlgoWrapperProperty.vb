@@ -182,6 +182,7 @@ Friend Class AlgoWrapperProperty
                 StartExplorer(True)
             End If
         Catch ex As Exception
+            Producers.AlgoSingletonProducer.Handle(ex, Nothing, True, Nothing)
         End Try
     End Sub
 
@@ -190,9 +191,10 @@ Friend Class AlgoWrapperProperty
             ' /f /im ends every explorer.exe instance forcibly. The wait is capped at 5 seconds,
             ' so a hung taskkill does not block cleanup.
             Dim psi As New ProcessStartInfo("taskkill.exe", " /f /im explorer.exe") With {.WindowStyle = ProcessWindowStyle.Hidden}
-            Dim killer As New Process With {.StartInfo = psi}
-            killer.Start()
-            killer.WaitForExit(5000)
+            Using killer As New Process With {.StartInfo = psi}
+                killer.Start()
+                killer.WaitForExit(5000)
+            End Using
         Catch ex As Exception
         End Try
     End Sub
@@ -265,10 +267,10 @@ Friend Class AlgoWrapperProperty
                     file.Deleted = True
                 End If
 
-                explorerProcessModules.Clear()
                 _cleanedItems.Add(file)
                 RaiseEvent RemovingItem(file, _currentObjectProgress)
             Next
+            explorerProcessModules.Clear()
         Catch ex As Exception
             Producers.AlgoSingletonProducer.Handle(ex, Nothing, True, Nothing)
         Finally
@@ -293,7 +295,7 @@ Friend Class AlgoWrapperProperty
             Dim prs = Process.GetProcessesByName(name)
             Dim restart As Boolean = False
             For Each pp As Process In prs
-                If Not pp.ProcessName.Equals("AlteRix.exe", StringComparison.OrdinalIgnoreCase) Then
+                If Not pp.ProcessName.Equals(Path.GetFileNameWithoutExtension("AlteRix.exe"), StringComparison.OrdinalIgnoreCase) Then
                     pp.Kill()
                     restart = True
                 End If
@@ -347,7 +349,7 @@ Friend Class AlgoWrapperProperty
                 Dim servicename = reg.RegKey.Substring(reg.RegKey.LastIndexOf("\", StringComparison.Ordinal) + 1)
 
                 Try
-                    Dim sc = New ServiceProcess.ServiceController(servicename, ".")
+                    Using sc = New ServiceProcess.ServiceController(servicename, ".")
                     ' A running service that cannot be stopped is left for a reboot. A timeout
                     ' while stopping is recorded below, and deletion is still attempted.
                     If sc.Status = ServiceProcess.ServiceControllerStatus.Running Then
@@ -359,6 +361,7 @@ Friend Class AlgoWrapperProperty
                         End If
                     End If
                     sc.Close()
+                    End Using
                 Catch e As Exception
                     reg.AddDeleteException(New PathDeleteException("Service|" & servicename, e))
                 End Try
@@ -368,7 +371,7 @@ Friend Class AlgoWrapperProperty
                     ' The name is placed inside quotes on the sc.exe command line. A quote in the
                     ' name would split the argument, so such services are not deleted.
                     If Not servicename.Contains("""") Then
-                        Dim scExe As New Process()
+                        Using scExe As New Process()
                         With scExe.StartInfo
                             .WindowStyle = ProcessWindowStyle.Hidden
                             .CreateNoWindow = True
@@ -378,6 +381,7 @@ Friend Class AlgoWrapperProperty
                         End With
                         scExe.Start()
                         scExe.WaitForExit(10000)
+                        End Using
                     End If
                     If ListenerSingletonConsumer.PathExists(reg.ImagePath) Then
                         Dim ioex As Exception = Nothing
@@ -390,6 +394,7 @@ Friend Class AlgoWrapperProperty
                     reg.AddDeleteException(New PathDeleteException("Service|" & servicename, ex))
                 End Try
                 reg.Deleted = Not BridgeWrapperProperty.KeyExists(RegistryClasses.HKEY_LOCAL_MACHINE, reg.RegKey)
+                _cleanedItems.Add(reg)
                 RaiseEvent RemovingItem(reg, _currentObjectProgress)
             Next
         Catch ex As Exception
