@@ -301,10 +301,10 @@ Namespace AlteRix.Properties
             ByVal dwIndex As Int32,
             ByVal lpValueName As StringBuilder,
             ByRef lpcbValueName As Int32,
-            ByVal lpReserved As Int32,
-            ByVal lpType As Int32,
-            ByVal lpData As Int32,
-            ByVal lpcbData As Int32
+            ByVal lpReserved As IntPtr,
+            ByVal lpType As IntPtr,
+            ByVal lpData As IntPtr,
+            ByVal lpcbData As IntPtr
          ) As Integer
         End Function
 
@@ -408,11 +408,13 @@ Namespace AlteRix.Properties
                     Return
                 End If
                 'delete all empty parent subkey
+                If SubKey.LastIndexOf("\", StringComparison.Ordinal) < 0 Then Return
                 SubKey = SubKey.Substring(0, SubKey.LastIndexOf("\", StringComparison.Ordinal))
                 ' HasValues and HasKeys both report False for a key that cannot be opened. The
                 ' KeyExists check is what stops a missing parent from looking empty.
                 While Not HasValues(HKEY, SubKey) AndAlso Not HasKeys(HKEY, SubKey) AndAlso KeyExists(HKEY, SubKey)
                     DeleteKeyWithSubKeys(HKEY, SubKey)
+                    If SubKey.LastIndexOf("\", StringComparison.Ordinal) < 0 Then Exit While
                     SubKey = SubKey.Substring(0, SubKey.LastIndexOf("\", StringComparison.Ordinal))
                 End While
             Catch Ex As Exception
@@ -857,7 +859,7 @@ Namespace AlteRix.Properties
                     Dim nextKey As String = SubKey & "\" & value
                     ' Depth-first: each child's own subkeys are removed before the child, because
                     ' RegDeleteKey fails on a key with subkeys.
-                    retBool = DeleteSubkeys(HKEY, nextKey) AndAlso (RegDeleteKey(HKEY, nextKey) = 0)
+                    retBool = DeleteSubkeys(HKEY, nextKey) AndAlso (RegDeleteKey(HKEY, nextKey) = 0) AndAlso retBool
                 Next
                 Return retBool
             Catch Ex As Exception
@@ -967,7 +969,7 @@ Namespace AlteRix.Properties
                     ' The trailing zeros pass null for type and data, so only names are fetched. A
                     ' nonzero result ends the loop: ERROR_NO_MORE_ITEMS past the last value, or an
                     ' error for a name that does not fit the 256-character buffer.
-                    ReturnValue = RegEnumValue(SubKeyHandle, index, ValueSize, ValueSize.Capacity, 0, 0, 0, 0)
+                    ReturnValue = RegEnumValue(SubKeyHandle, index, ValueSize, ValueSize.Capacity, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero)
 
                     If ReturnValue = 0 Then
 
