@@ -26,7 +26,8 @@ Namespace AlteRix.Properties
 
         <SuppressMessage("ReSharper", "NonReadonlyMemberInGetHashCode")>
         Public Overloads Function GetHashCode(obj As FileResult) As Integer Implements IEqualityComparer(Of FileResult).GetHashCode
-            Return obj.Id.GetHashCode()
+            Dim pathHash As Integer = If(obj.PathToFile Is Nothing, 0, StringComparer.InvariantCultureIgnoreCase.GetHashCode(obj.PathToFile))
+            Return pathHash Xor obj.DeleteEntireFolder.GetHashCode()
         End Function
     End Class
 End Namespace
