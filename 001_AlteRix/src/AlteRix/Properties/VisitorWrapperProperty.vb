@@ -396,15 +396,17 @@ Friend Class VisitorWrapperProperty
 
 
             Dim baseNodeName As String = String.Empty
+            Dim segmentIndex As Integer = -1
 
             For Each subValue As String In subValues
 
 
                 If operationCanceled Then Exit Sub
                 Dim bInvalidEntry As Boolean = False
-                ' Compared by text, so a segment equal to the last one, like the first "a" in
-                ' "a\b\a", also counts as last.
-                Dim isLast As Boolean = (subValue = subValues(subValues.Length - 1))
+                ' Compared by position, so only the final segment counts as last, even when an
+                ' earlier one, like the first "a" in "a\b\a", has the same text.
+                segmentIndex += 1
+                Dim isLast As Boolean = (segmentIndex = subValues.Length - 1)
                 Dim itemNode As New Node
                 Dim nodeName As String = String.Empty
                 If baseNodeName = "" Then
@@ -678,16 +680,17 @@ Friend Class VisitorWrapperProperty
                     AndAlso MappingItemStrategy.ContainsNoCase(strEntry, "microsoft\windows\currentversion\uninstall\") _
                         And Not strEntry.Contains("\VALUENEXT>") Then
                     ApplicationRootKey = RegistryClasses.HKEY_LOCAL_MACHINE
-                    ' Every hive other than HKEY_CURRENT_USER, including HKEY_USERS, is recorded
-                    ' as HKEY_LOCAL_MACHINE.
+                    ' Every hive other than HKEY_CURRENT_USER and HKEY_USERS is recorded as
+                    ' HKEY_LOCAL_MACHINE.
                     If strEntry.StartsWith("HKEY_CURRENT_USER", StringComparison.InvariantCultureIgnoreCase) Then ApplicationRootKey = RegistryClasses.HKEY_CURRENT_USER
+                    If strEntry.StartsWith("HKEY_USERS\", StringComparison.InvariantCultureIgnoreCase) Then ApplicationRootKey = RegistryClasses.HKEY_USERS
                     ' Example:
                     ' "HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\Foo"
                     ' gives ApplicationKey "Foo" and ApplicationRegPath
                     ' "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall".
                     ApplicationKey = strEntry.Substring(strEntry.LastIndexOf("\", StringComparison.Ordinal) + 1)
 
-                    ApplicationRegPath = strEntry.Replace(ApplicationRootKey.ToString + "\", String.Empty).Replace("\" + ApplicationKey, String.Empty)
+                    ApplicationRegPath = strEntry.Substring(0, strEntry.LastIndexOf("\", StringComparison.Ordinal)).Replace(ApplicationRootKey.ToString + "\", String.Empty)
                     If Not String.IsNullOrEmpty(ApplicationKey) Then
                         ApplicationName = BridgeWrapperProperty.GetRegValue(ApplicationRootKey, ApplicationRegPath + "\" + ApplicationKey, "DisplayName", "", False).ToString
                         If String.IsNullOrEmpty(ApplicationName) Then ApplicationName = ApplicationKey
@@ -821,7 +824,7 @@ Friend Class VisitorWrapperProperty
             strSubKeys = BridgeWrapperProperty.EnumRegKeys(rootKey, subKey)
             If strSubKeys Is Nothing Then Exit Sub
             For Each strKeyName As String In strSubKeys
-                _fetchCount += 1
+                System.Threading.Interlocked.Increment(_fetchCount)
                 If operationCanceled Then
                     RaiseEvent SnapshotModified(Me, isAfterSnapshot, operationCanceled)
                     Exit Sub
