@@ -80,6 +80,12 @@ Namespace AlteRix.Registry
                     <[In]> fAsynchronous As Boolean) As Integer
         End Function
 
+        Private Const ERROR_KEY_DELETED As Integer = 1018
+
+        <DllImport("advapi32.dll", SetLastError:=True)>
+        Private Shared Function RegCloseKey(<[In]> hKey As IntPtr) As Integer
+        End Function
+
 #End Region
 
 #Region " Properties "
@@ -121,6 +127,7 @@ Namespace AlteRix.Registry
                 If cancelTokenSource_watcher IsNot Nothing AndAlso Not cancelTokenSource_watcher.IsCancellationRequested Then Return
 
                 cancelTokenSource_watcher = New CancellationTokenSource()
+                Dim token = cancelTokenSource_watcher.Token
 
                 For Each row As KeyValuePair(Of RegistryClasses, String) In _keysToWatch
                     ' Each task gets its own copy of the key pair.
@@ -128,9 +135,9 @@ Namespace AlteRix.Registry
                     ' If the token is already cancelled when the task is scheduled, the task does
                     ' not run.
                     Task.Factory.StartNew(
-                        Sub() WatchKey(key.Key, key.Value, cancelTokenSource_watcher.Token),
+                        Sub() WatchKey(key.Key, key.Value, token),
                         Nothing,
-                        cancelTokenSource_watcher.Token
+                        token
                     )
 
                 Next
@@ -162,10 +169,11 @@ Namespace AlteRix.Registry
         ''' </summary>
         Private Sub WatchKey(hKey As RegistryClasses, subKey As String, cancelToken As CancellationToken)
 
+            Dim regHandle As IntPtr = IntPtr.Zero
+
             Try
 
                 ' Open the key, exit out if unsuccessful
-                Dim regHandle As IntPtr
                 ' A key that cannot be opened is logged and skipped; the other keys keep being
                 ' watched.
                 Dim resultCode = RegOpenKeyEx(hKey, subKey, 0, CInt(RegistryRights.ReadKey), regHandle)
@@ -190,6 +198,15 @@ Namespace AlteRix.Registry
                     ' Checked after waking so no event is raised once stop was requested.
                     If cancelToken.IsCancellationRequested Then Exit Do
 
+                    ' A deleted key makes every further call fail at once.
+                    If resultCode = ERROR_KEY_DELETED Then
+                        ErrorLog.Handle(
+                            New Exception(String.Format("Unable to watch key {0}\{1}", hKey, subKey)),
+                            Nothing, True, Nothing
+                        )
+                        Exit Do
+                    End If
+
                     If resultCode = 0 AndAlso EventsEnabled Then
                         RaiseEvent KeyChanged(Me, New RegistryWatcherEventArgs(subKey))
                     End If
@@ -199,6 +216,8 @@ Namespace AlteRix.Registry
             Catch ex As Exception
                 ' Any exception is logged and ends watching of this key only.
                 ErrorLog.Handle(ex, Nothing, True, Nothing)
+            Finally
+                If regHandle <> IntPtr.Zero Then RegCloseKey(regHandle)
             End Try
 
         End Sub
