@@ -48,6 +48,7 @@ Partial Class CodeAttr
             If Not FillMethod() And analyzedApp.HasSnapshot Then
                 analysisResults = LoadSnapshot(analyzedApp)
                 ReportResults(worker, interceptorAttr.Token)
+                Exit Sub
             End If
 
             Dim other = StructManager.GetOtherAppsOnPath(analyzedApp, analyzedApp.InstallLocation)
