@@ -401,6 +401,7 @@ Partial Class CodeAttr
                                 ' On cancel, every tracked process is killed and e.Cancel is set.
                                 ' The Finally block still resets the taskbar state.
                                 processes.ForEach(Sub(p) TryKill(p))
+                                processes.ForEach(Sub(p) p.Dispose())
                                 e.Cancel = True
                                 Return
                             End If
@@ -414,6 +415,7 @@ Partial Class CodeAttr
                         End While
                         sw.Stop()
                     End If
+                    processes.ForEach(Sub(p) p.Dispose())
                     ' Windows updates and modern apps get no cleanup step. The form either closes
                     ' or moves to the next app.
                     If app.IsWindowsUpdate OrElse app.IsModernApp Then
