@@ -24,15 +24,12 @@ Namespace AlteRix.Resolver
         Public Function Compare(x As Object,
                                 y As Object) As Int32 _
             Implements IComparer.Compare
-            ' Stays -1 if the cast or the sub-item lookup throws, so such a pair always reports x
-            ' before y.
-            Dim result As Integer = -1
+            ' Stays 0 if the comparison throws, so such a pair reports the items as equal.
+            Dim result As Integer = 0
 
             Try
-                Dim textX As String = DirectCast(x, ListViewItem) _
-                    .SubItems(m_Column).Text
-                Dim textY As String = DirectCast(y, ListViewItem) _
-                    .SubItems(m_Column).Text
+                Dim textX As String = ColumnText(x)
+                Dim textY As String = ColumnText(y)
 
 
                 Dim decimalX As Decimal
@@ -66,6 +63,15 @@ Namespace AlteRix.Resolver
             End Try
 
             Return result
+        End Function
+
+        ' Text of the sorted column, or an empty string when the object is not an item
+        ' or has no sub-item for that column.
+        Private Function ColumnText(item As Object) As String
+            Dim listItem As ListViewItem = TryCast(item, ListViewItem)
+            If listItem Is Nothing OrElse m_Column >= listItem.SubItems.Count Then _
+                Return String.Empty
+            Return listItem.SubItems(m_Column).Text
         End Function
     End Class
 End Namespace
