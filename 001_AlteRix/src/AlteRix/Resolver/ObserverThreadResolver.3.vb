@@ -331,7 +331,10 @@ Partial Public Class ObserverThreadResolver
                 End Sub
 
             AddHandler m_VisitorConfiguration.RunWorkerCompleted,
-                Sub() AfterRefreshDatesAndSizes(isFullRefresh, silentRefresh, appKeyToSelect)
+                Sub(sender As Object, e As RunWorkerCompletedEventArgs)
+                    If e.Error IsNot Nothing Then AnnotationAnnotationManager.Handle(e.Error, Nothing, True, Nothing)
+                    AfterRefreshDatesAndSizes(isFullRefresh, silentRefresh, appKeyToSelect)
+                End Sub
 
 
             m_VisitorConfiguration.RunWorkerAsync()
