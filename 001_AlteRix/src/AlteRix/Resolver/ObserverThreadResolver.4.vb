@@ -200,9 +200,9 @@ Partial Public Class ObserverThreadResolver
 
             ' The final report sends the maximum so the progress ring completes and shows the
             ' confirmation image.
-            worker.ReportProgress(CircularProgress.Maximum, ConfigAnnotation.GetImage("green_confirm", ReferenceUpdateType.VeryLarge))
+            worker.ReportProgress(_progressMaximum, ConfigAnnotation.GetImage("green_confirm", ReferenceUpdateType.VeryLarge))
 
-            CircularProgress.IsRunning = False
+            CircularProgress.Invoke(New Action(Sub() CircularProgress.IsRunning = False))
             args.Result = New ProccesorAnnotation(newDesktopApps.ToList(), removedApps)
 
             If Not isFullRefresh Then
@@ -251,24 +251,24 @@ Partial Public Class ObserverThreadResolver
                     End If
 
                     Dim currentApp = StructManager.GetAppData(appKey)
-                    progressCounter += 1
+                    Dim currentProgress = Interlocked.Increment(progressCounter)
 
                     ' An app is dropped if an app already collected in this batch has the same key
                     ' or install location. The loop runs in parallel, so which of two duplicates
                     ' is kept depends on thread timing.
                     If currentApp Is Nothing OrElse newApps.Values.AsEnumerable().Any(Function(batchApp) _
-                        batchApp.InstallLocation = currentApp.InstallLocation OrElse batchApp.Key = currentApp.Key) Then
+                        (Not String.IsNullOrEmpty(currentApp.InstallLocation) AndAlso batchApp.InstallLocation = currentApp.InstallLocation) OrElse batchApp.Key = currentApp.Key) Then
 
                         ' Skipped keys still report progress, so the counter can reach the
                         ' maximum.
-                        worker.ReportProgress(progressCounter, currentApp)
+                        worker.ReportProgress(currentProgress, currentApp)
 
                         Return
                     End If
 
                     newApps.TryAdd(currentApp.Key, currentApp)
 
-                    worker.ReportProgress(progressCounter, currentApp)
+                    worker.ReportProgress(currentProgress, currentApp)
                 End Sub)
         Catch ex As Exception
             AnnotationAnnotationManager.Handle(ex, Nothing, True, Nothing)
