@@ -31,11 +31,12 @@ Partial Public Class ObserverThreadResolver
                     final16 = app.Icon16
                 End If
 
-                ' Apps without their own icon use the generic "0" image, except in patch mode.
+                ' Apps without their own icon use the generic "0" image, or the Windows Update
+                ' "1" image, except in patch mode.
                 If app.HasIcon = False AndAlso isPatch = False Then
                     If app.IsWindowsUpdate Then
-                        final32 = imgBig.Images("0")
-                        final16 = imgSmall.Images("0")
+                        final32 = imgBig.Images("1")
+                        final16 = imgSmall.Images("1")
                     Else
                         final32 = imgBig.Images("0")
                         final16 = imgSmall.Images("0")
