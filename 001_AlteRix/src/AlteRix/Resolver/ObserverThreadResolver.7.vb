@@ -231,7 +231,7 @@ Partial Public Class ObserverThreadResolver
     End Sub
 
     Private Sub btnCQuickSupport_Click(sender As Object, e As EventArgs) Handles btnCQuickSupport.Click
-        StartQuickUpdateLink()
+        StartQuickSupportLink()
     End Sub
 
     Private Sub btnCQuickHelp_Click(sender As Object, e As EventArgs)
