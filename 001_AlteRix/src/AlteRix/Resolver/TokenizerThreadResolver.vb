@@ -92,7 +92,8 @@ Friend Class TokenizerThreadResolver
             Text = Common.Algo.CheckProxy.Info.Title
             ' The flag follows the switch only through ValueChanged, so it starts false here.
             _checkSecureDelete = False
-            switchSecureDelete.Value = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegHKLM, NameOf(My.Settings.CheckSecureDel)) = "1"
+            Dim checkSecureDel As String = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegHKLM, NameOf(My.Settings.CheckSecureDel))
+            switchSecureDelete.Value = checkSecureDel = "1" OrElse String.Equals(checkSecureDel, "True", StringComparison.OrdinalIgnoreCase)
             Dim restorPointOnUninstall As String = Managers.TokenAnnotationManager.GetSetting(Managers.TokenAnnotationManager.OperationType.RegHKLM, NameOf(My.Settings.RestorPointOnUninstall)).ToLowerInvariant
             ' A missing or empty setting counts as on, so restore points are made by default.
             switchCreateRestorePoint.Value = restorPointOnUninstall = "true" OrElse String.IsNullOrEmpty(restorPointOnUninstall)
