@@ -103,7 +103,7 @@ Friend Class WriterThreadResolver
     End Function
 
     Public Shared Function CommandLineToArgs(commandLine As String) As String()
-        PathGetArgsW(commandLine)
+        PathGetArgs(commandLine)
 
         Dim argc As Integer
         Dim argv As IntPtr = CommandLineToArgvW(commandLine, argc)
