@@ -231,7 +231,7 @@ Friend Class FrmGroup
         Try
             ' Enter in either text box submits, but only when the name box has text.
             If eventArgs.KeyCode = Keys.Enter Then
-                If Not String.IsNullOrEmpty(txtAdd.Text) Then
+                If Not String.IsNullOrWhiteSpace(txtAdd.Text) Then
                     OKButton_Click(OKButton, New EventArgs)
                 End If
             End If
