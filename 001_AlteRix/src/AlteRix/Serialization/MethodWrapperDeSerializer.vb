@@ -63,7 +63,7 @@ Friend Module MethodWrapperDeSerializer
     ''' ExitCode throws, and both callers' handlers turn that into False.
     ''' </summary>
     Private Function ExecuteCommand(appName As String, command As String) As Boolean
-        Dim p As New Process()
+        Using p As New Process()
         Dim psi As New ProcessStartInfo(appName, command)
         psi.UseShellExecute = False
         psi.RedirectStandardOutput = True
@@ -75,6 +75,7 @@ Friend Module MethodWrapperDeSerializer
         p.WaitForExit(180000)
 
         Return p.ExitCode = 0
+        End Using
     End Function
 
     Public Sub StartRestore()
@@ -95,7 +96,7 @@ Friend Module MethodWrapperDeSerializer
         Try
             ' /e with only a file name exports the whole registry, and it has the same
             ' three-minute limit as any other command.
-            Return ExecuteCommand("regedit", String.Format("/e ""{0}"" ", ServiceCollectionDescriptor.PushSingleton()))
+            Return ExecuteCommand("regedit", String.Format("/e ""{0}"" ", pathToFile))
         Catch ex As Exception
             AlgoSingletonProducer.Handle(ex, Nothing, True, Nothing)
         End Try
