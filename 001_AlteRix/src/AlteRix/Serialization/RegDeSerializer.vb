@@ -23,10 +23,10 @@ Namespace AlteRix.Serialization
             ' This builds the indirect-string form SHLoadIndirectString expects. Doubled braces
             ' are literal braces in String.Format, e.g. "@{C:\App\resources.pri?
             ' ms-resource:AppName}".
-            Dim constructedString = String.Format("@{{{0}? {1}}}", pathToPri, resourceKey)
+            Dim constructedString = String.Format("@{{{0}?{1}}}", pathToPri, resourceKey)
             Dim sb As StringBuilder = New StringBuilder(1024)
 
-            Dim result = SHLoadIndirectString(constructedString, sb, -1, IntPtr.Zero)
+            Dim result = SHLoadIndirectString(constructedString, sb, sb.Capacity, IntPtr.Zero)
 
             ' Any non-zero HRESULT is returned as Nothing, and callers treat that as "not
             ' resolved" and keep their fallback.
@@ -242,7 +242,11 @@ Namespace AlteRix.Serialization
                         ' Only the width is compared, so a logo is resized only when its width
                         ' differs from the system icon size.
                         If appLogoImage.Width <> SystemInformation.IconSize.Width Then
-                            appLogoImage = TryCast(BridgeSingletonProducer.ResizeImage(appLogoImage, SystemInformation.IconSize), Bitmap)
+                            Dim resizedImage = TryCast(BridgeSingletonProducer.ResizeImage(appLogoImage, SystemInformation.IconSize), Bitmap)
+                            If resizedImage IsNot appLogoImage Then
+                                appLogoImage.Dispose()
+                            End If
+                            appLogoImage = resizedImage
                         End If
 
                         Dim backgroundColorCheck As Boolean = False
@@ -256,7 +260,11 @@ Namespace AlteRix.Serialization
 
                         If appLogoImage IsNot Nothing Then
                             If backgroundColorCheck AndAlso backgroundColor.HasValue Then
-                                appLogoImage = BridgeSingletonProducer.ChangeBackColor(appLogoImage, backgroundColor.Value)
+                                Dim filledImage = BridgeSingletonProducer.ChangeBackColor(appLogoImage, backgroundColor.Value)
+                                If filledImage IsNot appLogoImage Then
+                                    appLogoImage.Dispose()
+                                End If
+                                appLogoImage = filledImage
                             End If
                         End If
 
