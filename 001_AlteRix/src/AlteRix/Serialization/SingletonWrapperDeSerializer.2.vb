@@ -137,7 +137,7 @@ Partial Friend Class SingletonWrapperDeSerializer
                 Return 2
             End If
             Try
-                Dim icon = Drawing.Icon.ExtractAssociatedIcon(fr.PathToFile)
+                Using icon = Drawing.Icon.ExtractAssociatedIcon(fr.PathToFile)
                 Dim iconName = icon.GetHashCode().ToString()
                 If Not imgList.Images.ContainsKey(iconName) Then
                     imgList.Images.Add(iconName, icon)
@@ -146,6 +146,7 @@ Partial Friend Class SingletonWrapperDeSerializer
                 Else
                     ir = imgList.Images.IndexOfKey(iconName)
                 End If
+                End Using
             Catch ex As Exception
 
                 ir = 1
