@@ -411,16 +411,18 @@ Namespace AlteRix.Serialization
 
                 'try to remove empty folders, only if the folder contains havebeen created to fit a subfolder
                 Dim depth As Integer = 0
+                Dim topNode As Node = parentNode
                 ' Climbs past unchecked folders that have at most one child. It stops at the first
                 ' ancestor that is checked, has several children, or is a "smarty" category node.
                 While Not upperNode.CheckBoxVisible AndAlso (Not upperNode.HasChildNodes OrElse upperNode.Nodes.Count = 1) AndAlso Not upperNode.Name.StartsWith("smarty")
+                    topNode = upperNode
                     upperNode = upperNode.Parent
                     depth += 1
                 End While
 
                 ' With depth 0 no ancestor qualified, so only the node itself is removed.
                 If depth >= 1 Then
-                    upperNode.Remove()
+                    topNode.Remove()
                 Else
                     parentNode.Remove()
                 End If
