@@ -33,12 +33,11 @@ Public Module SpecificationWrapperDeSerializer
         Try
             For Each p In GetPaths()
                 Dim remove As Boolean =
-                Not (Not Producers.ProxySingletonProducer.AppInRegistry(GetAppKey(p)) AndAlso
-                Not String.IsNullOrEmpty(p) AndAlso
-                Consumers.ListenerSingletonConsumer.PathExists(p) AndAlso
-                Consumers.ListenerSingletonConsumer.RemoveFile(p) AndAlso
-                Not Consumers.ListenerSingletonConsumer.DirectoryDelete(p)) OrElse
-                Consumers.ListenerSingletonConsumer.RemoveFile(p)
+                Producers.ProxySingletonProducer.AppInRegistry(GetAppKey(p)) OrElse
+                String.IsNullOrEmpty(p) OrElse
+                Not Consumers.ListenerSingletonConsumer.PathExists(p) OrElse
+                Consumers.ListenerSingletonConsumer.RemoveFile(p) OrElse
+                Consumers.ListenerSingletonConsumer.DirectoryDelete(p)
 
                 ' Entries not marked for removal stay listed and are checked again on the next
                 ' pass.
