@@ -2,7 +2,7 @@ Namespace AlteRix.Serialization
 Public Module TestsCollection
     Sub New()
         Consumers.RequestSingletonConsumer.SetPublisher()
-        Is32BitApp = Is64BitSystem()
+        Is32BitApp = Not Is64BitSystem()
     End Sub
 
     Private Function Is64BitSystem() As Boolean
