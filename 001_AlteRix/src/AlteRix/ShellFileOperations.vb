@@ -47,8 +47,7 @@ Partial Public Class FileOperationApiWrapper
             operation.wFunc = FileFuncFlags.FO_DELETE
             operation.pFrom = path & vbNullChar & vbNullChar
             operation.fFlags = flags
-            SHFileOperation(operation)
-            Return True
+            Return SHFileOperation(operation) = 0
         Catch ex As Exception
             Return False
         End Try
