@@ -7,8 +7,8 @@ Public Module Smarty64bit
     End Sub
 
     Private Function Is64BitSystem() As Boolean
-        ' True only in a 64-bit process; a 32-bit process on 64-bit Windows gives False.
-        Return IntPtr.Size = 8
+        ' True on 64-bit Windows, whether this process is 32-bit or 64-bit.
+        Return Environment.Is64BitOperatingSystem
     End Function
 End Module
 End Namespace
