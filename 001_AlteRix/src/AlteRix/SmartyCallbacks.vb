@@ -622,7 +622,6 @@ Namespace AlteRix
         treeView.Invoke(d, New Object() {treeView, nodeCollection, node, sort})
       Else
         nodeCollection.Add(node)
-        node.Dispose()
         If sort Then nodeCollection.Sort()
       End If
     End Sub
