@@ -42,7 +42,7 @@ Public Module SmartyDeleteLater
                 ' When any of these conditions fails, the entry counts as done and is dropped.
                 ' This includes paths whose app is still in the registry.
                 If Not inRegistry AndAlso Not String.IsNullOrEmpty(path) AndAlso SmartyFiles.PathExists(path) AndAlso
-                   SmartyFiles.RemoveFile(path, Nothing) AndAlso Not SmartyFiles.DirectoryDelete(path) Then
+                   (IO.File.Exists(path) OrElse Not SmartyFiles.DirectoryDelete(path)) Then
                     ok = SmartyFiles.RemoveFile(path, Nothing)
                 Else
                     ok = True
