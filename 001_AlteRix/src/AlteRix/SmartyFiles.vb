@@ -326,7 +326,7 @@ Public Class SmartyFiles
         Dim dmax As Long = Int32.MaxValue
         dmax += Int32.MaxValue
         dmax += 1
-        Dim dfHigh As Long = dmax * longHigh
+        Dim dfHigh As Long = (dmax + 1) * longHigh
         If (longLow < 0) Then
             Return dfHigh + (dmax + (longLow + 1))
         Else
@@ -579,7 +579,7 @@ Public Class SmartyFiles
         Dim t As String = sPath
         Try
             If t.ToLower.Contains("%programfiles%") Then
-                t = Replace(t, "%ProgramFiles%", Library.SpecialFolders.ProgramFiles)
+                t = Replace(t, "%ProgramFiles%", Library.SpecialFolders.ProgramFiles, 1, -1, CompareMethod.Text)
             End If
 
             If t.Contains(".exe") Then
@@ -612,12 +612,12 @@ Public Class SmartyFiles
         End If
         If path.StartsWith("{") Then
             path = path.Replace("{", "")
-            path = path.Replace("{", "")
+            path = path.Replace("}", "")
         End If
         If path.Contains("~") Then
             path = SmartyFiles.ToLongPathName(path)
         End If
-        If path.ContainsNoCase("%programfiles%") Then path = path.Replace("%programfiles%", Library.SpecialFolders.ProgramFiles)
+        If path.ContainsNoCase("%programfiles%") Then path = Replace(path, "%programfiles%", Library.SpecialFolders.ProgramFiles, 1, -1, CompareMethod.Text)
         ' Paths covered by an exclusion rule count as invalid.
         If (ExclusionRules.ExceptionChecker.FileItemIsException(path, True, False)) Then Return String.Empty
 
@@ -680,9 +680,9 @@ Public Class SmartyFiles
 
             path = path.Trim(""""c)
             If PathExists(path) Then Return path
-            If path.ToLower().Contains("%programfiles%") Then path = Library.SpecialFolders.ProgramFiles + path.Substring(16)
+            If path.ToLower().Contains("%programfiles%") Then path = Library.SpecialFolders.ProgramFiles + path.Substring(14)
             If PathExists(path) Then Return path
-            If path.ToLower().Contains("%systemroot%") Then path = path.Replace("%systemroot%", Library.SpecialFolders.Windows)
+            If path.ToLower().Contains("%systemroot%") Then path = Replace(path, "%systemroot%", Library.SpecialFolders.Windows, 1, -1, CompareMethod.Text)
             Return path.Trim(""""c)
         Catch ex As Exception
             ErrorLog.Handle(ex, Nothing, True, Nothing)
@@ -692,7 +692,7 @@ Public Class SmartyFiles
 
     Public Shared Function IsMorePath(ByRef path As String) As Integer
         If path.IndexOf(":\", StringComparison.Ordinal) <> path.LastIndexOf(":\", StringComparison.Ordinal) Then
-            Return path.LastIndexOf(path, StringComparison.Ordinal)
+            Return path.LastIndexOf(":\", StringComparison.Ordinal)
         Else
             Return 0
         End If
@@ -831,6 +831,7 @@ Public Class SmartyFiles
                 shortFileName = GetFileName(appFile, True)
                 If appName.ContainsNoCase(shortFileName) OrElse FuzzySearch.AreSimilar(appName, shortFileName, 0.6) Then
                     icon = ExtractIcon(IntPtr.Zero, appFile, 0)
+                    If Not icon.Equals(IntPtr.Zero) Then DestroyIcon(icon)
                     If icon.ToInt64 > 0 Then
                         Return appFile
                     End If
@@ -839,12 +840,14 @@ Public Class SmartyFiles
             Dim firstLetterOriginal As String = appName.Substring(0, 1)
             For Each s In files.Where(Function(f) GetFileName(f, False).Substring(0, 1).Equals(firstLetterOriginal, StringComparison.InvariantCultureIgnoreCase))
                 icon = ExtractIcon(IntPtr.Zero, s, 0)
+                If Not icon.Equals(IntPtr.Zero) Then DestroyIcon(icon)
                 If icon.ToInt64 > 0 Then
                     Return s
                 End If
             Next
             For Each f As String In files
                 icon = ExtractIcon(IntPtr.Zero, f, 0)
+                If Not icon.Equals(IntPtr.Zero) Then DestroyIcon(icon)
                 If icon.ToInt64 > 0 Then
                     Return f
                 End If
@@ -854,6 +857,7 @@ Public Class SmartyFiles
             files = GetFiles(pathToApp, New String() {"*.exe", "*.ico", "*.dll"}, IO.SearchOption.AllDirectories, 2)
             For Each f As String In files
                 icon = ExtractIcon(IntPtr.Zero, f, 0)
+                If Not icon.Equals(IntPtr.Zero) Then DestroyIcon(icon)
                 If icon.ToInt64 > 0 Then
                     Return f
                 End If
@@ -900,7 +904,7 @@ Public Class SmartyFiles
             file.Description = String.Empty
             ' The working folder is the shortcut's own folder, not the target's.
             file.WorkingDirectory = folder
-            file.IconLocation = target
+            file.IconLocation = If(String.IsNullOrEmpty(iconfile), target, iconfile)
             file.Arguments = arguments
             file.Save()
         Catch ex As Exception
@@ -940,9 +944,8 @@ Public Class SmartyFiles
     Public Shared Function GetUninstallExe(ByRef path As String) As String
         Try
             For Each apath In IO.Directory.GetFiles(path, "*.exe", IO.SearchOption.TopDirectoryOnly)
-                ' apath is a full path, so the match looks at the whole path, not only the file
-                ' name.
-                If apath.StartsWith("UNIN", StringComparison.InvariantCultureIgnoreCase) OrElse apath.ContainsNoCase("UNIN") Then Return apath
+                ' apath is a full path, so only its file name is matched, not the whole path.
+                If IO.Path.GetFileName(apath).StartsWith("UNIN", StringComparison.InvariantCultureIgnoreCase) OrElse IO.Path.GetFileName(apath).ContainsNoCase("UNIN") Then Return apath
             Next
         Catch ex As Exception
             ErrorLog.Handle(ex, Nothing, True, Nothing)
