@@ -20,7 +20,8 @@ Public Class SmartyNet
         Try
             ' The "open" verb hands the URL to the default browser. A show command of 1 is
             ' SW_SHOWNORMAL.
-            ShellExecute(0, "open", sLinkTo, "", 1, 1 )
+            Dim result As Integer = ShellExecute(0, "open", sLinkTo, "", Nothing, 1)
+            If result <= 32 Then Throw New InvalidOperationException("ShellExecute failed with code " & result.ToString() & ".")
         Catch ex As Exception
             ErrorHandling.ErrorLog.Handle(ex, Nothing, True, Nothing)
         End Try
@@ -28,7 +29,8 @@ Public Class SmartyNet
 
     Public Shared Sub ExecuteSupportUsLink()
         Try
-            ShellExecute(0, "open", "https://www.vendor.example/support-us.html", "", 1, 1)
+            Dim result As Integer = ShellExecute(0, "open", "https://www.vendor.example/support-us.html", "", Nothing, 1)
+            If result <= 32 Then Throw New InvalidOperationException("ShellExecute failed with code " & result.ToString() & ".")
         Catch ex As Exception
             ErrorHandling.ErrorLog.Handle(ex, Nothing, True, Nothing)
         End Try
