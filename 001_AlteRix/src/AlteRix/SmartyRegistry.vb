@@ -203,6 +203,7 @@ Public Class SmartyRegistry
                     result = RegSetValueEx(HKEY, ValueName, 0, ValueType, sValue, GetStringLength(sValue))
                 Case RegistryTypes.REG_MULTI_SZ
                     Dim sValue As String = ValueSetting.ToString
+                    If Not sValue.EndsWith(vbNullChar, StringComparison.Ordinal) Then sValue &= vbNullChar
                     result = RegSetValueEx(HKEY, ValueName, 0, ValueType, sValue, GetStringLength(sValue))
                 Case RegistryTypes.REG_EXPAND_SZ
                     Dim sValue As String = ValueSetting.ToString
@@ -414,7 +415,7 @@ Public Class SmartyRegistry
                 ' not shift the enumeration.
                 For Each item In ls
                     Dim newPath As String = SubKey + "\" + item
-                    result = DeleteSubkeys(HKEY, newPath) AndAlso (RegDeleteKey(HKEY, newPath) = 0)
+                    result = (DeleteSubkeys(HKEY, newPath) AndAlso (RegDeleteKey(HKEY, newPath) = 0)) AndAlso result
                 Next
                 Return result
             Else
@@ -593,7 +594,7 @@ Public Class SmartyRegistry
 
         Try
             index = 0
-            result = RegOpenKeyEx(HKEY, SubKey, 0, If(x64BitMode, &H13F, &H3F), handle)
+            result = RegOpenKeyEx(HKEY, SubKey, 0, If(x64BitMode, &H101, 1), handle)
             If (result <> 0) Then
                 GoTo Release
             End If
