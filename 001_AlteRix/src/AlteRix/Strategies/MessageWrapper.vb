@@ -117,7 +117,7 @@ Module MessageWrapper
         _items = New List(Of StartupItem)()
         LoadRegistryStartupItems(noIcons)
         LoadFolderStartupItems(noIcons)
-        LoadModernStartupItems(apps)
+        LoadModernStartupItems(apps, noIcons)
 
         ' With noIcons, the saved disabled items and the state-change handlers are both skipped.
         If noIcons Then
@@ -140,7 +140,7 @@ Module MessageWrapper
     Private Sub LoadModernStartupItems(apps As IEnumerable(Of SmartyApp), Optional noIcons As Boolean = False)
         ' AndAlso binds tighter than OrElse, so an app qualifies when it is a modern app with
         ' tasks, or when any of its sub-apps has tasks.
-        For Each app As SmartyApp In apps.Where(Function(a) a.IsModernApp AndAlso a.StartupTasks IsNot Nothing AndAlso a.StartupTasks?.Count > 0 OrElse a.SubApps IsNot Nothing AndAlso a.SubApps.Any(Function(s) s.StartupTasks.Count > 0))
+        For Each app As SmartyApp In apps.Where(Function(a) a.IsModernApp AndAlso a.StartupTasks IsNot Nothing AndAlso a.StartupTasks?.Count > 0 OrElse a.SubApps IsNot Nothing AndAlso a.SubApps.Any(Function(s) s.StartupTasks?.Count > 0))
             Dim appList As New List(Of SmartyApp)()
             If app.StartupTasks?.Count > 0 Then
                 appList.Add(app)
@@ -190,7 +190,7 @@ Module MessageWrapper
     End Sub
 
     ''' <summary>
-    ''' A disabled item is taken out of the list by key. The file of disabled items is written only
+    ''' A disabled item replaces any entry with the same key in the list. The file of disabled items is written only
     ''' when StartupApproved is not in use.
     ''' </summary>
     Private Sub ItemStateChanged(sender As Object, e As StructItemStrategy)
@@ -201,6 +201,7 @@ Module MessageWrapper
                 If existing IsNot Nothing Then
                     _items.Remove(existing)
                 End If
+                _items.Add(item)
         End Select
 
         If Not _supportsStartupApproved Then
