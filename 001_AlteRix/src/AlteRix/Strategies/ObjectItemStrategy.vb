@@ -136,7 +136,7 @@ Friend Class ObjectItemStrategy
 
             Me.SetTargetDirectory(result)
         Catch ex As Exception
-
+            Me.ShowError(My.Resources.ErrorText + ": " + ex.Message)
         End Try
     End Sub
 
@@ -148,7 +148,7 @@ Friend Class ObjectItemStrategy
     Private Sub SetTargetDirectory(targetPath As String)
         If Not String.IsNullOrEmpty(targetPath) Then
             Dim dirName = IO.Path.GetFileName(Me.textSourcePath.Text)
-            If Not targetPath.EndsWith(dirName, StringComparison.InvariantCultureIgnoreCase) Then
+            If Not String.Equals(IO.Path.GetFileName(targetPath.TrimEnd("\"c)), dirName, StringComparison.InvariantCultureIgnoreCase) Then
                 targetPath = IO.Path.Combine(targetPath, dirName)
             End If
 
@@ -220,13 +220,16 @@ Friend Class ObjectItemStrategy
     End Sub
 
     Private Sub SetOkButtonState()
-        ' A target that starts with the source is refused, so a folder is never moved into itself.
+        ' A target that is the source or lies inside it is refused, so a folder is never moved into itself.
         ' For example, source "C:\Games\Foo" and target "C:\Games\Foo\Sub" leave OK disabled.
-        buttonOk.Enabled = (Not String.IsNullOrEmpty(Me.textSourcePath.Text) AndAlso Not String.IsNullOrEmpty(Me.textTargetPath.Text) AndAlso Me.textTargetPath.Text.Length > 3 AndAlso Not Me.textTargetPath.Text.StartsWith(Me.textSourcePath.Text, StringComparison.InvariantCultureIgnoreCase) AndAlso ListenerSingletonConsumer.IsValidPath(Me.textTargetPath.Text))
+        buttonOk.Enabled = (Not String.IsNullOrEmpty(Me.textSourcePath.Text) AndAlso Not String.IsNullOrEmpty(Me.textTargetPath.Text) AndAlso Me.textTargetPath.Text.Length > 3 AndAlso Not (Me.textTargetPath.Text.TrimEnd("\"c) + "\").StartsWith(Me.textSourcePath.Text.TrimEnd("\"c) + "\", StringComparison.InvariantCultureIgnoreCase) AndAlso ListenerSingletonConsumer.IsValidPath(Me.textTargetPath.Text))
     End Sub
 
     Private Sub SetButtonState(isEnabled As Boolean)
         Me.buttonOk.Enabled = isEnabled AndAlso (Not String.IsNullOrEmpty(Me.textSourcePath.Text) AndAlso Not String.IsNullOrEmpty(Me.textTargetPath.Text) AndAlso Me.textTargetPath.Text.Length > 3 AndAlso Me.textTargetPath.Text.Substring(1, 2) = ":\")
+        If Me.buttonOk.Enabled Then
+            Me.textTargetPath_TextChanged(Me.textTargetPath, EventArgs.Empty)
+        End If
         Me.buttonCancel.Enabled = isEnabled
         Me.textTargetPath.Enabled = isEnabled
         Me.textSourcePath.Enabled = isEnabled
@@ -304,7 +307,7 @@ Friend Class ObjectItemStrategy
                                                   Return
                                               End If
 
-                                              Me._operationSucceeded = CType(ev.Result, Boolean)
+                                              Me._operationSucceeded = ev.Error Is Nothing AndAlso CType(ev.Result, Boolean)
                                               If Me._operationSucceeded Then
                                                   Me.ShowInfo(My.Resources.TheOperationCompletedSucessfully)
                                                   ' ShowInfo does not show the button itself;
