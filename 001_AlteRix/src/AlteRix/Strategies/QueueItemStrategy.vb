@@ -27,8 +27,9 @@ Public Class QueueItemStrategy
         Else
             If Not String.IsNullOrEmpty(info.Name) Then
                 result = info.Name.IndexOf(m_SearchString, StringComparison.OrdinalIgnoreCase) >= 0
-            ElseIf Not String.IsNullOrEmpty(info.Target) Then
-                result = info.Target.StartsWith(m_SearchString, StringComparison.OrdinalIgnoreCase)
+            End If
+            If Not result AndAlso Not String.IsNullOrEmpty(info.Target) Then
+                result = info.Target.IndexOf(m_SearchString, StringComparison.OrdinalIgnoreCase) >= 0
             End If
         End If
 
