@@ -38,7 +38,7 @@ Namespace AlteRix.Templates
             End If
             ' The first three characters form the drive group key, upper-cased so "c:\..." and
             ' "C:\..." share a group.
-            Return app.InstallLocation.Substring(0, 3).ToUpperInvariant()
+            Return app.InstallLocation.Substring(0, Math.Min(3, app.InstallLocation.Length)).ToUpperInvariant()
         End Function
 
         Public Shared Function GetFormattedSize(o As Object) As String
@@ -103,14 +103,18 @@ Namespace AlteRix.Templates
         Public Shared Function InstallLocationGroupKeyToTitle(groupKey As Object) As String
             If groupKey Is Nothing Then Return ConfigurationAnnotationManager.ViewAttr()
             ' Label, total size and free space are read from the drive each time a title is built.
-            Dim drive = New DriveInfo(groupKey.ToString())
-            Dim title = drive.Name
+            Try
+                Dim drive = New DriveInfo(groupKey.ToString())
+                Dim title = drive.Name
 
-            If Not String.IsNullOrEmpty(drive.VolumeLabel) Then _
-                title += " (" + drive.VolumeLabel + ")"
-            Return String.Format("{0} " & My.Resources._0_Total_Size_1_Free_Space_2, title,
-                                 CollectionThread.FormatByteSize(drive.TotalSize, ""),
-                                 CollectionThread.FormatByteSize(drive.AvailableFreeSpace, ""))
+                If Not String.IsNullOrEmpty(drive.VolumeLabel) Then _
+                    title += " (" + drive.VolumeLabel + ")"
+                Return String.Format("{0} " & My.Resources._0_Total_Size_1_Free_Space_2, title,
+                                     CollectionThread.FormatByteSize(drive.TotalSize, ""),
+                                     CollectionThread.FormatByteSize(drive.AvailableFreeSpace, ""))
+            Catch ex As Exception
+                Return groupKey.ToString()
+            End Try
         End Function
 
         Public Shared Function SizeGroupKeyToTitle(groupKey As Object) As String
