@@ -32,6 +32,7 @@ Module PrototypeFactoryTemplate
 
             ' Draw the image with the attributes object.
             Using g = Graphics.FromImage(grayscaleImage)
+                g.CompositingMode = System.Drawing.Drawing2D.CompositingMode.SourceCopy
                 g.DrawImage(grayscaleImage,
                     rec, ' destination rectangle
                     0, 0,     ' upper-left corner of source rectangle
