@@ -32,9 +32,6 @@ Public Class StateFactoryTemplate
 
 
     Private Sub FormUpdater_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        If identifierAnnotation Is Nothing Then
-            Exit Sub
-        End If
         ServerThread.SetButtonColorTable(buttonUpdate)
         buttonUpdate.Visible = False
         buttonUpdate.Text = My.Resources.Update
