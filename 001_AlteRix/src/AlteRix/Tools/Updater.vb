@@ -164,7 +164,7 @@ Public Class Updater
         IsBusy = False
     End Sub
 
-    Private Sub InstallUpdate(ByVal o As Object)
+    Private Async Sub InstallUpdate(ByVal o As Object)
         Try
             _updateProcess = New Process
             Dim si As ProcessStartInfo = _updateProcess.StartInfo
@@ -176,7 +176,8 @@ Public Class Updater
             OnInstalling()
             If _update.WaitForUpdateSetup Then
                 ' Waits at most 600000 ms, which is 10 minutes.
-                _updateProcess.WaitForExit(600000)
+                Dim proc As Process = _updateProcess
+                Await Task.Run(Sub() proc.WaitForExit(600000))
                 ' Exit code 0 is success; any other code becomes an ApplicationException that
                 ' carries the code.
                 If _updateProcess.ExitCode = 0 Then
