@@ -157,7 +157,7 @@ Module ShellHelper
             ' the flag stays at "1".
             If SmartyFiles.PathExists(AlteRix.Data.ApplicationsRepository.ApplicationDataFile) Then
                 SmartyFiles.RemoveFile(AlteRix.Data.ApplicationsRepository.ApplicationDataFile)
-                SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "fullrefresh", "0")
+                SmartySettings.SaveSetting(SmartySettings.SettingScope.GlobalUser, "fullrefresh", "0")
             End If
         End If
     End Sub
