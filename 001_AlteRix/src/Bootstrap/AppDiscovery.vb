@@ -206,7 +206,7 @@ Friend Module AppDiscovery
                 Else
                     ' This branch is only reached once newName has more than five characters, so
                     ' the Substring calls stay in range.
-                    If [Char].IsDigit(c) AndAlso Char.IsLetter(CChar(newName.Substring(newName.Length - 1))) AndAlso newName.Substring(newName.Length - 2) = " " Then newName = newName.Remove(newName.Length - 1)
+                    If [Char].IsDigit(c) AndAlso Char.IsLetter(CChar(newName.Substring(newName.Length - 1))) AndAlso newName.Substring(newName.Length - 2, 1) = " " Then newName = newName.Remove(newName.Length - 1)
                     ' A "(" within the first six characters is kept as text and does not start
                     ' skipping.
                     If CStr(c) = "(" Then ignore = True
@@ -915,7 +915,7 @@ Friend Module AppDiscovery
                                                            End If
                                                        End Sub)
 
-            If Not processedFolders.Any() Then
+            If processedFolders.Any() Then
                 Dim matchedFolders As New ConcurrentDictionary(Of String, Byte)
                 Parallel.ForEach(processedFolders.Keys.Where(Function(dir) dir.EndsWith(app.Name, StringComparison.InvariantCultureIgnoreCase) OrElse dir.EndsWith(cleanAppName, StringComparison.InvariantCultureIgnoreCase)), Sub(folder, state)
                                                                                                                                                                                                          If cancellationToken.IsCancellationRequested Then
@@ -1528,9 +1528,14 @@ Friend Module AppDiscovery
             ' .ico files are loaded and resized to 32 and 16 pixels, scaled for the current DPI.
             If pathToIcon.EndsWith("ico", StringComparison.InvariantCultureIgnoreCase) AndAlso PathExists(pathToIcon) Then
                 'load a app icon from a .ICO file'
-                Dim appIcon = Icon.ExtractAssociatedIcon(pathToIcon)
-                bigBitmap = ImageTools.ResizeImage(appIcon.ToBitmap, New Size(DisplayHelpers.DpiScaler.ScaleIntToCurrentDpi(32), DisplayHelpers.DpiScaler.ScaleIntToCurrentDpi(32)))
-                smallBitmap = ImageTools.ResizeImage(appIcon.ToBitmap, New Size(DisplayHelpers.DpiScaler.ScaleIntToCurrentDpi(16), DisplayHelpers.DpiScaler.ScaleIntToCurrentDpi(16)))
+                Using appIcon = Icon.ExtractAssociatedIcon(pathToIcon)
+                    Using bigSource = appIcon.ToBitmap
+                        bigBitmap = ImageTools.ResizeImage(bigSource, New Size(DisplayHelpers.DpiScaler.ScaleIntToCurrentDpi(32), DisplayHelpers.DpiScaler.ScaleIntToCurrentDpi(32)))
+                    End Using
+                    Using smallSource = appIcon.ToBitmap
+                        smallBitmap = ImageTools.ResizeImage(smallSource, New Size(DisplayHelpers.DpiScaler.ScaleIntToCurrentDpi(16), DisplayHelpers.DpiScaler.ScaleIntToCurrentDpi(16)))
+                    End Using
+                End Using
             Else
                 'load icon from file (exe, dll)'
                 Dim icons = ExtractIcons(pathToIcon, iconIndex)
@@ -1790,7 +1795,6 @@ Friend Module AppDiscovery
             Else
                 compressedKey = appKey
             End If
-            uninstallCommand.Substring(uninstallCommand.IndexOf("{"))
             Return GetRegValue(RegistryClasses.HKEY_CLASSES_ROOT, $"Installer\Products\{CompressGuid(compressedKey)}", "ProductIcon", "", False).ToString
         Catch ex As Exception
             ErrorLog.Handle(ex, Nothing, True, Nothing)
