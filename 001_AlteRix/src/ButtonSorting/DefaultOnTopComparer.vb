@@ -11,12 +11,12 @@ Class DefaultOnTopComparer
 	Public Function Compare(x As Object, y As Object) As Integer Implements IComparer.Compare
 		Dim i1 As ButtonItem = CType(x, ButtonItem)
 		Dim i2 As ButtonItem = CType(y, ButtonItem)
-		' A Nothing item on either side sorts first, returning -1.
+		' A Nothing item sorts first; two Nothing items are equal.
 		If i1 Is Nothing Then
-			Return -1
+			Return If(i2 Is Nothing, 0, -1)
 		End If
 		If i2 Is Nothing Then
-			Return -1
+			Return 1
 		End If
 		' Buttons tagged "$default$", in any case, go to the top, or to the bottom when
 		' defaultOnTop is False. Two defaults are equal. All other buttons sort by Text,
