@@ -170,9 +170,9 @@ Public Class Env
             Env.Temp = Windows & "\Temp"
 
             _programFiles = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles)
-            ' Derived by appending to the Program Files path, e.g. "C:\Program Files" becomes
-            ' "C:\Program Files (x86)". Nothing checks that this folder exists.
-            _programFilesX86 = _programFiles & " (x86)"
+            ' Asked from the shell, e.g. "C:\Program Files (x86)". Nothing checks that this
+            ' folder exists.
+            _programFilesX86 = GetSpecialFolder(CSIDL.CSIDL_PROGRAM_FILES_X86)
 
             ' ============== For Win10 =============
             _localApps = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\Apps"
@@ -183,7 +183,7 @@ Public Class Env
     End Sub
 
     ''' <summary>
-    ''' Maps a known-folder identifier to a path that Initialize has already worked out. The
+    ''' Maps a known-folder identifier to a path, mostly one that Initialize has already worked out. The
     ''' identifier must be given without braces, in the same form as the cases below. Unknown
     ''' identifiers return an empty string, and several identifiers share one path.
     ''' </summary>
@@ -202,9 +202,9 @@ Public Class Env
             Case "FDD39AD0-238F-46AF-ADB4-6C85480369C7"
                 Return Personal
             Case "F1B32785-6FBA-4FCF-9D55-7B8E7F157091"
-                Return AppData
+                Return Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
             Case "62AB5D82-FDC1-4DC3-A9DD-070D1D495D97"
-                Return AppData
+                Return CommonAppData
             Case "905E63B6-C1BF-494E-B29C-65B732D3D21A"
                 Return ProgramFiles
             Case "F7F1ED05-9F6D-47A2-AAAE-29D317C6F066"
