@@ -68,6 +68,10 @@ Namespace Cleanup
                     End If
                 Next
 
+                If isCancelled Then
+                    Return False
+                End If
+
                 filesEnum.Clear()
                 ' Recursive delete also removes anything left behind, including files that failed
                 ' to shred.
@@ -125,7 +129,7 @@ Namespace Cleanup
                                 Return False
                             End If
 
-                            If Not isDir Then
+                            If Not isDir AndAlso length > 0 Then
                                 progressValue = (x / length) * 100
                             End If
 
