@@ -23,11 +23,11 @@ Class CategoryComparer : Implements IComparer
         Dim objectY As ButtonItem = DirectCast(y, ButtonItem)
 
         If (objectX Is Nothing) Then
-            Return -1
+            Return If(objectY Is Nothing, 0, -1)
         End If
 
         If (objectY Is Nothing) Then
-            Return -1
+            Return 1
         End If
 
         ' The "$default$" tag is matched ignoring case. Two defaults compare equal.
