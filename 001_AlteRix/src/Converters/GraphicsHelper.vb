@@ -68,7 +68,6 @@ Public Class GraphicsHelper
             EnableMenuItem(GetSystemMenu(p, 0), 61536, &H0)
             K = GetSystemMenu(p, 0)
             Dim Ct As Integer = GetMenuItemCount(K)
-            RemoveMenu(K, Ct - 1, 1L)
 
 
             DrawMenuBar(p)
@@ -158,6 +157,7 @@ Public Class GraphicsHelper
             s.Width = K.Width
 
             Dim param As New Bitmap(K, s)
+            K.Dispose()
 
             Using gr As Graphics = Graphics.FromImage(param)
                 gr.DrawImage(o, ClipPosition)
