@@ -186,12 +186,14 @@ Public Module JunctionMover
         ' move its contents to the sourcePath again.
         If failed Then
             ' The target was empty before and now holds data, so the move stopped partway. The
-            ' data is moved back to the source path. Errors while moving back are ignored.
+            ' data is moved back to the source path. An error while moving back is thrown.
             If isSourceEmtpy AndAlso Helpers.FileHelper.GetDirectorySize(targetPath) > 0 Then
                 Try
                     ' Move the contents to target path
                     My.Computer.FileSystem.MoveDirectory(targetPath, sourcePath)
                 Catch es As Exception
+                    Throw New InvalidOperationException(String.Format(
+                                                        My.Resources.Resources.FailedToMoveDirectory0, targetPath), es)
                 End Try
             Else
                 ' The target already held data before this call, so nothing is moved back, to
@@ -220,7 +222,11 @@ Public Module JunctionMover
             If exePaths.Any() Then
                 For Each p As Process In Helpers.ProcessHelper.GetRunningProcesses(exePaths)
                     ' Kill ends the process at once, so any unsaved work in it is lost.
-                    p.Kill()
+                    Try
+                        p.Kill()
+                    Finally
+                        p.Dispose()
+                    End Try
                 Next
             End If
         Catch
