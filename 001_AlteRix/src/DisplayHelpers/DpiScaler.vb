@@ -51,7 +51,7 @@ Module DpiScaler
     End Function
     Private Function GetScalePercentsFromDpi(dpi As Single) As Integer
 
-        ' Only exact standard DPI values are mapped. Any other value, such as 168, falls back to
+        ' Only exact standard DPI values are mapped. Any other value falls back to
         ' 100.
         Select Case dpi
             Case 96.0F
@@ -60,10 +60,14 @@ Module DpiScaler
                 Return 125
             Case 144.0F
                 Return 150
+            Case 168.0F
+                Return 175
             Case 192.0F
                 Return 200
             Case 240.0F
                 Return 250
+            Case 288.0F
+                Return 300
             Case Else
                 Return 100
         End Select
@@ -107,9 +111,9 @@ Module DpiScaler
 
         sizedImage = ResourceImages.ResourceLoader.GetFromResource(imageKey)
 
-        ' The image is resized only when its stored width differs from the size's numeric value.
-        ' The result is square, with each side set to that value scaled to the current DPI.
-        If Not sizedImage Is Nothing AndAlso sizedImage.Size.Width <> CInt(imageSize) Then
+        ' The image is resized only when its stored width differs from the size's numeric value
+        ' scaled to the current DPI. The result is square, with each side set to that scaled value.
+        If Not sizedImage Is Nothing AndAlso sizedImage.Size.Width <> ScaleIntToCurrentDpi(CInt(imageSize)) Then
             Dim realisedSize As Integer = ScaleIntToCurrentDpi(imageSize)
             sizedImage = ImageTools.ResizeImage(sizedImage, New Size(realisedSize, realisedSize))
         End If
