@@ -36,6 +36,7 @@ Friend Class MDOLJKBILICMAGBBJONLKDEJGHFJDKPDJFGI
 
     Private Sub buttonOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles buttonOK.Click
+        Dim restoreOld As Boolean = False
         Try
             Dim RootKey As RegistryClasses = Nothing
             Dim SubKey As String = String.Empty
@@ -48,6 +49,7 @@ Friend Class MDOLJKBILICMAGBBJONLKDEJGHFJDKPDJFGI
             If EditingMode IsNot Nothing Then
                 _deletedItem = EditingMode
                 EditingMode.Delete()
+                restoreOld = True
             End If
 
 
@@ -83,11 +85,20 @@ Friend Class MDOLJKBILICMAGBBJONLKDEJGHFJDKPDJFGI
                 _newItem.Save()
             End If
 
+            restoreOld = False
             PercentageDisplay.InvokeAdded(_newItem)
             DialogResults(True)
 
         Catch ex As Exception
             ExceptionHandler.Handle(ex)
+            If restoreOld Then
+                Try
+                    EditingMode.Save()
+                    _deletedItem = Nothing
+                Catch restoreEx As Exception
+                    ExceptionHandler.Handle(restoreEx)
+                End Try
+            End If
         End Try
     End Sub
 
