@@ -42,18 +42,24 @@ Public Class ServiceProcessHelper
         If parentId <= 0 Then Return processList
         Try
             ' InvariantCulture keeps the number free of culture group separators in the WQL text.
-            Dim searcher As New ManagementObjectSearcher("SELECT * FROM Win32_Process WHERE ParentProcessID=" & parentId.ToString(System.Globalization.CultureInfo.InvariantCulture))
+            Using searcher As New ManagementObjectSearcher("SELECT * FROM Win32_Process WHERE ParentProcessID=" & parentId.ToString(System.Globalization.CultureInfo.InvariantCulture))
             If searcher Is Nothing Then Return processList
-            For Each mo As ManagementObject In searcher.[Get]()
+            Using results As ManagementObjectCollection = searcher.[Get]()
+            For Each mo As ManagementObject In results
                 ' For Win32_Process, Handle holds the process ID as text.
                 Dim targetProcess As Object = mo("Handle")
                 If targetProcess IsNot Nothing Then
-                    ' This throws if the child has already exited. The Catch then ends the loop
-                    ' and the list holds only the processes found so far.
-                    Dim targetProcessHandle As Process = Process.GetProcessById(CInt(targetProcess))
-                    If targetProcessHandle IsNot Nothing Then processList.Add(targetProcessHandle)
+                    ' This throws if the child has already exited. That child is skipped
+                    ' and the loop goes on with the remaining processes.
+                    Try
+                        Dim targetProcessHandle As Process = Process.GetProcessById(CInt(targetProcess))
+                        If targetProcessHandle IsNot Nothing Then processList.Add(targetProcessHandle)
+                    Catch exited As ArgumentException
+                    End Try
                 End If
             Next
+            End Using
+            End Using
         Catch ex As Exception
             ErrorHandler.Handle(ex)
         End Try
