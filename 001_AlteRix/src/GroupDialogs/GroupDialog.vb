@@ -184,7 +184,7 @@ Friend Class GroupDialog
     Private Sub txtAdd_KeyUp(ByVal eventSender As Object, ByVal eventArgs As KeyEventArgs) Handles txtAdd.KeyUp, textDescription.KeyUp
         Try
             If eventArgs.KeyCode = Keys.Enter Then
-                If Not String.IsNullOrEmpty(txtAdd.Text) Then OKButton_Click(OKButton, New EventArgs())
+                If Not String.IsNullOrWhiteSpace(txtAdd.Text) Then OKButton_Click(OKButton, New EventArgs())
             End If
         Catch ex As Exception
             ErrorHandling.ErrorLog.Handle(ex, Nothing, True, Nothing)
