@@ -102,13 +102,18 @@ g:
                 For Each nodeKey In localNodeTable.Keys
                     Dim parent As Node = GetNodeById(nodeKey)
                     Dim parentId As String = parentIdSelector.Invoke(CType(parent.Tag, T))
-                    If Not String.IsNullOrEmpty(parentId) Then
-                        ' An unknown parent id throws here, and the outer handler stops linking
-                        ' the remaining nodes.
-                        GetNodeById(parentId).Nodes.Add(parent)
-                    Else
-                        MyBase.Nodes.Add(parent)
-                    End If
+                    Try
+                        If Not String.IsNullOrEmpty(parentId) Then
+                            ' An unknown parent id throws here. That node is dropped from the
+                            ' lookup and the remaining nodes are still linked.
+                            GetNodeById(parentId).Nodes.Add(parent)
+                        Else
+                            MyBase.Nodes.Add(parent)
+                        End If
+                    Catch ex As KeyNotFoundException
+                        ExceptionHandler.Handle(ex) 'No biggie
+                        modelTable.Remove(nodeKey)
+                    End Try
                 Next
             Catch ex As Exception
                 ExceptionHandler.Handle(ex) 'No biggie
