@@ -38,14 +38,15 @@ Namespace HGKDLJCHEJFCNBHBIPMIEJGOFNCJGKGIAIEB
         Public Shared Sub SetVersionAndBuildDate()
             Try
 
-                ' Relative path, so it resolves against the current working directory; when it is
+                ' Path is taken from the application base directory, not the working directory; when it is
                 ' absent, Version falls back to 5.0.0.0.
-                If Not IO.File.Exists("AlteRix.exe") Then
+                Dim exePath As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AlteRix.exe")
+                If Not IO.File.Exists(exePath) Then
                     Version = New System.Version(5, 0, 0, 0)
                 Else
                     ' System.Version throws when ProductVersion is not purely dotted numbers; the
                     ' catch below then leaves Version and Build unchanged.
-                    Version = New System.Version(FileVersionInfo.GetVersionInfo("AlteRix.exe").ProductVersion)
+                    Version = New System.Version(FileVersionInfo.GetVersionInfo(exePath).ProductVersion)
                 End If
 
                 Dim filePath As String = AppPaths.GetDataFolder() & "\timestamp.dat"
