@@ -253,7 +253,7 @@ Partial Class COCDFIIBCCFGMOLABINNEENFPDMEHCDANNLP
 
             tmrSnapshot.Stop()
 
-            If Me.SnapshotProvider.isApplicationInstalled Then
+            If Not Me.SnapshotProvider.isApplicationInstalled Then
                 Me.lblAction.Text = My.Resources.Application_setup_is_not_detec
                 Me.lblAction.Image = getSmartyStudioImageList.Item("broken", ImageSize.Size32)
 
