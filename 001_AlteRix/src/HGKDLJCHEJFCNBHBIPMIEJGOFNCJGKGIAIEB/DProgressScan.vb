@@ -165,7 +165,7 @@ Partial Friend Class DProgressScan
             Try
                 ' A file that is missing or unreadable lands in the Catch and gets the fallback
                 ' image.
-                Dim iconInfo = Icon.ExtractAssociatedIcon(f.PathToFile)
+                Using iconInfo = Icon.ExtractAssociatedIcon(f.PathToFile)
 
                 ' Icons are cached in the image list under their hash code, so an icon already
                 ' added is reused instead of added again.
@@ -177,6 +177,7 @@ Partial Friend Class DProgressScan
                 GetResultImages().Images.Add(fileIconKey, iconInfo)
                 ' Add appends to the end, so the new icon's index is the last position.
                 Return GetResultImages().Images.Count - 1
+                End Using
             Catch
                 Return 1
             End Try
