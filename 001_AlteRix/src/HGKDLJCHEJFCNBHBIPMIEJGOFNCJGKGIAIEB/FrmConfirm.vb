@@ -40,8 +40,9 @@ Friend Class FrmConfirm
             Me.Text = My.Application.Info.Title
             ForceDeletion = False
 
-            ' Only the exact value "1" turns secure delete on.
-            Me.switchSecureDelete.Value = AppConfig.GetConfig(AppConfig.ConfigSection.General, "CheckSecureDel") = "1"
+            ' The value "1" or "true", in any case, turns secure delete on.
+            Dim secureDel As String = AppConfig.GetConfig(AppConfig.ConfigSection.General, "CheckSecureDel")
+            Me.switchSecureDelete.Value = secureDel = "1" OrElse String.Equals(secureDel, "true", StringComparison.OrdinalIgnoreCase)
 
             Dim pick As String = AppConfig.GetConfig(AppConfig.ConfigSection.General, "RestorPointOnUninstall").ToLowerInvariant()
             ' A missing or empty setting defaults to on. Otherwise only "true", in any case, turns
