@@ -137,7 +137,7 @@ Friend Module Globals
                 ' The error returned in ex is not checked, so the flag is reset whether the load
                 ' succeeded or not.
                 SettingsManager.LoadSettings(currentPath, ex)
-                SettingsStore.SetSetting(SettingsStore.StoreSection.Primary, "fullrefresh", "0")
+                SettingsStore.SetSetting(SettingsStore.StoreSection.Secondary, "fullrefresh", "0")
             End If
         End If
     End Sub
