@@ -85,7 +85,7 @@ Friend Module LJOAAHFLDHOEOOCDMNGJFLDMGAKBBKPDJLDD
                 html.AppendLine(GetCell(cellText, cellWidth))
             Next
 
-            html.AppendLine("<tr>")
+            html.AppendLine("</tr>")
             rowIndex += 1
         Next
 
@@ -112,8 +112,10 @@ Friend Module LJOAAHFLDHOEOOCDMNGJFLDMGAKBBKPDJLDD
         If app.HasIcon Then
             app.Icon32.Save(appIconPath, ImageFormat.Png)
         Else
-            ' An empty path makes GetReportHeader fall back to its default logo path.
-            appIconPath = String.Empty
+            ' Without a program icon, the product logo is saved in the files folder and shown instead.
+            appIconPath = filesFolder + "\logo.png"
+            Dim logoSize = GCDODLGJHMCCIGMIHCKCJBGNFKBPCGFPBMOG.CBMEEMNJCLLEBNMEEBEELDKBGCGCLEIBJJOK.IEIIKGOKNKIJDMPLGOEBOFFAHDJNFCGPMIPL(48)
+            OHNMAEJAIOLEOBCDKJCBJPKLJIFFJEGEHLOL.OEIFAGGCFJIMIENJDOGKHBBDDOFELABCMDJB(My.Resources.logo_128_72, New Size(logoSize, logoSize)).Save(appIconPath, ImageFormat.Png)
         End If
 
         Dim html = New StringBuilder()
