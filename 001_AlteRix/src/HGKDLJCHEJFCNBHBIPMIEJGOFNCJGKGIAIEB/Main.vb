@@ -41,6 +41,7 @@ Partial Public Class Main
         If ulist.SelectedObjects.Count = 1 Then
 
             textComments.Text = getSelectedApp.Comments
+            txtCommand.ButtonCustom.Enabled = True
 
             If ExpandablePanel.Expanded Then
 
@@ -81,18 +82,18 @@ Partial Public Class Main
                 ExpandablePanel.TitleStyle.BackgroundImagePosition = eBackgroundImagePosition.Left
 
                 Dim formattedString, appName, appVersion, appSize, webInfoLink As String
-                appName = getSelectedApp.Name
-                appVersion = getSelectedApp.Version
+                appName = System.Security.SecurityElement.Escape(getSelectedApp.Name)
+                appVersion = System.Security.SecurityElement.Escape(getSelectedApp.Version)
                 appSize = getSelectedApp.FormattedSize
                 webInfoLink = String.Empty
                 ' The href is what ExpandablePanel_MarkupLinkClick receives and opens.
-                If Not String.IsNullOrEmpty(getSelectedApp.WebInformationLink) Then webInfoLink = String.Concat("<a href=""", getSelectedApp.WebInformationLink, """ title=""", getSelectedApp.WebInformationLink, """>", defComputerTitleText, "</a>")
+                If Not String.IsNullOrEmpty(getSelectedApp.WebInformationLink) Then webInfoLink = String.Concat("<a href=""", System.Security.SecurityElement.Escape(getSelectedApp.WebInformationLink), """ title=""", System.Security.SecurityElement.Escape(getSelectedApp.WebInformationLink), """>", defComputerTitleText, "</a>")
                 ' Size is left out when it is empty or the not-available text, so no stray spacing
                 ' appears.
                 formattedString = String.Concat("<div><b>", appName, "&nbsp;&nbsp;&nbsp;", If(appSize <> String.Empty AndAlso appSize <> My.Resources.n_a, String.Concat(appSize, "&nbsp;&nbsp;&nbsp;"), String.Empty), appVersion, "</b>&nbsp;&nbsp;&nbsp;", webInfoLink)
 
                 ' The title is DotNetBar markup. The div opened in formattedString is closed here.
-                ExpandablePanel.TitleText = String.Concat(formattedString, "&nbsp;&nbsp;&nbsp;", getSelectedApp.Comments, "</div>")
+                ExpandablePanel.TitleText = String.Concat(formattedString, "&nbsp;&nbsp;&nbsp;", System.Security.SecurityElement.Escape(getSelectedApp.Comments), "</div>")
 
             End If
 
