@@ -36,6 +36,7 @@ Partial Public Class OOJHDKIDLMJLEIKAHABDMMFDDAFENIPJCJKE
         If args IsNot Nothing AndAlso args.Length > 1 Then
             ' With two or more arguments the first one is dropped and the rest are joined with
             ' single spaces, so {"a", "b", "c"} gives "b c". A single argument is used as it is.
+            ' The app lookup below takes all of them joined.
             argument = args.Skip(1).Aggregate(Function(x, y) x & " " & y)
         End If
 
@@ -61,7 +62,7 @@ Partial Public Class OOJHDKIDLMJLEIKAHABDMMFDDAFENIPJCJKE
 
             OABLGMOGOFFPANDKNKCIKKLBNDLECHLIALBM(False, True, action)
         ElseIf MMBKELDDNFGMMJJCACOJBBIOKINCDDJNNMLO OrElse HIGGEGPKAEFNCPEIFKHOGMBEFAAHABLNEEDJ Then
-            SelectAppByPath(argument)
+            SelectAppByPath(If(args.Length > 1, String.Join(" ", args), argument))
         End If
 
         ' Returns True for any non-empty argument, even when neither branch above ran.
