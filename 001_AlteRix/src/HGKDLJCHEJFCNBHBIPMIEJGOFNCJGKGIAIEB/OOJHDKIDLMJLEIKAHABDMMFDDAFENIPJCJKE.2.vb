@@ -167,7 +167,7 @@ Partial Public Class OOJHDKIDLMJLEIKAHABDMMFDDAFENIPJCJKE
 
     Private Sub BLCODBHHFHOHAJFLHHLCJEEGKCMEBPNDDPFB(capture As Boolean)
         Try
-            ' The lambda swallows every exception, so one failing app does not stop the others.
+            ' The lambda handles every exception, so one failing app does not stop the others.
             ' NeedsRefresh is read and set from several threads at once.
             Parallel.ForEach(ODAAAFBKMCGDGGNBCDJPHNBFFCKNEGDNMDGH.DENNCFPHDDAMAMKMCAOCODLCAILNEGPBNNAN.JJIGBMOPKFLKOJHPJIPCFPCIIHFFLJPEDFNB(),
                              Sub(app As SmartyApp, state As ParallelLoopState)
@@ -204,7 +204,8 @@ Partial Public Class OOJHDKIDLMJLEIKAHABDMMFDDAFENIPJCJKE
                                      ' Marks the app so that the next list update redraws it and
                                      ' clears the flag.
                                      app.NeedsRefresh = True
-                                 Catch
+                                 Catch ex As Exception
+                                     ex.Handle()
                                  End Try
                              End Sub)
             ' Parallel.ForEach returns only after every app has been visited, so this runs once
