@@ -164,8 +164,8 @@ Partial Public Class OOJHDKIDLMJLEIKAHABDMMFDDAFENIPJCJKE
     End Sub
 
     Private Sub GOHGBCJJDOCJNFMEIPNBEOIPDBOGLCNHAFEE()
-        ' The button is disabled first. It is enabled again only by a completed run that has a
-        ' result. If a worker is already busy, the button stays disabled until that run ends.
+        ' The button is disabled first. It is enabled again when a run completes. If a worker is
+        ' already busy, the button stays disabled until that run ends.
         buttonStartRefresh.Enabled = False
         If startupWorker Is Nothing OrElse Not startupWorker.IsBusy Then
             ' A new worker is made for each run, so handlers are never attached twice to the same
@@ -187,6 +187,11 @@ Partial Public Class OOJHDKIDLMJLEIKAHABDMMFDDAFENIPJCJKE
     End Sub
 
     Private Sub OBCDIMPNJKLBMJKPAMHEDIMDNLDNKBGKIOPD(ByVal a As Object, ByVal b As RunWorkerCompletedEventArgs)
+        If b.Error IsNot Nothing Then
+            FJMIBCEKHHHLECNNGGECMFEOFBCJBPIAHMKP.EJIOJFEOFCFNLFMBMEILPJKDCFHBGGPMHOBF.Handle(b.Error)
+            buttonStartRefresh.Enabled = True
+            Return
+        End If
 
         If (FDOMJNJGGFIGKIMMFMKFICHEKAJIIHKLLNDP.ACEAMGBGCKHKANKKJJCBKIDOMIFHIGGGHNBE.ICLDBGHJDKHBNPHJOBIBBCCGAPKAKNFIKMLA() IsNot Nothing) Then 'only if everything went well
             ' Entries with a null or empty Name are dropped from the list.
