@@ -46,7 +46,7 @@ Namespace HGKDLJCHEJFCNBHBIPMIEJGOFNCJGKGIAIEB
                         Case "installlocation"
                             textToCopy = String.Join(Environment.NewLine, HFCKKJIHANCONPFDIAHJBNHPFIHFBKHECLPB().Select(Function(i) i.InstallLocation).ToArray())
                     End Select
-                    My.Computer.Clipboard.SetText(textToCopy)
+                    If Not String.IsNullOrEmpty(textToCopy) Then My.Computer.Clipboard.SetText(textToCopy)
                 End If
             Catch ex As Exception
                 FJMIBCEKHHHLECNNGGECMFEOFBCJBPIAHMKP.EJIOJFEOFCFNLFMBMEILPJKDCFHBGGPMHOBF.Handle(ex)
@@ -206,6 +206,7 @@ Namespace HGKDLJCHEJFCNBHBIPMIEJGOFNCJGKGIAIEB
             Try
                 ' A help link containing "@" is treated as an e-mail address and opened with a
                 ' "mailto:" prefix.
+                If String.IsNullOrEmpty(AOHDELLLBBBHKIGOJMDGEEGAHLPNBNNAMGDP().WebHelpLink) Then Return
                 If AOHDELLLBBBHKIGOJMDGEEGAHLPNBNNAMGDP().WebHelpLink.Contains("@") Then HFJLHGOCDPIJNBIPMMPHKBBJFKDKHMCDLFKA.PBIIGIFFDCPLNMCNAMIDDLAOHNMIMNEKHEDL("mailto:" & AOHDELLLBBBHKIGOJMDGEEGAHLPNBNNAMGDP().WebHelpLink) Else HFJLHGOCDPIJNBIPMMPHKBBJFKDKHMCDLFKA.PBIIGIFFDCPLNMCNAMIDDLAOHNMIMNEKHEDL(AOHDELLLBBBHKIGOJMDGEEGAHLPNBNNAMGDP().WebHelpLink)
             Catch ex As Exception
                 FJMIBCEKHHHLECNNGGECMFEOFBCJBPIAHMKP.EJIOJFEOFCFNLFMBMEILPJKDCFHBGGPMHOBF.Handle(ex)
