@@ -177,7 +177,7 @@ Namespace HGKDLJCHEJFCNBHBIPMIEJGOFNCJGKGIAIEB
                             buttonCheckUpdate.Enabled = True
                         End Sub
                 ' A missing result and an invalid one are handled alike, both as "no update".
-                Dim isError As Boolean = b.Result Is Nothing
+                Dim isError As Boolean = b.Error IsNot Nothing OrElse b.Result Is Nothing
                 Dim updateInfo As KHCIELGOHJFMCBGPIKGNKGPBNONHHHJIIHKN = Nothing
                 If Not isError Then
                     updateInfo = DirectCast(b.Result, KHCIELGOHJFMCBGPIKGNKGPBNONHHHJIIHKN)
