@@ -130,7 +130,7 @@ Partial Public Class OOJHDKIDLMJLEIKAHABDMMFDDAFENIPJCJKE : Inherits MetroAppFor
                         item.Name = updateditem.Name
                         item.Publisher = updateditem.Publisher
                         item.Icon32 = updateditem.Icon32
-                        item.Icon16 = updateditem.Icon32
+                        item.Icon16 = updateditem.Icon16
                         item.InstallLocation = updateditem.InstallLocation
                         item.InstalledDate = updateditem.InstalledDate
                         item.UninstallCommand = updateditem.UninstallCommand
