@@ -60,6 +60,7 @@ Friend Module PKMENHACCNHMGPPMJOKMKIIHINPJLLINFEFJ
         Dim process As Process
 
         process = New Process
+        Try
 
         Dim startInfo = New ProcessStartInfo(fileName, arguments) With {
             .UseShellExecute = False,
@@ -76,6 +77,9 @@ Friend Module PKMENHACCNHMGPPMJOKMKIIHINPJLLINFEFJ
         ' If the process is still running after the wait, reading ExitCode throws and the callers'
         ' Catch returns False.
         Return process.ExitCode = 0
+        Finally
+            process.Dispose()
+        End Try
     End Function
 
     ''' <summary>
@@ -98,7 +102,7 @@ Friend Module PKMENHACCNHMGPPMJOKMKIIHINPJLLINFEFJ
         Try
             ' The path is quoted so spaces survive; with no key after it, regedit /e exports the
             ' whole registry. True only on exit code 0.
-            Return RunProcess("regedit", String.Format("/e ""{0}"" ", HOKNKEOBMCNHJKCILFFJPCFPKOJPMIMGHHNH.DJKHFOHLGJBNANHNLIAJKJGJLJKGCJHLIHPC()))
+            Return RunProcess("regedit", String.Format("/e ""{0}"" ", fileName))
         Catch ex As Exception
             FJMIBCEKHHHLECNNGGECMFEOFBCJBPIAHMKP.EJIOJFEOFCFNLFMBMEILPJKDCFHBGGPMHOBF.Handle(ex)
         End Try
