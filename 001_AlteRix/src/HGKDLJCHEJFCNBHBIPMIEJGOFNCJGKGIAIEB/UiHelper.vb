@@ -257,7 +257,7 @@ Public Module UiHelper
         Dim val As Integer = 0
         Dim k = 0
         For Each col As DevComponents.AdvTree.ColumnHeader In tree.Columns
-            If Integer.TryParse(AppSettings.ReadValue(AppSettings.SettingStore.Default, prefix & "_" & tree.Name & k.ToString & "W"), val) Then
+            If Integer.TryParse(AppSettings.ReadValue(AppSettings.SettingStore.Default, prefix & "_" & tree.Name & "_" & col.Name & "W"), val) Then
                 col.Width.AutoSize = False
                 col.Width.Absolute = val
             End If
