@@ -386,15 +386,17 @@ Partial Class UninstallForm
             Next
             If UpdaterootAndDeleteResultOnDB Then
                 Dim root As Node = node.Parent
+                Dim lastRoot As Node = node
                 Dim i As Integer = 0
                 ' Climbs past parents that have no checkbox and at most one child, the branch
                 ' being removed, and stops at nodes whose name starts with "smarty".
                 While Not root.CheckBoxVisible AndAlso (Not root.HasChildNodes OrElse root.Nodes.Count = 1) AndAlso Not root.Name.StartsWith("smarty")
+                    lastRoot = root
                     root = root.Parent
                     i += 1
                 End While
                 If i >= 1 Then
-                    root.Remove()
+                    lastRoot.Remove()
                 Else
                     node.Remove()
                 End If
