@@ -296,16 +296,11 @@ Partial Friend Class LCMIEIIKPOEDLANJIHMHJNALADIFBHLJDGKN
                     results.Add(New AlteRix.RegistryResult(hive, fullPath, subKey, "", "", False, "") With {.DeleteEntireFolder = True})
                 End If
 
-                If recursive AndAlso HGKDLJCHEJFCNBHBIPMIEJGOFNCJGKGIAIEB.JCDNGHMABBCNHFDIJOLLAHOJEENJLOHEFGCJ.BJJNLOGGJJEDNDNJDBNEMMBNIFMLIOBNALGH(hive, keyPath) Then
+                If recursive AndAlso HGKDLJCHEJFCNBHBIPMIEJGOFNCJGKGIAIEB.JCDNGHMABBCNHFDIJOLLAHOJEENJLOHEFGCJ.BJJNLOGGJJEDNDNJDBNEMMBNIFMLIOBNALGH(hive, fullPath) Then
 
-                    For Each childKey As String In HGKDLJCHEJFCNBHBIPMIEJGOFNCJGKGIAIEB.JCDNGHMABBCNHFDIJOLLAHOJEENJLOHEFGCJ.HMOLJELNKDBBMEIMPMBMNPGIJANCKOJGHMDD(hive, keyPath)
+                    If NCIPDFDAHPEKOMALLELDOFEHHIPMHDNLOEPB.IsCancellationRequested Then Return
 
-                        If NCIPDFDAHPEKOMALLELDOFEHHIPMHDNLOEPB.IsCancellationRequested Then Return
-
-                        Dim childPath As String = childKey & "\" & subKey
-
-                        DIDHNFAPKCNDMLDHCBDOAGNPPADDFAHHOPIP(hive, childPath, names, results, recursive, matchPrefix)
-                    Next
+                    DIDHNFAPKCNDMLDHCBDOAGNPPADDFAHHOPIP(hive, fullPath, names, results, recursive, matchPrefix)
 
                 End If
 
