@@ -148,7 +148,7 @@ Partial Class LCMIEIIKPOEDLANJIHMHJNALADIFBHLJDGKN
 
     Private Sub OFKFOAPAAFFCJJEPIAKJKEJFCJALFDBDLBNB(ByVal regClass As RegistryClasses, ByVal keyPath As String, ByVal terms As HashSet(Of String), ByVal found As ConcurrentDictionary(Of RegistryResult, Byte), Optional ByVal subFolders As Boolean = False, Optional ByVal sort As Boolean = True, Optional ByVal folder As Boolean = False, Optional ByVal full As Boolean = False)
         Try
-            Dim subKeyNames = JCDNGHMABBCNHFDIJOLLAHOJEENJLOHEFGCJ.FPABMIMGMPJNAFLFMOEGFDNOHAJFPHLGEPHM(regClass, keyPath).ToList
+            Dim subKeyNames = JCDNGHMABBCNHFDIJOLLAHOJEENJLOHEFGCJ.HMOLJELNKDBBMEIMPMBMNPGIJANCKOJGHMDD(regClass, keyPath).ToList
             ' At most 5 subkeys are read at once in this loop.
             Parallel.ForEach(subKeyNames, New ParallelOptions With {.MaxDegreeOfParallelism = 5},
                 Sub(subKeyName, state)
@@ -241,7 +241,9 @@ Partial Class LCMIEIIKPOEDLANJIHMHJNALADIFBHLJDGKN
                                                                                                                                                 If NCIPDFDAHPEKOMALLELDOFEHHIPMHDNLOEPB.IsCancellationRequested Then Exit Sub
                                                                                                                                                 Dim data = JCDNGHMABBCNHFDIJOLLAHOJEENJLOHEFGCJ.AIALKDHMBIDMIFPNAGMGJAFIMFELEFMAHDLK(regClass, subKeyPath, name, "", False).ToString
                                                                                                                                                 If JJDIGGOLOMFPMKKJHOKJMACEPCNGFIFGMDNP(data, terms) Then
-                                                                                                                                                    T.Add(New RegistryResult(regClass, subKeyPath, subKeyName, "VC9onds", data, False, ""))
+                                                                                                                                                    SyncLock T
+                                                                                                                                                        T.Add(New RegistryResult(regClass, subKeyPath, subKeyName, "VC9onds", data, False, ""))
+                                                                                                                                                    End SyncLock
                                                                                                                                                 End If
                                                                                                                                             End Sub)
         Else
