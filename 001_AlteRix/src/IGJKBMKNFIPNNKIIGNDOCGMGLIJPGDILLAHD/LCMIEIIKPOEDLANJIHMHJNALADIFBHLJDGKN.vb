@@ -90,9 +90,9 @@ Namespace IGJKBMKNFIPNNKIIGNDOCGMGLIJPGDILLAHD
                     ' Matching product values are passed to md shortest first.
                     productEntries.Select(Function(bbt) bbt.ValueValue).Where(New Func(Of String, Boolean)(AddressOf scanState.mc)).OrderBy(Function(bbu) bbu.Length).ToList().ForEach(AddressOf scanState.md)
                 Else
-                    ' With no product entries and no paths there is nothing to search for, so the
-                    ' scan ends with an empty result.
-                    If Not scanState.lv.Any() Then
+                    ' With no product entries, no paths and no apps there is nothing to search for,
+                    ' so the scan ends with an empty result.
+                    If Not scanState.lv.Any() AndAlso Not apps.Any() Then
                         Return New List(Of RegistryResult)()
                     End If
                 End If
