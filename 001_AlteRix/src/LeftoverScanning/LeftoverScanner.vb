@@ -187,7 +187,7 @@ Namespace LeftoverScanning
                         Not AppDiscovery.IsVendorLevelFolder(appsKeysList, c) AndAlso
                         Not IsSharedDllWithReferenceCount(c)).OrderBy(Function(c) c.Length).ToList().ForEach(
                         Sub(c) componentPaths.Add(c))
-                ElseIf Not componentPaths.Any() Then
+                ElseIf Not componentPaths.Any() AndAlso Not apps.Any() Then
                     Return New List(Of RegistryResult)()
                 End If
 
@@ -503,8 +503,11 @@ Namespace LeftoverScanning
                 leftoversLocations = leftoversLocations.Where(Function(m) m.Length >= 5).ToList()
 
                 ' This must run after the shared DLL and task steps, which edit componentPaths. It
-                ' must also run before the broad SOFTWARE scans and
-                ' GetRegistryLocationsFromComponents, which use the narrowed set.
+                ' must also run before the broad SOFTWARE scans, which use the narrowed set.
+                ' Registry-coded component paths are kept aside for
+                ' GetRegistryLocationsFromComponents, since the filter keeps only drive paths.
+                Dim registryComponentPaths As HashSet(Of String) = New HashSet(Of String)(
+                    componentPaths.Where(Function(c) GetRegistryClassFromComponentPath(c).HasValue), StringComparer.OrdinalIgnoreCase)
                 componentPaths = FilterComponents(componentPaths)
 
                 ' Walks all of HKLM\SOFTWARE and checks every value of every key. _ignoredKeys
@@ -524,7 +527,7 @@ Namespace LeftoverScanning
                 If _cancellationToken.IsCancellationRequested Then Return resultsAux
 
                 Dim componentsRegLeftovers As List(Of RegistryResult) = GetRegistryLocationsFromComponents(
-                    componentPaths, userSids)
+                    registryComponentPaths, userSids)
 
                 Dim resultWithComponentsAndLeftovers As List(Of RegistryResult) = New List(Of RegistryResult)()
 
@@ -1345,13 +1348,13 @@ Namespace LeftoverScanning
 
                                      If componentsLocations.Count <> 0 Then
                                          Dim shellCommand As String = GetValidPath(SmartyRegistry.GetRegValue(rootKey, classesKey & "\" & classKey & "\shell\open\command", "", "", False))
-                                         If Not String.IsNullOrEmpty(shellCommand) AndAlso componentsLocations.Any(Function(l) shellCommand.StartsWith(l)) Then
+                                         If Not String.IsNullOrEmpty(shellCommand) AndAlso componentsLocations.Any(Function(l) shellCommand.StartsWith(l, StringComparison.InvariantCultureIgnoreCase)) Then
                                              results.TryAdd(New RegistryResult(rootKey, subKey, classKey, "", "", True, "") With {.DeleteEntireFolder = True}, 0)
                                              Return
                                          End If
 
                                          Dim defaultIcon As String = GetValidPath(SmartyRegistry.GetRegValue(rootKey, classesKey & "\" & classKey & "\DefaultIcon", "", "", False))
-                                         If Not String.IsNullOrEmpty(defaultIcon) AndAlso componentsLocations.Any(Function(l) defaultIcon.StartsWith(l)) Then
+                                         If Not String.IsNullOrEmpty(defaultIcon) AndAlso componentsLocations.Any(Function(l) defaultIcon.StartsWith(l, StringComparison.InvariantCultureIgnoreCase)) Then
                                              results.TryAdd(New RegistryResult(rootKey, subKey, classKey, "", "", True, "") With {.DeleteEntireFolder = True}, 0)
                                          End If
                                      End If
