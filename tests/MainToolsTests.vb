@@ -357,10 +357,10 @@ Public Class MainToolsTests
     End Sub
 
     ' Job 8: a program moved before (a junction at its folder) is moved back: the link goes and the
-    ' files are back in its place, none left where they were moved to. The dialog's OK stays off on
-    ' this host (.NET's DriveInfo takes no "C:\", MoveAppForm's size line), so the move that OK
-    ' starts is run as its worker runs it. Mono reads "C:\x" as "C:/x" under the working folder,
-    ' whose "C:" here leads to "/", as the Windows API stand-in reads it.
+    ' files are back in its place, none left where they were moved to. The move that the dialog's OK
+    ' starts fails in the program's working folder, so it is run here as its worker runs it: Mono
+    ' reads "C:\x" as "C:/x" under the working folder, whose "C:" here leads to "/", as the Windows
+    ' API stand-in reads it.
     <Fact>
     Public Sub MoveBack_PutsTheFilesBackInPlaceOfTheJunction()
         Directory.CreateDirectory(Path.Combine(_dir, "Target"))

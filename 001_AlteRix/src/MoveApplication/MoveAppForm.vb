@@ -111,10 +111,10 @@ Friend Class MoveAppForm
                Not String.IsNullOrEmpty(textSourcePath.Text) AndAlso
                textSourcePath.Text.Length > 3 Then
 
-                Dim _location = Path.GetPathRoot(textSourcePath.Text)
-                Dim _drive As New DriveInfo(_location)
-
                 Try
+                    Dim _location = Path.GetPathRoot(textSourcePath.Text)
+                    Dim _drive As New DriveInfo(_location)
+
                     labelMoveFrom.Text = My.Resources.Install_Location & String.Format(" ({0})", SmartyFiles.FormatByteSize(CType(ev.Result, Long), ""))
                     labelSourceDrive.Text = String.Format(" {0} " & My.Resources._0_Total_Size_1_Free_Space_2, _drive.RootDirectory, SmartyFiles.FormatByteSize(_drive.TotalSize, ""), SmartyFiles.FormatByteSize(_drive.AvailableFreeSpace, ""))
                     labelSourceDrive.Show()
@@ -154,7 +154,7 @@ Friend Class MoveAppForm
 
         ' Keeps the source folder's name under the chosen target. For example, source C:\Games\Foo
         ' with D:\Apps picked gives D:\Apps\Foo. D:\Apps\Foo picked stays D:\Apps\Foo.
-        Dim _fileName = Path.GetFileName(textSourcePath.Text)
+        Dim _fileName = Path.GetFileName(textSourcePath.Text.TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar))
 
         If Not targetPath.EndsWith(_fileName, StringComparison.InvariantCultureIgnoreCase) Then
             targetPath = Path.Combine(targetPath, _fileName)
@@ -225,8 +225,8 @@ Friend Class MoveAppForm
         buttonOk.Enabled = Not String.IsNullOrEmpty(textSourcePath.Text) AndAlso
             Not String.IsNullOrEmpty(textTargetPath.Text) AndAlso
             textTargetPath.Text.Length > 3 AndAlso
-            Not textTargetPath.Text.
-                StartsWith(textSourcePath.Text, StringComparison.InvariantCultureIgnoreCase) AndAlso
+            Not (textTargetPath.Text.TrimEnd("\"c) & "\").
+                StartsWith(textSourcePath.Text.TrimEnd("\"c) & "\", StringComparison.InvariantCultureIgnoreCase) AndAlso
             SmartyFiles.IsValidPath(textTargetPath.Text)
     End Sub
 
