@@ -310,8 +310,9 @@ Friend Class SnapshotComparer
                         If SmartyRegistry.GetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, path, "DisplayName", "", False) Is Nothing Then
                             Continue For
                         End If
-                        ' dispName is never read from the registry, so the service node takes the
-                        ' application's name.
+                        dispName = SmartyRegistry.GetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, path, "DisplayName", "", False).ToString()
+                        ' An empty DisplayName leaves the service node with the application's
+                        ' name.
                         If dispName Is Nothing = True Or dispName = "" Then
                             dispName = app.Name
                         End If
@@ -394,12 +395,14 @@ Friend Class SnapshotComparer
             ' serves as the node name, so an existing node can be found and reused.
             Dim arResultEntries() As String = ResultString.Split("\"c)
             Dim sCurRoot As String = String.Empty
+            Dim entryIndex As Integer = -1
             For Each strEntry As String In arResultEntries
+                entryIndex += 1
                 If _terminated Then
                     Return
                 End If
                 Dim bSkipEntry = False
-                Dim bIsLastEntry = (strEntry = arResultEntries(arResultEntries.Length - 1))
+                Dim bIsLastEntry = (entryIndex = arResultEntries.Length - 1)
 
                 Dim newnode As New Node()
                 Dim NodePath As String = String.Empty
@@ -630,7 +633,11 @@ Friend Class SnapshotComparer
             End Try
             Dim addedServices As New List(Of String)
             For Each resultEntry As String In csResults
-                If _terminated Then Return
+                If _terminated Then
+                    Comparing = False
+                    RaiseEvent ComparisonFinished(Me, _terminated)
+                    Return
+                End If
                 Dim reg = SmartyRegistry.GetHKEYFromString(resultEntry.Substring(0, resultEntry.IndexOf("\", StringComparison.Ordinal)))
                 Dim key = resultEntry.Substring(resultEntry.IndexOf("\", StringComparison.Ordinal) + 1)
 
@@ -670,6 +677,7 @@ Friend Class SnapshotComparer
                 Not resultEntry.Contains("\VALUENEXT>") Then
                     SnapshotAppRootRegKey = RegistryClasses.HKEY_LOCAL_MACHINE
                     If resultEntry.StartsWith("HKEY_CURRENT_USER", StringComparison.InvariantCultureIgnoreCase) Then SnapshotAppRootRegKey = RegistryClasses.HKEY_CURRENT_USER
+                    If resultEntry.StartsWith("HKEY_USERS", StringComparison.InvariantCultureIgnoreCase) Then SnapshotAppRootRegKey = RegistryClasses.HKEY_USERS
                     ' "HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\MyApp"
                     ' gives SnapshotAppKey "MyApp" and SnapshotAppRegKey
                     ' "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall".
@@ -797,7 +805,7 @@ Friend Class SnapshotComparer
 
             For Each regKey As String In arSubKeys
                 ' Progress count only, reset before each snapshot.
-                _keysProccessed += 1
+                System.Threading.Interlocked.Increment(_keysProccessed)
                 If _terminated Then
                     ' Each recursion level that sees termination raises this again, so listeners
                     ' can get it several times for one snapshot.
