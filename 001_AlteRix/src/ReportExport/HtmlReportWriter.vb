@@ -32,8 +32,9 @@ Module HtmlReportWriter
         Dim pathToLogoImage = reportImagesDir + "\logo.png"
         ' The logo is resized for the current DPI, but the header still shows it at width 48.
         Dim headerImageWidth = DisplayHelpers.DpiScaler.ScaleIntToCurrentDpi(48)
-        ImageTools.ResizeImage(My.Resources.smarty_logo_72, New Size(headerImageWidth, headerImageWidth)).
-            Save(pathToLogoImage, Imaging.ImageFormat.Png)
+        Using headerImage = ImageTools.ResizeImage(My.Resources.smarty_logo_72, New Size(headerImageWidth, headerImageWidth))
+            headerImage.Save(pathToLogoImage, Imaging.ImageFormat.Png)
+        End Using
 
         Dim reportData As New StringBuilder()
         reportData.AppendLine(GetHeader(reportDescription, pathToLogoImage, 48))
@@ -163,11 +164,14 @@ Module HtmlReportWriter
 
         'App image
         Dim appImagePath = reportImagesDir + "\app.png"
-        ' With no icon the path is empty, and GetHeader falls back to report_files/logo.png.
+        ' With no icon the logo is saved into the companion folder and shown instead.
         If app.HasIcon Then
             app.Icon32.Save(appImagePath, Imaging.ImageFormat.Png)
         Else
-            appImagePath = String.Empty
+            appImagePath = reportImagesDir + "\logo.png"
+            Using logoImage = My.Resources.smarty_logo_72
+                logoImage.Save(appImagePath, Imaging.ImageFormat.Png)
+            End Using
         End If
 
         Dim reportData As New StringBuilder()
