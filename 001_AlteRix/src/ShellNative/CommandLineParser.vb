@@ -50,6 +50,9 @@ Friend Class CommandLineParser
                     f1 = $"{f1} {f2}"
                 End If
             Next
+            If String.IsNullOrEmpty(path) AndAlso (FileExists(f1) OrElse f1.EndsWith(".exe", StringComparison.InvariantCultureIgnoreCase)) Then
+                path = f1
+            End If
 
             ' Only proceed if a path is found
             If Not String.IsNullOrEmpty(path) Then
@@ -85,7 +88,7 @@ Friend Class CommandLineParser
     End Function
 
     Public Shared Function CommandLineToArgs(commandLine As String) As String()
-        PathGetArgsW(commandLine)
+        PathGetArgs(commandLine)
         Dim ppUnregisterData As Integer
         Dim ptrToArgsArray As IntPtr = CommandLineToArgvW(commandLine, ppUnregisterData)
         If ptrToArgsArray = IntPtr.Zero Then
