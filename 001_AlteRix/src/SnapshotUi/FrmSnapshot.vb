@@ -112,7 +112,7 @@ Namespace SnapshotUi
                 Snapshotter.MakeSnapshot1()
                 Snapshotter.StartMonitor()
             Catch ex As Exception
-                ErrorHandling.ErrorLog.Handle(ex, Nothing, True, Nothing)
+                Throw
             End Try
         End Sub
 
@@ -200,6 +200,7 @@ Namespace SnapshotUi
                 Dim bw = DirectCast(sender, System.ComponentModel.BackgroundWorker)
                 Threading.Thread.CurrentThread.CurrentUICulture = AppCore.ShellHelper.CurrentUiCulture
                 MakePreSnapshot()
+                e.Result = True
 
                 ' Cancellation is checked only after the snapshot returns. CancelAsync alone does
                 ' not interrupt MakePreSnapshot.
@@ -213,12 +214,17 @@ Namespace SnapshotUi
         End Sub
 
         ''' <summary>
-        ''' Runs whether the worker finished or was cancelled. It re-enables OK so the second click
-        ''' can start the post-install snapshot.
+        ''' Runs whether the worker finished or was cancelled. It re-enables OK so the next click
+        ''' can start the post-install snapshot, or start the pre-install one again if it failed.
         ''' </summary>
         Private Sub FirstSnapshotDoWorkCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
             tmrSnapshot.Stop()
-            AlteRix.SmartyCallbacks.SetControlText(lblAction, My.Resources.Pre_install_system_snapshot_cr, Nothing)
+            If e.Error IsNot Nothing OrElse (Not e.Cancelled AndAlso e.Result Is Nothing) Then
+                firstSnapshotWorker = Nothing
+                AlteRix.SmartyCallbacks.SetControlText(lblAction, My.Resources.Welcome_to_Smarty_Snapshot_Cli, Nothing)
+            Else
+                AlteRix.SmartyCallbacks.SetControlText(lblAction, My.Resources.Pre_install_system_snapshot_cr, Nothing)
+            End If
             AlteRix.SmartyCallbacks.SetControlEnabled(btnOK,
                               True)
             AlteRix.SmartyCallbacks.SetControlVisible(ProgressBar, False)
