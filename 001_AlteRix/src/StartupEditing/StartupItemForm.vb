@@ -32,7 +32,7 @@ Friend Class StartupItemForm
 			If _item IsNot Nothing Then
 				_RemovedItem = _item
 				' The original is deleted before the replacement is built, so an exception after
-				' this point leaves it deleted with RemovedItem already set.
+				' this point writes it back in its state and clears RemovedItem.
 				_item.Delete()
 			End If
 			If isRegistry Then
@@ -64,6 +64,16 @@ Friend Class StartupItemForm
             StartupHelpers.StartupService.Add(NewItem)
             Close(True)
         Catch ee As Exception
+			If _RemovedItem IsNot Nothing AndAlso Me.DialogResult <> System.Windows.Forms.DialogResult.OK Then
+				Try
+					_item.Enable()
+					StartupHelpers.StartupService.Add(_item)
+					If Not _item.IsEnabled Then _item.IsEnabled = False
+					_RemovedItem = Nothing
+					_NewItem = Nothing
+				Catch
+				End Try
+			End If
 			ErrorHandling.ErrorLog.Handle(ee, Nothing, True, Nothing)
 		End Try
 	End Sub
