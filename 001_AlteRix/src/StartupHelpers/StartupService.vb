@@ -106,9 +106,10 @@ Namespace StartupHelpers
 		Public Sub AddFromFolder(ByVal pathToFolder As String, Optional ByVal noIcons As Boolean = False)
 			For Each lnk In SmartyFiles.GetFiles(pathToFolder, "*.lnk", IO.SearchOption.TopDirectoryOnly)
 				Dim file = SmartyFiles.GetFileName(lnk, False)
-				' The state is always looked up under HKEY_CURRENT_USER by the shortcut's file
-				' name, even for the all-users folder.
-				Dim sfi As New StartupFolderItem(lnk, noIcons, IsEntryEnabledInRegistry(RegistryClasses.HKEY_CURRENT_USER, "SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\StartupApproved\StartupFolder", file))
+				' The state is looked up by the shortcut's file name, under HKEY_LOCAL_MACHINE for
+				' the all-users folder and under HKEY_CURRENT_USER otherwise.
+				Dim stateRoot = If(String.Equals(pathToFolder, StartupFolderAll, StringComparison.OrdinalIgnoreCase), RegistryClasses.HKEY_LOCAL_MACHINE, RegistryClasses.HKEY_CURRENT_USER)
+				Dim sfi As New StartupFolderItem(lnk, noIcons, IsEntryEnabledInRegistry(stateRoot, "SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\StartupApproved\StartupFolder", file))
 				itemsList.Add(sfi)
 			Next
 		End Sub
