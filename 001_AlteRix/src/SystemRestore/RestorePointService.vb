@@ -64,7 +64,7 @@ Module RestorePointService
     ''' <param name="appName">Application to run</param>
     ''' <param name="command">Command line arguments</param>
     Private Function ExecuteCommand(appName As String, command As String) As Boolean
-        Dim commandProcess As New Process()
+        Using commandProcess As New Process()
         Dim commandStartInfo As New ProcessStartInfo(appName, command)
         ' Runs directly without a shell window, so appName is resolved as an executable, not
         ' opened as a document.
@@ -75,13 +75,18 @@ Module RestorePointService
 
         'init
         commandProcess.Start()
+        commandProcess.BeginOutputReadLine()
 
         ' wait then resume
-        commandProcess.WaitForExit(180000)
+        If Not commandProcess.WaitForExit(180000) Then
+            commandProcess.Kill()
+            Return False
+        End If
 
         ' WaitForExit waits at most 180000 ms (3 minutes), blocking the caller that long. Only
         ' exit code 0 counts as success.
         Return commandProcess.ExitCode = 0
+        End Using
     End Function
 
     ''' <summary>
@@ -108,8 +113,8 @@ Module RestorePointService
     ''' <returns>True on success, false otherwise</returns>
     Public Function CreateRegistryBackup(pathToFile As String) As Boolean
         Try
-            ' The export target is SmartySettings.SmartyBackupFileName, written by regedit /e.
-            Return ExecuteCommand("regedit", String.Format("/e ""{0}"" ", SmartySettings.SmartyBackupFileName))
+            ' The export target is pathToFile, written by regedit /e.
+            Return ExecuteCommand("regedit", String.Format("/e ""{0}"" ", pathToFile))
         Catch ex As Exception
             ErrorHandling.ErrorLog.Handle(ex, Nothing, True, Nothing)
         End Try
