@@ -103,11 +103,11 @@ Partial Friend Class AnalyzeForm
             SmartyCallbacks.SetControlText(Me.labelActiveTask, Me._statusText, Nothing)
             ' --- PHASE 3: Search registry for references to the directories/files from phase 1  ---
 
-            ' Find registry leftovers based on "found files" from previous steps
-            Me.analysisResults.Add(New LeftoverScanning.LeftoverScanner().GetRegistryLeftovers(appsToSearch, foundPaths, _cancelSource.Token))
-
             ' Remove empty entries and duplicates
             foundPaths = foundPaths.Where(Function(l) Not String.IsNullOrWhiteSpace(l)).Distinct(StringComparer.OrdinalIgnoreCase).ToList()
+
+            ' Find registry leftovers based on "found files" from previous steps
+            Me.analysisResults.Add(New LeftoverScanning.LeftoverScanner().GetRegistryLeftovers(appsToSearch, foundPaths, _cancelSource.Token))
 
             If worker.CancellationPending Then
                 e.Cancel = True
@@ -150,7 +150,7 @@ Partial Friend Class AnalyzeForm
             Me.analysisResults.Add(serviceResults)
 
             ' Add uninstall key if not found previously
-            If Not Me.analysisResults.RegistryResults.Any(Function(r) Not r.Shown AndAlso r.PathToKey.Contains(analyzedApp.UninstallKeyPath)) AndAlso
+            If Not Me.analysisResults.RegistryResults.Any(Function(r) r.PathToKey.Contains(analyzedApp.UninstallKeyPath)) AndAlso
                SmartyRegistry.KeyExists(analyzedApp.Hkey, analyzedApp.UninstallKeyPath) Then
                 ' Try adding the base uninstall key just in case the analysis did not find it - will be safe deleted by Registry cleanup later if empty
                 Me.analysisResults.Add(analyzedApp.Hkey, analyzedApp.UninstallKeyPath, String.Empty, String.Empty, True, False)
