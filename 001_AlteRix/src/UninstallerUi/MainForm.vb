@@ -256,7 +256,7 @@ Partial Public Class MainForm
 			If Not CheckMaxSoftwareUninstallable(ULIST_GetAllApps()) Then
 				Return
 			End If
-			UninstallApps(ULIST_GetAllApps().ToList(), False, force)
+			UninstallApps(ULIST_GetAllApps().ToList(), force, False)
 		Catch ex As Exception
 			ErrorHandling.ExceptionManager.Handle(ex)
 		End Try
