@@ -107,7 +107,7 @@ Partial Friend Class AnalyzeForm
 
     ''' <summary>
     ''' Image indexes: 0 registry, 1 generic file and fallback, 2 whole folder, 3 service. Extracted
-    ''' file icons are appended after these under their hash key.
+    ''' file icons are appended after these under their file path key.
     ''' </summary>
     Public Function ImageGetter(o As Object) As Integer
         Dim ar As AnalyzeResult = CType(o, AnalyzeResult)
@@ -120,12 +120,13 @@ Partial Friend Class AnalyzeForm
                     Return 2
                 End If
                 Try
-                    Dim ico As Icon = Icon.ExtractAssociatedIcon(fileRes.PathToFile)
-                    Dim hash As String = ico.GetHashCode().ToString
+                    Dim hash As String = fileRes.PathToFile
                     If (imgList.Images.ContainsKey(hash)) Then
                         Return imgList.Images.IndexOfKey(hash)
                     Else
-                        imgList.Images.Add(hash, ico)
+                        Using ico As Icon = Icon.ExtractAssociatedIcon(fileRes.PathToFile)
+                            imgList.Images.Add(hash, ico)
+                        End Using
                         Return imgList.Images.Count - 1
                     End If
                 Catch
