@@ -14,7 +14,7 @@ Public Class UpdaterManager
     ''' <summary>
     ''' Url of the file that describes the latest version.
     ''' </summary>
-    Private Shared ReadOnly VersionUrl As String = "http://updates.example/downloads/version.dat"
+    Private Shared ReadOnly VersionUrl As String = "https://updates.example/downloads/version.dat"
 
     ''' <summary>
     ''' Url to download the What's new page.
@@ -201,6 +201,17 @@ Public Class UpdaterManager
             Throw New InvalidOperationException("Updater is busy")
         End If
         IsWorking = True
+
+        If UpdateClient IsNot Nothing Then
+            RemoveHandler Me.UpdateClient.DownloadProgressChanged, AddressOf Me.UpdateClient_DownloadProgressChanged
+            RemoveHandler Me.UpdateClient.DownloadFileCompleted, AddressOf Me.UpdateClient_DownloadFileCompleted
+            UpdateClient.Dispose()
+        End If
+
+        If ProcessR IsNot Nothing Then
+            ProcessR.Dispose()
+            ProcessR = Nothing
+        End If
 
         UpdateClient = New WebClient
 
