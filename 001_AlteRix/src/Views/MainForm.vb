@@ -68,7 +68,7 @@ Partial Public Class MainForm
             Next
 
             analysis.ReportProgress(CircularProgress.Maximum, Imaging.ImageLoader.GetImage("green_confirm", Imaging.ImageSize.Size32))
-            CircularProgress.IsRunning = False
+            Me.Invoke(New Action(Sub() CircularProgress.IsRunning = False))
 
             e.Result = New Models.ScanResult(brokenApps.ToList, appList)
 
@@ -138,7 +138,7 @@ Partial Public Class MainForm
 
                                                       Else
 
-                                                          counter += 1
+                                                          Interlocked.Increment(counter)
 
                                                           ' The HashSet is shared by up to four iterations at
                                                           ' once.
