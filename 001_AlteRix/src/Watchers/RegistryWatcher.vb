@@ -32,6 +32,10 @@ Namespace Watchers
         Private Shared Function RegNotifyChangeKeyValue(hKey As IntPtr, <MarshalAs(UnmanagedType.Bool)> watchSubtree As Boolean, notifyFilter As REG_NOTIFY_FILTER, hEvent As IntPtr, <MarshalAs(UnmanagedType.Bool)> asynchronous As Boolean) As Integer
         End Function
 
+        <DllImport("advapi32.dll", EntryPoint:="RegCloseKey", SetLastError:=True)>
+        Private Shared Function RegCloseKey(hKey As IntPtr) As Integer
+        End Function
+
         Public Sub New(keys As IEnumerable(Of KeyValuePair(Of RegistryClasses, String)))
             _keys = keys
         End Sub
@@ -47,7 +51,8 @@ Namespace Watchers
                     Dim watchedKey = entry
                     ' Passing the token means tasks not yet started when Stop runs are never run.
                     ' Each running task holds a pool thread while it waits.
-                    Task.Factory.StartNew(Sub() WatchKey(watchedKey.Key, watchedKey.Value, _cts.Token), Nothing, _cts.Token)
+                    Dim token As CancellationToken = _cts.Token
+                    Task.Factory.StartNew(Sub() WatchKey(watchedKey.Key, watchedKey.Value, token), Nothing, token)
                 Next
             End SyncLock
         End Sub
@@ -63,6 +68,7 @@ Namespace Watchers
                     Exit Sub
                 End If
 
+                Try
                 While Not token.IsCancellationRequested
                     ' Blocks this pool thread until the key itself changes: a subkey is added or
                     ' removed (such as a new uninstall entry), or one of its own values is set.
@@ -77,8 +83,14 @@ Namespace Watchers
                             ' changed child. Handlers must marshal to the UI themselves.
                             RaiseEvent KeyChanged(Me, New RegistryKeyChangedEventArgs(subKey))
                         End If
+                    Else
+                        ErrorHandler.Instance.Handle(New Exception(String.Format("Unable to watch key {0}\{1}", hive, subKey)))
+                        Exit While
                     End If
                 End While
+                Finally
+                    RegCloseKey(keyHandle)
+                End Try
             Catch ex As Exception
                 ErrorHandler.Instance.Handle(ex)
             End Try
