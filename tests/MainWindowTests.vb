@@ -384,17 +384,17 @@ Public Class MainWindowTests
         Assert.Equal("DialogFormError", hosted().Name)
     End Sub
 
-    ' Of several arguments the first is dropped and the rest are joined by spaces; no argument
-    ' does nothing.
+    ' Several arguments are one path split at its spaces and are joined by spaces again; no
+    ' argument does nothing.
     <Fact>
-    Public Sub ProcessCommandLine_DropsTheFirstOfSeveralArguments()
+    Public Sub ProcessCommandLine_JoinsSeveralArgumentsIntoOnePath()
         Dim form = OpenMainWindow(_forms)
         Dim slidePanel = DirectCast(Member(form, "SlidePanel"), Control)
 
         Assert.False(form.ProcessCommandLine({}))
         Assert.Empty(slidePanel.Controls.OfType(Of DialogForm)())
 
-        Assert.True(form.ProcessCommandLine({"C:\Nowhere\app.exe", _editorDir & "\editor.sh"}))
+        Assert.True(form.ProcessCommandLine({_editorDir & "\text", "editor.sh"}))
         Assert.Equal({"Text Editor"}, slidePanel.Controls.OfType(Of DialogForm)().Single().AppsToUninstall.Select(Function(a) a.Name).ToArray())
     End Sub
 
