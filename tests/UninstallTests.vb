@@ -448,6 +448,24 @@ Public Class UninstallTests
         Assert.Single(UninstallHistoryRepository.History, Function(h) h.Key = _name)
     End Sub
 
+    ' Job 8: a history file that cannot be read at the start is kept, not overwritten, when a
+    ' removal is recorded.
+    <Fact>
+    Public Sub History_AnUnreadableHistoryFileIsNotOverwritten()
+        Dim unreadable = "[{""Id"":""a1"",""Key"":""OldGame"",""Name"":""Old Game"""
+        File.WriteAllText(SmartySettings.UninstallHistoryJsonFile, unreadable)
+        UninstallHistoryRepository.InitHistory()
+        Try
+            UninstallHistoryRepository.Add(New Models.UninstallHistoryEntry() With {.Id = "b2", .Key = _name, .Name = _name})
+            UninstallHistoryRepository.Save()
+            Assert.Equal(unreadable, File.ReadAllText(SmartySettings.UninstallHistoryJsonFile))
+        Finally
+            File.WriteAllText(SmartySettings.UninstallHistoryJsonFile, "[]")
+            UninstallHistoryRepository.InitHistory()
+            File.Delete(SmartySettings.UninstallHistoryJsonFile)
+        End Try
+    End Sub
+
     ' Rule: a folder the program's uninstaller already removed is no leftover, and neither is the
     ' folder around it, which other programs' folders share.
     <Fact>
