@@ -543,20 +543,25 @@ Public Class UninstallTests
         SmartyDeleteLater.Remove(kept)
     End Sub
 
-    ' Rule: at the next start a queued file is deleted once its program is gone from the registry;
-    ' an entry whose program is still installed is dropped, its file left.
+    ' Rule: at the next start a queued file or folder is deleted once its program is gone from the
+    ' registry; an entry whose program is still installed is dropped, its file left.
     <Fact>
     Public Sub DeleteLater_DeletesQueuedFilesOfRemovedProgramsAtTheNextStart()
+        SmartyFiles.DeleteToRecycleBin = False
         Dim gone = Path.Combine(_dir, "gone.dat")
         Dim stays = Path.Combine(_dir, "stays.dat")
         File.WriteAllText(gone, "")
         File.WriteAllText(stays, "")
+        Dim goneDir = Directory.CreateDirectory(Path.Combine(_dir, "GoneDir")).FullName
+        File.WriteAllText(Path.Combine(goneDir, "left.dat"), "")
         SmartyDeleteLater.Add("NoSuchProgram", gone)
+        SmartyDeleteLater.Add("NoSuchProgram", goneDir)
         SmartyDeleteLater.Add(_name, stays)
 
         SmartyDeleteLater.CheckDeleteLaterList()
 
         Assert.False(File.Exists(gone))
+        Assert.False(Directory.Exists(goneDir))
         Assert.True(File.Exists(stays))
         Assert.DoesNotContain(gone, SmartyDeleteLater.GetPaths())
         Assert.DoesNotContain(stays, SmartyDeleteLater.GetPaths())
