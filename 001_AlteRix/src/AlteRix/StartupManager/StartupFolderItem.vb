@@ -1,9 +1,9 @@
 Namespace AlteRix.StartupManager
 	''' <summary>
 	''' A startup entry that is a shortcut (.lnk) in a Startup folder. From Windows 10 on, Windows
-	''' keeps its enabled state in the current user's StartupApproved\StartupFolder key under the
-	''' shortcut's file name; before, a disabled shortcut is deleted and the item lives on in the
-	''' disabled items file.
+	''' keeps its enabled state in the StartupApproved\StartupFolder key under the shortcut's file
+	''' name, the machine's for the all-users folder and the current user's otherwise; before, a
+	''' disabled shortcut is deleted and the item lives on in the disabled items file.
 	''' </summary>
 	<Serializable>
 	Public Class StartupFolderItem
@@ -45,6 +45,12 @@ Namespace AlteRix.StartupManager
 			If Not noIcons Then GetIcons()
 		End Sub
 
+		Private ReadOnly Property ApprovedRoot As RegistryClasses
+			Get
+				Return If(String.Equals(GetLocation(), StartupHelpers.StartupService.StartupFolderAll, StringComparison.OrdinalIgnoreCase), RegistryClasses.HKEY_LOCAL_MACHINE, RegistryClasses.HKEY_CURRENT_USER)
+			End Get
+		End Property
+
 		Private ReadOnly Property ShortcutFileName As String
 			Get
 				Return IO.Path.GetFileName(FullPath)
@@ -64,12 +70,12 @@ Namespace AlteRix.StartupManager
 				Dim arguments As String = _arguments
 				SmartyFiles.CreateShortcut(fileName, folder, targetPath, arguments)
 			End If
-			StartupHelpers.StartupService.SetRegistryEntryState(RegistryClasses.HKEY_CURRENT_USER, ApprovedKey, ShortcutFileName, True)
+			StartupHelpers.StartupService.SetRegistryEntryState(ApprovedRoot, ApprovedKey, ShortcutFileName, True)
 		End Sub
 
 		Public Overrides Sub Disable()
 			If AppCore.ShellHelper.IsWindows10OrBetter Then
-				StartupHelpers.StartupService.SetRegistryEntryState(RegistryClasses.HKEY_CURRENT_USER, ApprovedKey, ShortcutFileName, False)
+				StartupHelpers.StartupService.SetRegistryEntryState(ApprovedRoot, ApprovedKey, ShortcutFileName, False)
 			Else
 				SmartyFiles.RemoveFile(FullPath)
 			End If
@@ -77,7 +83,7 @@ Namespace AlteRix.StartupManager
 
 		Public Overrides Sub Delete()
 			SmartyFiles.RemoveFile(FullPath)
-			StartupHelpers.StartupService.DeleteRegistryEntryState(RegistryClasses.HKEY_CURRENT_USER, ApprovedKey, ShortcutFileName, IsEnabled)
+			StartupHelpers.StartupService.DeleteRegistryEntryState(ApprovedRoot, ApprovedKey, ShortcutFileName, IsEnabled)
 			OnStateChanged(StartupItemState.Deleted)
 		End Sub
 
