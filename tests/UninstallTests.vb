@@ -480,6 +480,34 @@ Public Class UninstallTests
         Assert.Equal({WindowsPath(_installDir)}, paths)
     End Sub
 
+    ' Rule: a program that left no file behind still has the keys that name it found.
+    <Fact>
+    Public Sub RegistryScan_FindsTheProgramsKeysWhenNoFileIsLeft()
+        Dim app As New SmartyApp(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey, _name, _name, WindowsPath(_installDir))
+
+        Dim found = New LeftoverScanning.LeftoverScanner().GetRegistryLeftovers({app}.ToList(), New List(Of String), CancellationToken.None)
+
+        Assert.Contains("HKEY_LOCAL_MACHINE\SOFTWARE\Acme\" & _name, found.Select(Function(r) r.ToString()))
+    End Sub
+
+    ' Rule: a key that one of the program's installer components names ("02:\SOFTWARE\...") is a
+    ' leftover.
+    <Fact>
+    Public Sub RegistryScan_FindsTheKeysOfTheInstallersComponents()
+        Dim code = "{6F1E2D3C-4B5A-4978-8695-A4B3C2D1E0F9}"
+        SmartyFiles.InitSmartyFiles()
+        SmartyRegistry.CreateKey(RegistryClasses.HKEY_LOCAL_MACHINE, "SOFTWARE\Microsoft\Windows NT\CurrentVersion\ProfileList\S-1-5-18")
+        ExceptionChecker.InitExclusions()
+        SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, "SOFTWARE\Microsoft\Windows\CurrentVersion\Installer\UserData\S-1-5-18\Components\0A1B2C3D4E5F",
+                                   Bootstrap.AppDiscovery.CompressGuid(code), "02:\SOFTWARE\Zeta\Cfg", SmartyRegistry.RegistryTypes.REG_SZ)
+        SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, "SOFTWARE\Zeta\Cfg", "Level", "1", SmartyRegistry.RegistryTypes.REG_SZ)
+        Dim app As New SmartyApp(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey, code, _name, WindowsPath(_installDir))
+
+        Dim found = New LeftoverScanning.LeftoverScanner().GetRegistryLeftovers({app}.ToList(), {WindowsPath(_installDir)}.ToList(), CancellationToken.None)
+
+        Assert.Contains("HKEY_LOCAL_MACHINE\SOFTWARE\Zeta\Cfg", found.Select(Function(r) r.ToString()))
+    End Sub
+
     ' Rule: the registry scan takes keys that name the program or point into its folder, but does
     ' not go below SOFTWARE\Microsoft and SOFTWARE\Classes of the machine and of each user.
     <Fact>
