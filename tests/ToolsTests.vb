@@ -199,6 +199,7 @@ Public Class ToolsTests
 
         Assert.False(comparer.AppInstallIsNotDetected)
         Assert.Equal("UserTool", comparer.SnapshotAppKey)
+        Assert.Equal("User Tool", comparer.SnapshotAppName)
         Assert.Contains(comparer.Results.RegistryResults, Function(r) r.Hkey = RegistryClasses.HKEY_USERS AndAlso r.ValueName = "Path" AndAlso
                             r.SubKey.EndsWith("\Software\UserInc\UserTool", StringComparison.OrdinalIgnoreCase))
     End Sub
