@@ -385,6 +385,21 @@ Public Class MainToolsTests
         Assert.False(Directory.Exists(Path.Combine(_dir, "Target", "Alpha")))
     End Sub
 
+    ' Job 8: moving a program whose install folder is written with a closing "\" keeps the folder's
+    ' name under the picked target.
+    <Fact>
+    Public Sub Move_PickedTargetTakesTheProgramsFolderName()
+        SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey & "\AlphaEditor", "InstallLocation", WinPath("Alpha") & "\", SmartyRegistry.RegistryTypes.REG_SZ)
+        Dim form = OpenMainWindow(_forms)
+        SelectApps(form, "AlphaEditor")
+
+        Item(form, "buttonMove").RaiseClick()
+        Dim move = Hosted(Of MoveApplication.MoveAppForm)(form)
+        WaitFor(Function() move.textTargetPath.Enabled)
+        AnswerDialog(WinPath("Apps"), Sub() Raise(move.textTargetPath.Controls.OfType(Of Button)().Single(), "OnClick"))
+        Assert.Equal(Path.Combine(WinPath("Apps"), "Alpha"), move.textTargetPath.Text)
+    End Sub
+
     ' Job 9: a program picked by its exe is added with the details confirmed in the second step;
     ' its uninstall key is written and the registry watcher lists it.
     <Fact>
