@@ -187,6 +187,7 @@ Namespace Cleanup
           End If
         End If
       Catch ex As Exception
+        ErrorLog.Handle(ex, Nothing, True, Nothing)
       End Try
     End Sub
 
@@ -195,9 +196,10 @@ Namespace Cleanup
         ' /f forces termination. The five-second wait is bounded, and a timeout is not treated as
         ' an error.
         Dim psi As New ProcessStartInfo("taskkill.exe", " /f /im explorer.exe") With {.WindowStyle = ProcessWindowStyle.Hidden}
-        Dim p As New Process With {.StartInfo = psi}
-        p.Start()
-        p.WaitForExit(5000)
+        Using p As New Process With {.StartInfo = psi}
+          p.Start()
+          p.WaitForExit(5000)
+        End Using
       Catch ex As Exception
       End Try
     End Sub
@@ -280,10 +282,10 @@ Namespace Cleanup
             ' A path that no longer exists counts as deleted.
             fileResult.Deleted = True
           End If
-          modulesLocations.Clear()
           _cleanupResults.Add(fileResult)
           RaiseEvent ItemProcessed(fileResult, _currentItemPercentsDone)
         Next
+        modulesLocations.Clear()
       Catch e As Exception
         ErrorLog.Handle(e, Nothing, True, Nothing)
       Finally
@@ -356,7 +358,7 @@ Namespace Cleanup
           Dim serviceName = serviceResult.RegKey.Substring(serviceResult.RegKey.LastIndexOf("\", StringComparison.Ordinal) + 1)
 
           Try 'Close current service
-            Dim sc As New ServiceController(serviceName, ".")
+            Using sc As New ServiceController(serviceName, ".")
             If sc.Status = ServiceControllerStatus.Running Then
               If sc.CanStop Then
                 sc.Stop()
@@ -369,6 +371,7 @@ Namespace Cleanup
               End If
             End If
             sc.Close()
+            End Using
           Catch ex As Exception
             serviceResult.AddDeleteException(New AlteRix.PathDeleteException("Service|" & serviceName, ex))
           End Try
@@ -376,11 +379,12 @@ Namespace Cleanup
             ' Quotes are stripped from the name so it cannot break out of the quoted argument to
             ' sc.exe.
             Dim parameters = $"delete ""{serviceName.Replace(ChrW(34), String.Empty)}"""
-            Dim sc As New Process With {.StartInfo = New ProcessStartInfo With {.WindowStyle = ProcessWindowStyle.Hidden, .CreateNoWindow = True, .UseShellExecute = True, .Arguments = parameters, .FileName = "sc.exe"}}
+            Using sc As New Process With {.StartInfo = New ProcessStartInfo With {.WindowStyle = ProcessWindowStyle.Hidden, .CreateNoWindow = True, .UseShellExecute = True, .Arguments = parameters, .FileName = "sc.exe"}}
             sc.Start()
             ' The exit code of sc.exe is not read. Whether the service was removed is decided
             ' later, by whether its key is gone.
             sc.WaitForExit(10000)
+            End Using
             If AlteRix.SmartyFiles.PathExists(serviceResult.ImagePath) Then
               Dim ex As [Exception] = Nothing
               If Not AlteRix.SmartyFiles.RemoveFile(serviceResult.ImagePath, ex) AndAlso ex IsNot Nothing Then
