@@ -55,14 +55,14 @@ Public Class SmartyRegistry
             Else
                 Return
             End If
-            ' A subkey with no backslash gives LastIndexOf -1, so Substring throws and the catch
-            ' logs it. No parents are examined after that.
+            If SubKey.LastIndexOf("\", StringComparison.Ordinal) < 0 Then Return
             SubKey = SubKey.Substring(0, SubKey.LastIndexOf("\", StringComparison.Ordinal))
             ' Walks up one level at a time. It stops at the first parent that still holds values
             ' or subkeys, or that no longer exists. Example: after "Software\A\B" is removed,
             ' "Software\A" is checked next, then "Software".
             While (Not HasValues(HKEY, SubKey) AndAlso Not HasKeys(HKEY, SubKey) AndAlso KeyExists(HKEY, SubKey))
                 DeleteKeyWithSubKeys(HKEY, SubKey)
+                If SubKey.LastIndexOf("\", StringComparison.Ordinal) < 0 Then Exit While
                 SubKey = SubKey.Substring(0, SubKey.LastIndexOf("\", StringComparison.Ordinal))
             End While
         Catch ex As Exception
@@ -569,7 +569,7 @@ Public Class SmartyRegistry
     End Function
 
     <DllImport("advapi32.dll", EntryPoint:="RegEnumValueW", CharSet:=CharSet.Unicode, SetLastError:=True)>
-    Private Shared Function RegEnumValue(ByVal handle As IntPtr, ByVal dwIndex As Int32, ByVal lpValueName As StringBuilder, ByRef lpcbValueName As Int32, ByVal lpReserved As Int32, ByVal lpType As Int32, ByVal lpData As Int32, ByVal lpcbData As Int32) As Int32
+    Private Shared Function RegEnumValue(ByVal handle As IntPtr, ByVal dwIndex As Int32, ByVal lpValueName As StringBuilder, ByRef lpcbValueName As Int32, ByVal lpReserved As IntPtr, ByVal lpType As IntPtr, ByVal lpData As IntPtr, ByVal lpcbData As IntPtr) As Int32
     End Function
 
     <DllImport("advapi32.dll", EntryPoint:="RegDeleteKeyW", CharSet:=CharSet.Unicode, SetLastError:=True)>
@@ -602,7 +602,7 @@ Public Class SmartyRegistry
             ' result for a name that does not fit the 256-character buffer.
             While result = 0
                 Dim valueName As StringBuilder = New StringBuilder(256)
-                result = RegEnumValue(handle, index, valueName, valueName.Capacity, 0, 0, 0, 0)
+                result = RegEnumValue(handle, index, valueName, valueName.Capacity, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero)
                 If (result <> 0) Then
                     GoTo [next]
                 End If
