@@ -682,7 +682,7 @@ Friend Class SnapshotComparer
                     ' gives SnapshotAppKey "MyApp" and SnapshotAppRegKey
                     ' "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall".
                     SnapshotAppKey = resultEntry.Substring(resultEntry.LastIndexOf("\", StringComparison.Ordinal) + 1)
-                    SnapshotAppRegKey = resultEntry.Replace(SnapshotAppRootRegKey.ToString() + "\", String.Empty).Replace("\" + SnapshotAppKey, String.Empty)
+                    SnapshotAppRegKey = resultEntry.Substring(0, resultEntry.LastIndexOf("\", StringComparison.Ordinal)).Replace(SnapshotAppRootRegKey.ToString() + "\", String.Empty)
                     If Not String.IsNullOrEmpty(SnapshotAppKey) Then
                         SnapshotAppName = SmartyRegistry.GetRegValue(SnapshotAppRootRegKey, SnapshotAppRegKey + "\" + SnapshotAppKey, "DisplayName", "", False).ToString()
                         ' With no DisplayName the key name stands in as the application name.
