@@ -145,7 +145,8 @@ Friend Class AppDetailsForm
             ' Without this lock, threads from quick selection changes would each write labelSize,
             ' in no fixed order.
             SyncLock Me.sizeLock
-                Dim appSize As Long = SmartyFiles.GetSizeOf(Me.selectedApp.InstallLocation)
+                Dim app = Me.selectedApp
+                Dim appSize As Long = SmartyFiles.GetSizeOf(app.InstallLocation)
 
                 Dim displaySize As String = SmartyFiles.FormatByteSize(appSize, "")
                 ' stop the thread if the form is closing
@@ -153,10 +154,10 @@ Friend Class AppDetailsForm
                     Return
                 End If
                 ' display updated values
-                If Me.selectedApp.Size <> appSize Then
+                If app.Size <> appSize Then
                     SmartyCallbacks.SetLabelText(Me.labelSize, displaySize)
                 Else
-                    SmartyCallbacks.SetLabelText(Me.labelSize, Me.selectedApp.FormattedSize)
+                    SmartyCallbacks.SetLabelText(Me.labelSize, app.FormattedSize)
                 End If
 
             End SyncLock
@@ -364,7 +365,7 @@ Friend Class AppDetailsForm
             Me.labelPublisher.Text = app.Publisher
             Me.labelVersion.Text = app.Version
             ' Text holds the string form and Tag holds the raw registry object. The link click
-            ' handlers open Text.
+            ' handlers open Tag.
             Me.labelWebSite.Text = If(isModernApp, String.Empty, SmartyRegistry.GetRegValue(app.Hkey, app.UninstallKeyPath, "URLInfoAbout", "", False).ToString())
 
             Me.labelHelp.Text = If(isModernApp, String.Empty, SmartyRegistry.GetRegValue(app.Hkey, app.UninstallKeyPath, "HelpLink", "", False).ToString())
@@ -419,11 +420,11 @@ Friend Class AppDetailsForm
     End Sub
 
     Private Sub lblWeb_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs) Handles labelWebSite.LinkClicked
-        SmartyNet.ExecuteLink(Me.labelWebSite.Text)
+        SmartyNet.ExecuteLink(Convert.ToString(Me.labelWebSite.Tag))
     End Sub
 
     Private Sub lblHelp_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs) Handles labelHelp.LinkClicked
-        SmartyNet.ExecuteLink(Me.labelHelp.Text)
+        SmartyNet.ExecuteLink(Convert.ToString(Me.labelHelp.Tag))
     End Sub
 
     Private Sub LoadLanguage()
