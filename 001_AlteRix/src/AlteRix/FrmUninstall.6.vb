@@ -177,6 +177,10 @@ Partial Public Class FrmUninstall
             ' The labels are set here and not in DoWork, because RunWorkerCompleted is raised back
             ' on the UI thread.
             AddHandler bw.RunWorkerCompleted, Sub(sender, args)
+                                                  If args.Error IsNot Nothing Then
+                                                      args.Error.Handle(Nothing, True, Nothing)
+                                                      Return
+                                                  End If
                                                   lblApplicationsInstalled.Visible = True
                                                   lblApplicationsInstalled.Text = SmartyLang.Installed & ": " & _totalBytes.ToString
                                                   lblWindowsUpdates.Visible = _startTicks > 0
