@@ -267,7 +267,7 @@ Namespace AlteRix
         End Sub
 
         Private Sub btnCQuickSupport_Click(sender As Object, e As EventArgs) Handles btnCQuickSupport.Click
-            StartQuickUpdateLink()
+            If String.IsNullOrEmpty(SelectedApp.WebHelpLink) Then StartQuickUpdateLink() Else StartQuickSupportLink()
         End Sub
 
         Private Sub btnCQuickHelp_Click(sender As Object, e As EventArgs)
