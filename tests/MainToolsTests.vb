@@ -211,12 +211,15 @@ Public Class MainToolsTests
         Dim panel = DirectCast(Member(form, "ExpandablePanel"), ExpandablePanel)
         panel.Expanded = False
         Assert.Contains("<a href=""https://alpha.example/about""", panel.TitleText)
-        ' Web site and Support of the context menu hand over these values.
+        ' Web site and Support of the context menu hand over its web site and help link.
         Assert.Equal("https://alpha.example/about", App("AlphaEditor").WebInformationLink)
         Assert.Equal("https://alpha.example/update", App("AlphaEditor").WebUpdatesLink)
+        Environment.SetEnvironmentVariable("ALTERIX_SHELL_LOG", Path.Combine(_dir, "shell.log"))
         For Each name In {"btnSearchOnline", "btnCQuickWeb", "btnCQuickSupport"}
             Item(form, name).RaiseClick()
         Next
+        Environment.SetEnvironmentVariable("ALTERIX_SHELL_LOG", Nothing)
+        Assert.EndsWith($"open{vbTab}https://alpha.example/about{vbLf}open{vbTab}https://alpha.example/help{vbLf}", File.ReadAllText(Path.Combine(_dir, "shell.log")))
         Assert.False(SlidePanel(form).IsOpen)
     End Sub
 
