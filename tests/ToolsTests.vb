@@ -204,6 +204,20 @@ Public Class ToolsTests
                             r.SubKey.EndsWith("\Software\UserInc\UserTool", StringComparison.OrdinalIgnoreCase))
     End Sub
 
+    ' A program whose uninstall key begins a folder name of the uninstall path ("Micro" of
+    ' "Microsoft") is named from its own entry.
+    <Fact>
+    Public Sub InstallMonitor_NamesAProgramWhoseKeyBeginsAFolderOfItsPath()
+        Dim comparer As New RegistrySnapshots.SnapshotComparer()
+        comparer.MakeSnapshot1()
+        AddProgram("Micro", "Micro Editor", "Micro Team")
+        comparer.MakeSnapshot2()
+        comparer.CompareShots()
+
+        Assert.Equal("Micro Editor", comparer.SnapshotAppName)
+        Assert.Equal(UninstallKey, comparer.SnapshotAppRegKey, ignoreCase:=True)
+    End Sub
+
     ' Job 11: the startup list holds the Run entries and the Startup folder's shortcuts; items are
     ' added, edited (moved to another Run key) and deleted after the question.
     <Fact>
