@@ -31,7 +31,7 @@ Public NotInheritable Class SplashScreen
                                                SmartyUtils.ToInt(lastPosY))
 
                 Dim currentScreen As Screen = Screen.FromPoint(lastPosSplash)
-                If currentScreen IsNot Nothing Then
+                If currentScreen IsNot Nothing AndAlso currentScreen.Bounds.Contains(lastPosSplash) Then
                     ' Centres the splash over the last window. With X 100, width 800 and splash
                     ' width 246: 100 + 400 - 123 = 377.
                     Dim posX As Double = lastPosSplash.X + (SmartyUtils.ToInt(lastPosW) / 2) - (Me.Width / 2)
