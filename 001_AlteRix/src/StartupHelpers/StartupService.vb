@@ -129,8 +129,7 @@ Namespace StartupHelpers
 			'Add folder items
 			LoadFolderStartupItems(noIcons)
 
-			' noIcons is not passed here, so modern items always use the default of False.
-			LoadModernStartupItems(apps)
+			LoadModernStartupItems(apps, noIcons)
 
 			' With noIcons, saved disabled items are not merged and no handlers are attached.
 			' State changes on these items are therefore never saved.
