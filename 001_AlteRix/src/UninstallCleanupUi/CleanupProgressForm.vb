@@ -120,6 +120,7 @@ Class CleanupProgressForm
     ''' Handlers are removed before Dispose so callbacks arriving late do not touch a closed form.
     ''' </summary>
     Private Sub FrmCleanUpFormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        _progressTimer?.Dispose()
         RemoveHandler _cleaner.ItemProcessed, AddressOf AfterResultCleanup
         RemoveHandler _cleaner.CleanupFinished, AddressOf CleanupFinished
         _cleaner.Dispose()
