@@ -31,7 +31,7 @@ Public Class ListViewStartupItemSearchFilter
 			shouldBeIncluded = uem.Name.IndexOf(_filterString, StringComparison.OrdinalIgnoreCase) >= 0
 		End If
 		If Not shouldBeIncluded AndAlso Not String.IsNullOrEmpty(uem.Target) Then
-			shouldBeIncluded = uem.Target.StartsWith(_filterString, StringComparison.OrdinalIgnoreCase)
+			shouldBeIncluded = uem.Target.IndexOf(_filterString, StringComparison.OrdinalIgnoreCase) >= 0
 		End If
 		Return shouldBeIncluded
 	End Function
