@@ -385,7 +385,7 @@ Public Class SmartyFiles
                         If tmpName = "." OrElse tmpName = ".." Then Continue Do
                         ' A null or empty mask, or any "*.*" entry, matches everything. Otherwise
                         ' the name must match at least one pattern with the VB Like operator.
-                        masksFits = If(Not mask Is Nothing AndAlso mask.Length <> 0 AndAlso Not mask.Any(Function(m) m = "*.*"), mask.Any(Function(m) tmpName Like m), True)
+                        masksFits = If(Not mask Is Nothing AndAlso mask.Length <> 0 AndAlso Not mask.Any(Function(m) m = "*.*"), mask.Any(Function(m) tmpName.ToLowerInvariant() Like m.ToLowerInvariant()), True)
                         If (FindData.dwFileAttributes And 16) <> 0 Then
                             newFullPath = path + tmpName
                             If type = SearchType.Directories Then
