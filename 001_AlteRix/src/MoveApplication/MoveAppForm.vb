@@ -134,7 +134,7 @@ Friend Class MoveAppForm
     End Sub
 
     Private Sub textTargetPath_ButtonCustomClick(sender As Object, e As EventArgs) Handles textTargetPath.ButtonCustomClick
-        ' Errors from the folder dialog are swallowed and leave the target text unchanged.
+        ' Errors from the folder dialog leave the target text unchanged and are shown.
         Try
             Dim _path = GetValidPath()
 
@@ -144,6 +144,7 @@ Friend Class MoveAppForm
 
             SetTargetDirectory(_path)
         Catch ex As Exception
+            ShowError(My.Resources.ErrorText & ": " & ex.Message)
         End Try
     End Sub
 
@@ -156,7 +157,7 @@ Friend Class MoveAppForm
         ' with D:\Apps picked gives D:\Apps\Foo. D:\Apps\Foo picked stays D:\Apps\Foo.
         Dim _fileName = Path.GetFileName(textSourcePath.Text.TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar))
 
-        If Not targetPath.EndsWith(_fileName, StringComparison.InvariantCultureIgnoreCase) Then
+        If Not String.Equals(Path.GetFileName(targetPath), _fileName, StringComparison.InvariantCultureIgnoreCase) Then
             targetPath = Path.Combine(targetPath, _fileName)
         End If
 
@@ -231,8 +232,8 @@ Friend Class MoveAppForm
     End Sub
 
     Private Sub SetButtonState(isEnabled As Boolean)
-        ' Unlike SetOkButtonState, this only requires a drive-letter target longer than a bare
-        ' root like "C:\".
+        ' A drive-letter target longer than a bare root like "C:\" then gets the checks of
+        ' SetOkButtonState and the target drive's line.
         buttonOk.Enabled = isEnabled AndAlso
             Not String.IsNullOrEmpty(textSourcePath.Text) AndAlso
             Not String.IsNullOrEmpty(textTargetPath.Text) AndAlso
@@ -247,6 +248,7 @@ Friend Class MoveAppForm
         ' and during the move.
         panelInfo.Visible = Not isEnabled
         panelInfo.BringToFront()
+        If buttonOk.Enabled Then textTargetPath_TextChanged(textTargetPath, EventArgs.Empty)
     End Sub
 
     Private Function CheckIfPathIsCorrect(path As String) As Boolean
