@@ -177,6 +177,14 @@ Public Module SmartyFormStyles
             ' window returns to when it is restored.
             If sMax = "1" Then frm.WindowState = FormWindowState.Maximized
 
+            ' A position on no screen, e.g. on a monitor since disconnected, gives way to the centre
+            ' of the primary screen.
+            If bCustomLoc AndAlso Not Screen.AllScreens.Any(Function(s) s.Bounds.Contains(frm.Location)) Then
+                Dim area = Screen.PrimaryScreen.WorkingArea
+                frm.Location = New Point(area.X + (area.Width - frm.Width) \ 2, area.Y + (area.Height - frm.Height) \ 2)
+                bCustomLoc = False
+            End If
+
             'if custom location is not to be set, set startposition to centerscreen
             If Not bCustomLoc Then
                 frm.StartPosition = FormStartPosition.CenterScreen
