@@ -281,6 +281,16 @@ Public Class MainWindowTests
         Assert.True(busy = 0, "The registry watcher still waits after the window closed.")
     End Sub
 
+    ' A window position saved on a monitor that is gone (past the screen's edge) opens the window
+    ' on the screen, not off it.
+    <Fact>
+    Public Sub Start_APositionOnNoScreenOpensTheWindowOnTheScreen()
+        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "FrmUninstall_X", 5000)
+        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "FrmUninstall_Y", 5000)
+        Dim form = OpenMainWindow(_forms)
+        Assert.True(Screen.PrimaryScreen.Bounds.Contains(form.Location))
+    End Sub
+
     ' J33: the view (small icons, no groups) and autosized columns are kept for the next start.
     <Fact>
     Public Sub View_ChosenViewAndAutosizeAreAppliedAtTheNextStart()
