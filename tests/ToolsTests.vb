@@ -218,8 +218,9 @@ Public Class ToolsTests
         Assert.Equal(UninstallKey, comparer.SnapshotAppRegKey, ignoreCase:=True)
     End Sub
 
-    ' Job 11: the startup list holds the Run entries and the Startup folder's shortcuts; items are
-    ' added, edited (moved to another Run key) and deleted after the question.
+    ' Job 11: the startup list holds the Run entries and the Startup folder's shortcuts, and a search
+    ' finds them also by their target; items are added, edited (moved to another Run key) and
+    ' deleted after the question.
     <Fact>
     Public Sub StartupManager_ListsAddsEditsAndDeletesItems()
         SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, RunKey, "Updater", "/bin/true --update", SmartyRegistry.RegistryTypes.REG_SZ)
@@ -233,6 +234,9 @@ Public Class ToolsTests
         OpenStartupManager(form)
         Assert.Equal({"Clock", "Notes", "Updater"}, StartupItems(form).Select(Function(i) i.Name).ToArray())
         Assert.Equal("/bin/date", StartupItems(form).First().Target)
+        form.cmbSearch.Text = "--notes"
+        Assert.Equal({"Notes"}, form.startlist.FilteredObjects.OfType(Of StartupItem)().Select(Function(i) i.Name).ToArray())
+        form.cmbSearch.Text = ""
 
         EditStartupItem(form, "buttonStartAdd", 2, "Backup", "/bin/true --backup")
         Assert.Equal("/bin/true --backup", RunValue(RegistryClasses.HKEY_CURRENT_USER, "Backup"))
