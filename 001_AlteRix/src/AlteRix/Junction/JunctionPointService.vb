@@ -83,7 +83,10 @@ Public Module JunctionPointService
         If JunctionPoint.Exists(junctionPath) Then _
             Throw New InvalidOperationException(My.Resources.FailedToDeleteTheJunctionPoint)
 
-        Return MoveDirectoryToNewLocation(targetPath, junctionPath, moveDirectoryUi)
+        If MoveDirectoryToNewLocation(targetPath, junctionPath, moveDirectoryUi) Then Return True
+        ' The move back failed: the junction is made again, so the program's folder still resolves.
+        If SmartyFiles.PathExists(targetPath) AndAlso Not SmartyFiles.PathExists(junctionPath) Then JunctionPoint.Create(junctionPath, targetPath, True)
+        Return False
     End Function
 #End Region
 
@@ -91,7 +94,7 @@ Public Module JunctionPointService
 
     ''' <summary>
     ''' Returns False instead of throwing when the move fails. Before that, it tries to move any
-    ''' partly moved content back.
+    ''' partly moved content back, and throws if that fails too.
     ''' </summary>
     Private Function MoveDirectoryToNewLocation(sourcePath As String, targetPath As String, Optional moveDirectoryUi As UIOption = UIOption.AllDialogs) As Boolean
         ' Recorded before the move so a rollback only happens from a target that was absent or
@@ -109,9 +112,9 @@ Public Module JunctionPointService
         If moveFailed Then
             If wasJustCreated AndAlso SmartyFiles.GetSizeOf(targetPath) > 0 Then
                 Try
-                    ' Rollback errors are ignored, and the caller only sees the False result.
                     My.Computer.FileSystem.MoveDirectory(targetPath, sourcePath)
                 Catch ex As Exception
+                    Throw New InvalidOperationException(String.Format(My.Resources.FailedToMoveDirectory0, targetPath), ex)
                 End Try
             End If
         End If
@@ -127,7 +130,9 @@ Public Module JunctionPointService
             Dim executables As List(Of String) = SmartyFiles.GetFiles(sourcePath, "*.exe", IO.SearchOption.AllDirectories)
             If executables.Any() Then
                 For Each processUsingFile As Process In InUseDetection.GetProcessesUsingFiles(executables)
-                    processUsingFile.Kill()
+                    Using processUsingFile
+                        processUsingFile.Kill()
+                    End Using
                 Next
             End If
         Catch
