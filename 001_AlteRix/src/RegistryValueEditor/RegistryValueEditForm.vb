@@ -73,10 +73,8 @@ Friend Class RegistryValueEditForm
 
 	Private Sub txtValue_TextChanged(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles txtValue.TextChanged
 		Try
-			' Same rule as the name box: emptied data is not tracked as a change.
-			If txtValue.Text <> "" Then
-				ValueTHasChangedValue = txtValue.Text
-			End If
+			' Unlike the name box, emptied data is tracked, so an empty value can be saved.
+			ValueTHasChangedValue = txtValue.Text
 		Catch ex As Exception
 			ErrorHandling.ErrorLog.Handle(ex, Nothing, True, Nothing)
 		End Try
@@ -122,7 +120,8 @@ Friend Class RegistryValueEditForm
 				' The new name is written before the old one is deleted, so a failed write throws
 				' past the delete and leaves the original value.
 				AlteRix.SmartyRegistry.SetRegValue(Top0, ValuePath, ValueTHasChangedName, ValueTValue, AlteRix.SmartyRegistry.LastValueType)
-				AlteRix.SmartyRegistry.DeleteValue(Top0, ValuePath, ValueTName)
+				' Value names ignore case, so a new name differing only in case is the same value.
+				If Not String.Equals(ValueTHasChangedName, ValueTName, StringComparison.OrdinalIgnoreCase) Then AlteRix.SmartyRegistry.DeleteValue(Top0, ValuePath, ValueTName)
 			ElseIf ValueTHasChangedName <> ValueTName And ValueTHasChangedValue <> ValueTValue Then
 				AlteRix.SmartyRegistry.SetRegValue(Top0, ValuePath, ValueTHasChangedName, ValueTHasChangedValue, AlteRix.SmartyRegistry.LastValueType)
 				AlteRix.SmartyRegistry.DeleteValue(Top0, ValuePath, ValueTName)
