@@ -179,6 +179,13 @@ Public Class MainToolsTests
 
         Assert.Equal("https://alpha.example/help", RegValue("AlphaEditor", "HelpLinkOld"))
         Assert.DoesNotContain("HelpLink", SmartyRegistry.EnumRegValues(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey & "\AlphaEditor"))
+
+        ' A new name that differs only in case names the same value, which is kept.
+        editor = New RegistryValueEditor.RegistryValueEditForm(App("AlphaEditor"), "HelpLinkOld")
+        editor.Show()
+        editor.txtName.Text = "HELPLINKOLD"
+        Click(editor, "_cmdEdit_0")
+        Assert.Equal("https://alpha.example/help", RegValue("AlphaEditor", "HelpLinkOld"))
     End Sub
 
     ' Job 3: the copy menu puts one field per selected program on the clipboard, or whole rows.
