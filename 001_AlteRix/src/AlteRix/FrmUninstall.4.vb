@@ -149,7 +149,7 @@ Partial Public Class FrmUninstall
                 ApplicationsRepository.Add(app)
             Next
 
-            footerWorker.ReportProgress(CircularProgress.Maximum, DpiScaler.GetImage("green_confirm", UiImageSize.Regular_32))
+            footerWorker.ReportProgress(_progressCount, DpiScaler.GetImage("green_confirm", UiImageSize.Regular_32))
 
             ' Result carries only desktop apps as new. Modern apps are handled in the repository
             ' above.
@@ -372,17 +372,19 @@ Partial Public Class FrmUninstall
             Dim anySelected As Boolean = (ulist.SelectedObjects.Count > 0)
 
             ulist.BeginUpdate()
+            Try
+                ' ObjectListView's UpdateObjects also adds objects that are not yet in the list.
+                If refreshResult.NewApps.Any() Then
+                    ulist.UpdateObjects(refreshResult.NewApps)
+                End If
 
-            ' ObjectListView's UpdateObjects also adds objects that are not yet in the list.
-            If refreshResult.NewApps.Any() Then
-                ulist.UpdateObjects(refreshResult.NewApps)
-            End If
-
-            If refreshResult.RemovedApps.Any() Then
-                ulist.RemoveObjects(refreshResult.RemovedApps)
-            End If
-
-            ulist.EndUpdate()
+                If refreshResult.RemovedApps.Any() Then
+                    ulist.RemoveObjects(refreshResult.RemovedApps)
+                End If
+            Finally
+                ' Also after an error, or the list would stay suspended and never redraw.
+                ulist.EndUpdate()
+            End Try
 
             ' Scroll to a new app only when nothing is selected. Otherwise restore the previous
             ' scroll offset by undoing the difference.
