@@ -407,6 +407,7 @@ EndMetro:
                         ' Every tracked process is killed before the worker reports cancellation.
                         If worker.CancellationPending Then
                             childs.ForEach(Sub(p As Process) TryKill(p))
+                            childs.ForEach(Sub(p As Process) p.Dispose())
                             e.Cancel = True
                             Exit Sub
                         End If
@@ -417,6 +418,7 @@ EndMetro:
                     End While
                     sw.Stop()
                 End If
+                childs.ForEach(Sub(p As Process) p.Dispose())
                 ' Windows Update entries and modern apps skip the leftover scan. Another queued
                 ' app is opened if one exists, otherwise the window closes.
                 If app.IsWindowsUpdate OrElse app.IsModernApp Then
