@@ -185,6 +185,7 @@ Public Class Updater
                 Else
                     OnInstalled(New AsyncCompletedEventArgs(New ApplicationException(String.Format("Update error. Code {0}", _updateProcess.ExitCode)), False, o))
                 End If
+                _updateProcess.Dispose()
             End If
         Catch ex As Exception
             OnInstalled(New AsyncCompletedEventArgs(ex, False, o))
@@ -301,6 +302,7 @@ Public Class Updater
     ''' </summary>
     Private Async Sub WebClient_DownloadFileCompleted(ByVal sender As Object, ByVal e As AsyncCompletedEventArgs)
         Try
+            _webClient.Dispose()
             ' A cancellation is reported as an error with Cancelled set, so OnDownloadCompleted
             ' also clears IsBusy.
             If e.Cancelled Then
