@@ -63,7 +63,7 @@ Public Class AdvTreeEx
     ''' <summary>
     ''' Two passes: all nodes are created and indexed first, then each is attached to its parent, so
     ''' a parent may come later in the same batch. A parent id must be in this batch or an earlier
-    ''' one; otherwise the outer handler logs it and the rest of the batch stays unattached.
+    ''' one; otherwise that node is dropped from the index and the rest of the batch is still attached.
     ''' </summary>
     Public Sub AddItems(Of T)(ByVal items As IEnumerable(Of T), ByVal getId As Func(Of T, String),
                               ByVal getParentId As Func(Of T, String),
@@ -111,8 +111,8 @@ Public Class AdvTreeEx
 
                 Dim parentId = getParentId(resultItem)
                 If Not String.IsNullOrEmpty(parentId) Then
-                    Dim parentTreeElement = GetNode(parentId)
-                    parentTreeElement.Nodes.Add(newTreeElement)
+                    Dim parentTreeElement As Node = Nothing
+                    If _items.TryGetValue(parentId, parentTreeElement) Then parentTreeElement.Nodes.Add(newTreeElement) Else _items.Remove(result)
                 Else
                     Nodes.Add(newTreeElement)
                 End If
