@@ -68,7 +68,7 @@ Namespace AlteRix
                                 Case "installlocation"
                                     res = String.Join(Environment.NewLine, SelectedApps.Select(Function(a) a.InstallLocation).ToArray)
                             End Select
-                            My.Computer.Clipboard.SetText(res)
+                            If Not String.IsNullOrEmpty(res) Then My.Computer.Clipboard.SetText(res)
                         End If
                     End If
                 End If
