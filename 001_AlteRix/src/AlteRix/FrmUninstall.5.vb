@@ -192,6 +192,11 @@ Partial Public Class FrmUninstall
     End Sub
 
     Private Sub StartupListLoadWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
+        If e.Error IsNot Nothing Then
+            ErrorHandling.ErrorLog.Handle(e.Error, Nothing, True, Nothing)
+            buttonStartRefresh.Enabled = True
+            Return
+        End If
         If StartupHelpers.StartupService.StartupItems Is Nothing Then Exit Sub
 
         ' Items without a name are never listed.
