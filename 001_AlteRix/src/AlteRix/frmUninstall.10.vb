@@ -416,21 +416,22 @@ Partial Public Class FrmUninstall
                 ExpandablePanel.TitleStyle.BackgroundImage = If(SelectedApp.Icon16 Is Nothing, _appIcon, ImageTools.ShiftRight(SelectedApp.Icon16, DpiScaler.ScaleIntToCurrentDpi(5)))
                 ExpandablePanel.TitleStyle.BackgroundImagePosition = eBackgroundImagePosition.CenterLeft
 
-                Dim name = SelectedApp.Name
-                Dim version = SelectedApp.Version
+                Dim name = Net.WebUtility.HtmlEncode(SelectedApp.Name)
+                Dim version = Net.WebUtility.HtmlEncode(SelectedApp.Version)
                 Dim formattedSize = SelectedApp.FormattedSize
                 Dim webLink As String = String.Empty
 
                 If Not String.IsNullOrEmpty(SelectedApp.WebInformationLink) Then
                     ' The link's visible text is _lastCommand and the URL is used for both href
-                    ' and title.
-                    webLink = String.Format(CultureInfo.CurrentCulture, "<a href=""{0}"" title=""{0}"">{1}</a>", SelectedApp.WebInformationLink, _lastCommand)
+                    ' and title. Quotes and angle brackets in it are percent-encoded so they cannot
+                    ' end the tag.
+                    webLink = String.Format(CultureInfo.CurrentCulture, "<a href=""{0}"" title=""{0}"">{1}</a>", SelectedApp.WebInformationLink.Replace("""", "%22").Replace("<", "%3C").Replace(">", "%3E"), _lastCommand)
                 End If
 
                 ' The size part is left out when empty or "n/a". For example "Foo", "12 MB", "1.0"
                 ' gives "Foo   12 MB   1.0" in bold, with the link after.
                 Dim title = String.Format(CultureInfo.CurrentUICulture, "<div><b>{0}&nbsp;&nbsp;&nbsp;{1}{2}</b>&nbsp;&nbsp;&nbsp;{3}", name, If(formattedSize <> String.Empty AndAlso formattedSize <> My.Resources.Resources.n_a, $"{formattedSize}&nbsp;&nbsp;&nbsp;", String.Empty), version, webLink)
-                ExpandablePanel.TitleText = $"{title}&nbsp;&nbsp;&nbsp;{SelectedApp.Comments}</div>"
+                ExpandablePanel.TitleText = $"{title}&nbsp;&nbsp;&nbsp;{Net.WebUtility.HtmlEncode(SelectedApp.Comments)}</div>"
             End If
         ElseIf ulist.SelectedObjects.Count > 1 Then
 
