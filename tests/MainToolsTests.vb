@@ -317,6 +317,13 @@ Public Class MainToolsTests
 
         Assert.Equal("first" & Environment.NewLine & "second", comments.Text)
         Assert.Contains("AlphaEditor=first|second", File.ReadAllText(SmartySettings.CommentsFile, Text.Encoding.Unicode))
+
+        ' The collapsed panel's title shows a comment with markup characters as plain text.
+        comments.Text = "needs <admin> & reboot"
+        Raise(comments, "OnLeave")
+        Dim panel = DirectCast(Member(form, "ExpandablePanel"), ExpandablePanel)
+        panel.Expanded = False
+        Assert.Contains("needs &lt;admin&gt; &amp; reboot", panel.TitleText)
     End Sub
 
     ' Job 7: a new group takes the selected program and gets its tab; other programs are moved
