@@ -179,6 +179,13 @@ Public Class MainToolsTests
 
         Assert.Equal("https://alpha.example/help", RegValue("AlphaEditor", "HelpLinkOld"))
         Assert.DoesNotContain("HelpLink", SmartyRegistry.EnumRegValues(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey & "\AlphaEditor"))
+
+        ' A new name that differs only in case names the same value, which is kept.
+        editor = New RegistryValueEditor.RegistryValueEditForm(App("AlphaEditor"), "HelpLinkOld")
+        editor.Show()
+        editor.txtName.Text = "HELPLINKOLD"
+        Click(editor, "_cmdEdit_0")
+        Assert.Equal("https://alpha.example/help", RegValue("AlphaEditor", "HelpLinkOld"))
     End Sub
 
     ' Job 3: the copy menu puts one field per selected program on the clipboard, or whole rows.
@@ -211,12 +218,15 @@ Public Class MainToolsTests
         Dim panel = DirectCast(Member(form, "ExpandablePanel"), ExpandablePanel)
         panel.Expanded = False
         Assert.Contains("<a href=""https://alpha.example/about""", panel.TitleText)
-        ' Web site and Support of the context menu hand over these values.
+        ' Web site and Support of the context menu hand over its web site and help link.
         Assert.Equal("https://alpha.example/about", App("AlphaEditor").WebInformationLink)
         Assert.Equal("https://alpha.example/update", App("AlphaEditor").WebUpdatesLink)
+        Environment.SetEnvironmentVariable("ALTERIX_SHELL_LOG", Path.Combine(_dir, "shell.log"))
         For Each name In {"btnSearchOnline", "btnCQuickWeb", "btnCQuickSupport"}
             Item(form, name).RaiseClick()
         Next
+        Environment.SetEnvironmentVariable("ALTERIX_SHELL_LOG", Nothing)
+        Assert.EndsWith($"open{vbTab}https://alpha.example/about{vbLf}open{vbTab}https://alpha.example/help{vbLf}", File.ReadAllText(Path.Combine(_dir, "shell.log")))
         Assert.False(SlidePanel(form).IsOpen)
     End Sub
 
@@ -307,6 +317,13 @@ Public Class MainToolsTests
 
         Assert.Equal("first" & Environment.NewLine & "second", comments.Text)
         Assert.Contains("AlphaEditor=first|second", File.ReadAllText(SmartySettings.CommentsFile, Text.Encoding.Unicode))
+
+        ' The collapsed panel's title shows a comment with markup characters as plain text.
+        comments.Text = "needs <admin> & reboot"
+        Raise(comments, "OnLeave")
+        Dim panel = DirectCast(Member(form, "ExpandablePanel"), ExpandablePanel)
+        panel.Expanded = False
+        Assert.Contains("needs &lt;admin&gt; &amp; reboot", panel.TitleText)
     End Sub
 
     ' Job 7: a new group takes the selected program and gets its tab; other programs are moved
@@ -357,10 +374,10 @@ Public Class MainToolsTests
     End Sub
 
     ' Job 8: a program moved before (a junction at its folder) is moved back: the link goes and the
-    ' files are back in its place, none left where they were moved to. The dialog's OK stays off on
-    ' this host (.NET's DriveInfo takes no "C:\", MoveAppForm's size line), so the move that OK
-    ' starts is run as its worker runs it. Mono reads "C:\x" as "C:/x" under the working folder,
-    ' whose "C:" here leads to "/", as the Windows API stand-in reads it.
+    ' files are back in its place, none left where they were moved to. The move that the dialog's OK
+    ' starts fails in the program's working folder, so it is run here as its worker runs it: Mono
+    ' reads "C:\x" as "C:/x" under the working folder, whose "C:" here leads to "/", as the Windows
+    ' API stand-in reads it.
     <Fact>
     Public Sub MoveBack_PutsTheFilesBackInPlaceOfTheJunction()
         Directory.CreateDirectory(Path.Combine(_dir, "Target"))
@@ -383,6 +400,21 @@ Public Class MainToolsTests
         Assert.False(Junction.JunctionPoint.Exists(WinPath("Alpha")))
         Assert.True(File.Exists(Path.Combine(_dir, "Alpha", "modify.sh")))
         Assert.False(Directory.Exists(Path.Combine(_dir, "Target", "Alpha")))
+    End Sub
+
+    ' Job 8: moving a program whose install folder is written with a closing "\" keeps the folder's
+    ' name under the picked target.
+    <Fact>
+    Public Sub Move_PickedTargetTakesTheProgramsFolderName()
+        SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey & "\AlphaEditor", "InstallLocation", WinPath("Alpha") & "\", SmartyRegistry.RegistryTypes.REG_SZ)
+        Dim form = OpenMainWindow(_forms)
+        SelectApps(form, "AlphaEditor")
+
+        Item(form, "buttonMove").RaiseClick()
+        Dim move = Hosted(Of MoveApplication.MoveAppForm)(form)
+        WaitFor(Function() move.textTargetPath.Enabled)
+        AnswerDialog(WinPath("Apps"), Sub() Raise(move.textTargetPath.Controls.OfType(Of Button)().Single(), "OnClick"))
+        Assert.Equal(Path.Combine(WinPath("Apps"), "Alpha"), move.textTargetPath.Text)
     End Sub
 
     ' Job 9: a program picked by its exe is added with the details confirmed in the second step;

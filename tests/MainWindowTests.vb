@@ -281,6 +281,16 @@ Public Class MainWindowTests
         Assert.True(busy = 0, "The registry watcher still waits after the window closed.")
     End Sub
 
+    ' A window position saved on a monitor that is gone (past the screen's edge) opens the window
+    ' on the screen, not off it.
+    <Fact>
+    Public Sub Start_APositionOnNoScreenOpensTheWindowOnTheScreen()
+        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "FrmUninstall_X", 5000)
+        SmartySettings.SaveSetting(SmartySettings.SettingScope.Current, "FrmUninstall_Y", 5000)
+        Dim form = OpenMainWindow(_forms)
+        Assert.True(Screen.PrimaryScreen.Bounds.Contains(form.Location))
+    End Sub
+
     ' J33: the view (small icons, no groups) and autosized columns are kept for the next start.
     <Fact>
     Public Sub View_ChosenViewAndAutosizeAreAppliedAtTheNextStart()
@@ -384,17 +394,17 @@ Public Class MainWindowTests
         Assert.Equal("DialogFormError", hosted().Name)
     End Sub
 
-    ' Of several arguments the first is dropped and the rest are joined by spaces; no argument
-    ' does nothing.
+    ' Several arguments are one path split at its spaces and are joined by spaces again; no
+    ' argument does nothing.
     <Fact>
-    Public Sub ProcessCommandLine_DropsTheFirstOfSeveralArguments()
+    Public Sub ProcessCommandLine_JoinsSeveralArgumentsIntoOnePath()
         Dim form = OpenMainWindow(_forms)
         Dim slidePanel = DirectCast(Member(form, "SlidePanel"), Control)
 
         Assert.False(form.ProcessCommandLine({}))
         Assert.Empty(slidePanel.Controls.OfType(Of DialogForm)())
 
-        Assert.True(form.ProcessCommandLine({"C:\Nowhere\app.exe", _editorDir & "\editor.sh"}))
+        Assert.True(form.ProcessCommandLine({_editorDir & "\text", "editor.sh"}))
         Assert.Equal({"Text Editor"}, slidePanel.Controls.OfType(Of DialogForm)().Single().AppsToUninstall.Select(Function(a) a.Name).ToArray())
     End Sub
 

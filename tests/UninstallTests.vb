@@ -448,6 +448,24 @@ Public Class UninstallTests
         Assert.Single(UninstallHistoryRepository.History, Function(h) h.Key = _name)
     End Sub
 
+    ' Job 8: a history file that cannot be read at the start is kept, not overwritten, when a
+    ' removal is recorded.
+    <Fact>
+    Public Sub History_AnUnreadableHistoryFileIsNotOverwritten()
+        Dim unreadable = "[{""Id"":""a1"",""Key"":""OldGame"",""Name"":""Old Game"""
+        File.WriteAllText(SmartySettings.UninstallHistoryJsonFile, unreadable)
+        UninstallHistoryRepository.InitHistory()
+        Try
+            UninstallHistoryRepository.Add(New Models.UninstallHistoryEntry() With {.Id = "b2", .Key = _name, .Name = _name})
+            UninstallHistoryRepository.Save()
+            Assert.Equal(unreadable, File.ReadAllText(SmartySettings.UninstallHistoryJsonFile))
+        Finally
+            File.WriteAllText(SmartySettings.UninstallHistoryJsonFile, "[]")
+            UninstallHistoryRepository.InitHistory()
+            File.Delete(SmartySettings.UninstallHistoryJsonFile)
+        End Try
+    End Sub
+
     ' Rule: a folder the program's uninstaller already removed is no leftover, and neither is the
     ' folder around it, which other programs' folders share.
     <Fact>
@@ -460,6 +478,34 @@ Public Class UninstallTests
         Call New LeftoverScanning.LeftoverScanner().GetRegistryLeftovers({app}.ToList(), paths, CancellationToken.None)
 
         Assert.Equal({WindowsPath(_installDir)}, paths)
+    End Sub
+
+    ' Rule: a program that left no file behind still has the keys that name it found.
+    <Fact>
+    Public Sub RegistryScan_FindsTheProgramsKeysWhenNoFileIsLeft()
+        Dim app As New SmartyApp(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey, _name, _name, WindowsPath(_installDir))
+
+        Dim found = New LeftoverScanning.LeftoverScanner().GetRegistryLeftovers({app}.ToList(), New List(Of String), CancellationToken.None)
+
+        Assert.Contains("HKEY_LOCAL_MACHINE\SOFTWARE\Acme\" & _name, found.Select(Function(r) r.ToString()))
+    End Sub
+
+    ' Rule: a key that one of the program's installer components names ("02:\SOFTWARE\...") is a
+    ' leftover.
+    <Fact>
+    Public Sub RegistryScan_FindsTheKeysOfTheInstallersComponents()
+        Dim code = "{6F1E2D3C-4B5A-4978-8695-A4B3C2D1E0F9}"
+        SmartyFiles.InitSmartyFiles()
+        SmartyRegistry.CreateKey(RegistryClasses.HKEY_LOCAL_MACHINE, "SOFTWARE\Microsoft\Windows NT\CurrentVersion\ProfileList\S-1-5-18")
+        ExceptionChecker.InitExclusions()
+        SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, "SOFTWARE\Microsoft\Windows\CurrentVersion\Installer\UserData\S-1-5-18\Components\0A1B2C3D4E5F",
+                                   Bootstrap.AppDiscovery.CompressGuid(code), "02:\SOFTWARE\Zeta\Cfg", SmartyRegistry.RegistryTypes.REG_SZ)
+        SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, "SOFTWARE\Zeta\Cfg", "Level", "1", SmartyRegistry.RegistryTypes.REG_SZ)
+        Dim app As New SmartyApp(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey, code, _name, WindowsPath(_installDir))
+
+        Dim found = New LeftoverScanning.LeftoverScanner().GetRegistryLeftovers({app}.ToList(), {WindowsPath(_installDir)}.ToList(), CancellationToken.None)
+
+        Assert.Contains("HKEY_LOCAL_MACHINE\SOFTWARE\Zeta\Cfg", found.Select(Function(r) r.ToString()))
     End Sub
 
     ' Rule: the registry scan takes keys that name the program or point into its folder, but does
@@ -525,20 +571,25 @@ Public Class UninstallTests
         SmartyDeleteLater.Remove(kept)
     End Sub
 
-    ' Rule: at the next start a queued file is deleted once its program is gone from the registry;
-    ' an entry whose program is still installed is dropped, its file left.
+    ' Rule: at the next start a queued file or folder is deleted once its program is gone from the
+    ' registry; an entry whose program is still installed is dropped, its file left.
     <Fact>
     Public Sub DeleteLater_DeletesQueuedFilesOfRemovedProgramsAtTheNextStart()
+        SmartyFiles.DeleteToRecycleBin = False
         Dim gone = Path.Combine(_dir, "gone.dat")
         Dim stays = Path.Combine(_dir, "stays.dat")
         File.WriteAllText(gone, "")
         File.WriteAllText(stays, "")
+        Dim goneDir = Directory.CreateDirectory(Path.Combine(_dir, "GoneDir")).FullName
+        File.WriteAllText(Path.Combine(goneDir, "left.dat"), "")
         SmartyDeleteLater.Add("NoSuchProgram", gone)
+        SmartyDeleteLater.Add("NoSuchProgram", goneDir)
         SmartyDeleteLater.Add(_name, stays)
 
         SmartyDeleteLater.CheckDeleteLaterList()
 
         Assert.False(File.Exists(gone))
+        Assert.False(Directory.Exists(goneDir))
         Assert.True(File.Exists(stays))
         Assert.DoesNotContain(gone, SmartyDeleteLater.GetPaths())
         Assert.DoesNotContain(stays, SmartyDeleteLater.GetPaths())

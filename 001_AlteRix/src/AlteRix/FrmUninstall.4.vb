@@ -149,9 +149,8 @@ Partial Public Class FrmUninstall
                 ApplicationsRepository.Add(app)
             Next
 
-            footerWorker.ReportProgress(CircularProgress.Maximum, DpiScaler.GetImage("green_confirm", UiImageSize.Regular_32))
+            footerWorker.ReportProgress(_progressCount, DpiScaler.GetImage("green_confirm", UiImageSize.Regular_32))
 
-            CircularProgress.IsRunning = False
             ' Result carries only desktop apps as new. Modern apps are handled in the repository
             ' above.
             args.Result = New AppRefreshResult(newDesktopApps.ToList(), removedApps)
@@ -209,8 +208,8 @@ Partial Public Class FrmUninstall
                                                                                                                             newDesktopApps.TryAdd(app.UniqueKey, app)
                                                                                                                         End If
 
-                                                                                                                        progressIndex += 1
-                                                                                                                        worker.ReportProgress(progressIndex)
+                                                                                                                        Dim currentIndex As Integer = Interlocked.Increment(progressIndex)
+                                                                                                                        worker.ReportProgress(currentIndex)
                                                                                                                     End Sub)
         Catch ex As Exception
             ErrorLog.Handle(ex, Nothing, True, Nothing)
@@ -259,6 +258,7 @@ Partial Public Class FrmUninstall
             End If
 
             TaskbarHelper.SetState(TaskbarProgressBarState.NoProgress)
+            CircularProgress.IsRunning = False
             CircularProgress.Visible = False
             CircularProgress.Value = 0
             picAppLogo.Visible = False
@@ -372,17 +372,19 @@ Partial Public Class FrmUninstall
             Dim anySelected As Boolean = (ulist.SelectedObjects.Count > 0)
 
             ulist.BeginUpdate()
+            Try
+                ' ObjectListView's UpdateObjects also adds objects that are not yet in the list.
+                If refreshResult.NewApps.Any() Then
+                    ulist.UpdateObjects(refreshResult.NewApps)
+                End If
 
-            ' ObjectListView's UpdateObjects also adds objects that are not yet in the list.
-            If refreshResult.NewApps.Any() Then
-                ulist.UpdateObjects(refreshResult.NewApps)
-            End If
-
-            If refreshResult.RemovedApps.Any() Then
-                ulist.RemoveObjects(refreshResult.RemovedApps)
-            End If
-
-            ulist.EndUpdate()
+                If refreshResult.RemovedApps.Any() Then
+                    ulist.RemoveObjects(refreshResult.RemovedApps)
+                End If
+            Finally
+                ' Also after an error, or the list would stay suspended and never redraw.
+                ulist.EndUpdate()
+            End Try
 
             ' Scroll to a new app only when nothing is selected. Otherwise restore the previous
             ' scroll offset by undoing the difference.

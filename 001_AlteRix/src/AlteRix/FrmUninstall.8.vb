@@ -68,7 +68,7 @@ Namespace AlteRix
                                 Case "installlocation"
                                     res = String.Join(Environment.NewLine, SelectedApps.Select(Function(a) a.InstallLocation).ToArray)
                             End Select
-                            My.Computer.Clipboard.SetText(res)
+                            If Not String.IsNullOrEmpty(res) Then My.Computer.Clipboard.SetText(res)
                         End If
                     End If
                 End If
@@ -221,6 +221,7 @@ Namespace AlteRix
             Try
                 ' A help link containing "@" is taken as an e-mail address and opened with a
                 ' "mailto:" prefix.
+                If String.IsNullOrEmpty(SelectedApp.WebHelpLink) Then Exit Sub
                 If SelectedApp.WebHelpLink.Contains("@") Then
                     SmartyNet.ExecuteLink("mailto:" & SelectedApp.WebHelpLink)
                 Else
@@ -266,7 +267,7 @@ Namespace AlteRix
         End Sub
 
         Private Sub btnCQuickSupport_Click(sender As Object, e As EventArgs) Handles btnCQuickSupport.Click
-            StartQuickUpdateLink()
+            If String.IsNullOrEmpty(SelectedApp.WebHelpLink) Then StartQuickUpdateLink() Else StartQuickSupportLink()
         End Sub
 
         Private Sub btnCQuickHelp_Click(sender As Object, e As EventArgs)

@@ -29,8 +29,9 @@ Public Class ListViewStartupItemSearchFilter
 			shouldBeIncluded = True
 		ElseIf Not String.IsNullOrEmpty(uem.Name) Then
 			shouldBeIncluded = uem.Name.IndexOf(_filterString, StringComparison.OrdinalIgnoreCase) >= 0
-		ElseIf Not String.IsNullOrEmpty(uem.Target) Then
-			shouldBeIncluded = uem.Target.StartsWith(_filterString, StringComparison.OrdinalIgnoreCase)
+		End If
+		If Not shouldBeIncluded AndAlso Not String.IsNullOrEmpty(uem.Target) Then
+			shouldBeIncluded = uem.Target.IndexOf(_filterString, StringComparison.OrdinalIgnoreCase) >= 0
 		End If
 		Return shouldBeIncluded
 	End Function

@@ -55,14 +55,14 @@ Public Class SmartyRegistry
             Else
                 Return
             End If
-            ' A subkey with no backslash gives LastIndexOf -1, so Substring throws and the catch
-            ' logs it. No parents are examined after that.
+            If SubKey.LastIndexOf("\", StringComparison.Ordinal) < 0 Then Return
             SubKey = SubKey.Substring(0, SubKey.LastIndexOf("\", StringComparison.Ordinal))
             ' Walks up one level at a time. It stops at the first parent that still holds values
             ' or subkeys, or that no longer exists. Example: after "Software\A\B" is removed,
             ' "Software\A" is checked next, then "Software".
             While (Not HasValues(HKEY, SubKey) AndAlso Not HasKeys(HKEY, SubKey) AndAlso KeyExists(HKEY, SubKey))
                 DeleteKeyWithSubKeys(HKEY, SubKey)
+                If SubKey.LastIndexOf("\", StringComparison.Ordinal) < 0 Then Exit While
                 SubKey = SubKey.Substring(0, SubKey.LastIndexOf("\", StringComparison.Ordinal))
             End While
         Catch ex As Exception
@@ -203,6 +203,7 @@ Public Class SmartyRegistry
                     result = RegSetValueEx(HKEY, ValueName, 0, ValueType, sValue, GetStringLength(sValue))
                 Case RegistryTypes.REG_MULTI_SZ
                     Dim sValue As String = ValueSetting.ToString
+                    If Not sValue.EndsWith(vbNullChar, StringComparison.Ordinal) Then sValue &= vbNullChar
                     result = RegSetValueEx(HKEY, ValueName, 0, ValueType, sValue, GetStringLength(sValue))
                 Case RegistryTypes.REG_EXPAND_SZ
                     Dim sValue As String = ValueSetting.ToString
@@ -414,7 +415,7 @@ Public Class SmartyRegistry
                 ' not shift the enumeration.
                 For Each item In ls
                     Dim newPath As String = SubKey + "\" + item
-                    result = DeleteSubkeys(HKEY, newPath) AndAlso (RegDeleteKey(HKEY, newPath) = 0)
+                    result = (DeleteSubkeys(HKEY, newPath) AndAlso (RegDeleteKey(HKEY, newPath) = 0)) AndAlso result
                 Next
                 Return result
             Else
@@ -568,7 +569,7 @@ Public Class SmartyRegistry
     End Function
 
     <DllImport("advapi32.dll", EntryPoint:="RegEnumValueW", CharSet:=CharSet.Unicode, SetLastError:=True)>
-    Private Shared Function RegEnumValue(ByVal handle As IntPtr, ByVal dwIndex As Int32, ByVal lpValueName As StringBuilder, ByRef lpcbValueName As Int32, ByVal lpReserved As Int32, ByVal lpType As Int32, ByVal lpData As Int32, ByVal lpcbData As Int32) As Int32
+    Private Shared Function RegEnumValue(ByVal handle As IntPtr, ByVal dwIndex As Int32, ByVal lpValueName As StringBuilder, ByRef lpcbValueName As Int32, ByVal lpReserved As IntPtr, ByVal lpType As IntPtr, ByVal lpData As IntPtr, ByVal lpcbData As IntPtr) As Int32
     End Function
 
     <DllImport("advapi32.dll", EntryPoint:="RegDeleteKeyW", CharSet:=CharSet.Unicode, SetLastError:=True)>
@@ -593,7 +594,7 @@ Public Class SmartyRegistry
 
         Try
             index = 0
-            result = RegOpenKeyEx(HKEY, SubKey, 0, If(x64BitMode, &H13F, &H3F), handle)
+            result = RegOpenKeyEx(HKEY, SubKey, 0, If(x64BitMode, &H101, 1), handle)
             If (result <> 0) Then
                 GoTo Release
             End If
@@ -601,7 +602,7 @@ Public Class SmartyRegistry
             ' result for a name that does not fit the 256-character buffer.
             While result = 0
                 Dim valueName As StringBuilder = New StringBuilder(256)
-                result = RegEnumValue(handle, index, valueName, valueName.Capacity, 0, 0, 0, 0)
+                result = RegEnumValue(handle, index, valueName, valueName.Capacity, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero)
                 If (result <> 0) Then
                     GoTo [next]
                 End If

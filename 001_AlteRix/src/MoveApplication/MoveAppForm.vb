@@ -111,10 +111,10 @@ Friend Class MoveAppForm
                Not String.IsNullOrEmpty(textSourcePath.Text) AndAlso
                textSourcePath.Text.Length > 3 Then
 
-                Dim _location = Path.GetPathRoot(textSourcePath.Text)
-                Dim _drive As New DriveInfo(_location)
-
                 Try
+                    Dim _location = Path.GetPathRoot(textSourcePath.Text)
+                    Dim _drive As New DriveInfo(_location)
+
                     labelMoveFrom.Text = My.Resources.Install_Location & String.Format(" ({0})", SmartyFiles.FormatByteSize(CType(ev.Result, Long), ""))
                     labelSourceDrive.Text = String.Format(" {0} " & My.Resources._0_Total_Size_1_Free_Space_2, _drive.RootDirectory, SmartyFiles.FormatByteSize(_drive.TotalSize, ""), SmartyFiles.FormatByteSize(_drive.AvailableFreeSpace, ""))
                     labelSourceDrive.Show()
@@ -134,7 +134,7 @@ Friend Class MoveAppForm
     End Sub
 
     Private Sub textTargetPath_ButtonCustomClick(sender As Object, e As EventArgs) Handles textTargetPath.ButtonCustomClick
-        ' Errors from the folder dialog are swallowed and leave the target text unchanged.
+        ' Errors from the folder dialog leave the target text unchanged and are shown.
         Try
             Dim _path = GetValidPath()
 
@@ -144,6 +144,7 @@ Friend Class MoveAppForm
 
             SetTargetDirectory(_path)
         Catch ex As Exception
+            ShowError(My.Resources.ErrorText & ": " & ex.Message)
         End Try
     End Sub
 
@@ -154,9 +155,9 @@ Friend Class MoveAppForm
 
         ' Keeps the source folder's name under the chosen target. For example, source C:\Games\Foo
         ' with D:\Apps picked gives D:\Apps\Foo. D:\Apps\Foo picked stays D:\Apps\Foo.
-        Dim _fileName = Path.GetFileName(textSourcePath.Text)
+        Dim _fileName = Path.GetFileName(textSourcePath.Text.TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar))
 
-        If Not targetPath.EndsWith(_fileName, StringComparison.InvariantCultureIgnoreCase) Then
+        If Not String.Equals(Path.GetFileName(targetPath), _fileName, StringComparison.InvariantCultureIgnoreCase) Then
             targetPath = Path.Combine(targetPath, _fileName)
         End If
 
@@ -225,14 +226,14 @@ Friend Class MoveAppForm
         buttonOk.Enabled = Not String.IsNullOrEmpty(textSourcePath.Text) AndAlso
             Not String.IsNullOrEmpty(textTargetPath.Text) AndAlso
             textTargetPath.Text.Length > 3 AndAlso
-            Not textTargetPath.Text.
-                StartsWith(textSourcePath.Text, StringComparison.InvariantCultureIgnoreCase) AndAlso
+            Not (textTargetPath.Text.TrimEnd("\"c) & "\").
+                StartsWith(textSourcePath.Text.TrimEnd("\"c) & "\", StringComparison.InvariantCultureIgnoreCase) AndAlso
             SmartyFiles.IsValidPath(textTargetPath.Text)
     End Sub
 
     Private Sub SetButtonState(isEnabled As Boolean)
-        ' Unlike SetOkButtonState, this only requires a drive-letter target longer than a bare
-        ' root like "C:\".
+        ' A drive-letter target longer than a bare root like "C:\" then gets the checks of
+        ' SetOkButtonState and the target drive's line.
         buttonOk.Enabled = isEnabled AndAlso
             Not String.IsNullOrEmpty(textSourcePath.Text) AndAlso
             Not String.IsNullOrEmpty(textTargetPath.Text) AndAlso
@@ -247,6 +248,7 @@ Friend Class MoveAppForm
         ' and during the move.
         panelInfo.Visible = Not isEnabled
         panelInfo.BringToFront()
+        If buttonOk.Enabled Then textTargetPath_TextChanged(textTargetPath, EventArgs.Empty)
     End Sub
 
     Private Function CheckIfPathIsCorrect(path As String) As Boolean
