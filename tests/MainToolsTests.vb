@@ -2,7 +2,7 @@ Imports AlteRix
 Imports AlteRix.Data
 Imports DevComponents.DotNetBar
 
-' The main window's tools for a selected program (issue 12, jobs 1-9): modify/repair, details and
+' The main window's tools for a selected program: modify/repair, details and
 ' value editing, copy, links, install folder, list entry removal, icon, comments, groups, moving
 ' with a junction and adding a program by hand. Each test starts the main window on its own
 ' registry store with three programs, and works it as a user would; dialogs come back through the
@@ -110,7 +110,7 @@ Public Class MainToolsTests
 
 #End Region
 
-    ' Job 1: Change runs the entry's ModifyPath; Repair is offered for a Windows Installer entry.
+    ' Change runs the entry's ModifyPath; Repair is offered for a Windows Installer entry.
     <Fact>
     Public Sub Change_RunsTheModifyCommandOfTheSelectedProgram()
         Dim form = OpenMainWindow(_forms)
@@ -140,7 +140,7 @@ Public Class MainToolsTests
         Assert.False(Item(form, "buttonRepair").Visible)
     End Sub
 
-    ' Job 2: Advanced details lists the uninstall key's values; a value edited there is written
+    ' Advanced details lists the uninstall key's values; a value edited there is written
     ' to the key, and when the details close the program is read again.
     <Fact>
     Public Sub AdvancedDetails_EditedValueIsWrittenAndTheProgramReadAgain()
@@ -188,7 +188,7 @@ Public Class MainToolsTests
         Assert.Equal("https://alpha.example/help", RegValue("AlphaEditor", "HelpLinkOld"))
     End Sub
 
-    ' Job 3: the copy menu puts one field per selected program on the clipboard, or whole rows.
+    ' The copy menu puts one field per selected program on the clipboard, or whole rows.
     <Fact>
     Public Sub Copy_PutsTheChosenFieldOfTheSelectedProgramsOnTheClipboard()
         Dim form = OpenMainWindow(_forms)
@@ -204,7 +204,7 @@ Public Class MainToolsTests
         Assert.Contains("Alpha Editor" & vbTab & "Alpha Soft" & vbTab & "https://alpha.example/about", Clipboard.GetText())
     End Sub
 
-    ' Job 3: search online and the web, update and support links are opened by the shell (a host
+    ' Search online and the web, update and support links are opened by the shell (a host
     ' call, which opens nothing here): the links they hand over are the program's entry values.
     <Fact>
     Public Sub Links_AreTheEntrysWebUpdateAndSupportValues()
@@ -230,7 +230,7 @@ Public Class MainToolsTests
         Assert.False(SlidePanel(form).IsOpen)
     End Sub
 
-    ' Job 4: a broken install location is rewritten in the uninstall key from the folder picked
+    ' A broken install location is rewritten in the uninstall key from the folder picked
     ' after the question, and the program is read again.
     <Fact>
     Public Sub OpenLocation_BrokenLocationIsRewrittenFromThePickedFolder()
@@ -250,7 +250,7 @@ Public Class MainToolsTests
         Assert.False(App("GammaBroken").IsBroken)
     End Sub
 
-    ' Job 5: Remove entry asks first; "No" keeps the key, "Yes" deletes it and the list entry.
+    ' Remove entry asks first; "No" keeps the key, "Yes" deletes it and the list entry.
     <Fact>
     Public Sub RemoveEntry_DeletesTheUninstallKeyOnlyAfterYes()
         Dim form = OpenMainWindow(_forms)
@@ -270,7 +270,7 @@ Public Class MainToolsTests
         Assert.DoesNotContain(ApplicationsRepository.AllApps, Function(a) a.Key = MsiKey)
     End Sub
 
-    ' Issue 19: a question without a program list (its button panel then fills the box) shows its
+    ' A question without a program list (its button panel then fills the box) shows its
     ' buttons inside the window, the box and the button panel, and not under the text panel.
     <Fact>
     Public Sub Question_WithoutAListShowsItsButtonsBelowTheText()
@@ -290,7 +290,7 @@ Public Class MainToolsTests
         Next
     End Sub
 
-    ' Job 6: the icon picker is the shell's (a host call); cancelled, as here, nothing is stored.
+    ' The icon picker is the shell's (a host call); cancelled, as here, nothing is stored.
     <Fact>
     Public Sub ChangeIcon_CancelledPickerStoresNoIcon()
         Dim form = OpenMainWindow(_forms)
@@ -302,7 +302,7 @@ Public Class MainToolsTests
         Assert.False(App("AlphaEditor").NeedsRefresh)
     End Sub
 
-    ' Job 6: comments are kept in the comments file (line breaks as "|") and shown again.
+    ' Comments are kept in the comments file (line breaks as "|") and shown again.
     <Fact>
     Public Sub Comments_AreKeptInTheCommentsFileAndShownAgain()
         Dim form = OpenMainWindow(_forms)
@@ -326,7 +326,7 @@ Public Class MainToolsTests
         Assert.Contains("needs &lt;admin&gt; &amp; reboot", panel.TitleText)
     End Sub
 
-    ' Job 7: a new group takes the selected program and gets its tab; other programs are moved
+    ' A new group takes the selected program and gets its tab; other programs are moved
     ' into it from the Groups menu; removing it returns them to no group and drops the tab.
     <Fact>
     Public Sub Groups_CreateMoveProgramsIntoAndRemove()
@@ -373,7 +373,7 @@ Public Class MainToolsTests
         Assert.DoesNotContain(SmartyGroups.Groups, Function(g) Not g.IsDefault)
     End Sub
 
-    ' Job 8: a program moved before (a junction at its folder) is moved back: the link goes and the
+    ' A program moved before (a junction at its folder) is moved back: the link goes and the
     ' files are back in its place, none left where they were moved to. The move that the dialog's OK
     ' starts fails in the program's working folder, so it is run here as its worker runs it: Mono
     ' reads "C:\x" as "C:/x" under the working folder, whose "C:" here leads to "/", as the Windows
@@ -402,7 +402,7 @@ Public Class MainToolsTests
         Assert.False(Directory.Exists(Path.Combine(_dir, "Target", "Alpha")))
     End Sub
 
-    ' Job 8: moving a program whose install folder is written with a closing "\" keeps the folder's
+    ' Moving a program whose install folder is written with a closing "\" keeps the folder's
     ' name under the picked target.
     <Fact>
     Public Sub Move_PickedTargetTakesTheProgramsFolderName()
@@ -417,7 +417,7 @@ Public Class MainToolsTests
         Assert.Equal(Path.Combine(WinPath("Apps"), "Alpha"), move.textTargetPath.Text)
     End Sub
 
-    ' Job 9: a program picked by its exe is added with the details confirmed in the second step;
+    ' A program picked by its exe is added with the details confirmed in the second step;
     ' its uninstall key is written and the registry watcher lists it.
     <Fact>
     Public Sub AddManually_WritesTheUninstallKeyAndTheProgramIsListed()

@@ -5,7 +5,7 @@ Imports AlteRix.Models
 Imports AlteRix.StartupManager
 Imports DevComponents.DotNetBar
 
-' The main window's tools (issue 12, jobs 10-17): install monitor, startup manager, exclusion lists,
+' The main window's tools: install monitor, startup manager, exclusion lists,
 ' reports and the uninstall history, backup and System Restore, updates, help/about/support-us and
 ' the message dialog. Each test starts the main window on its own registry store and works it as a
 ' user would; dialogs come back through the slide panel as in the program. Host calls are seen
@@ -138,7 +138,7 @@ Public Class ToolsTests
 
 #End Region
 
-    ' Job 10: the snapshot before and after an install finds the new program; its snapshot is
+    ' The snapshot before and after an install finds the new program; its snapshot is
     ' saved and the list, read again, shows it selected.
     <Fact>
     Public Sub InstallMonitor_FindsTheNewProgramAndSavesItsSnapshot()
@@ -218,7 +218,7 @@ Public Class ToolsTests
         Assert.Equal(UninstallKey, comparer.SnapshotAppRegKey, ignoreCase:=True)
     End Sub
 
-    ' Job 11: the startup list holds the Run entries and the Startup folder's shortcuts, and a search
+    ' The startup list holds the Run entries and the Startup folder's shortcuts, and a search
     ' finds them also by their target; items are added, edited (moved to another Run key) and
     ' deleted after the question.
     <Fact>
@@ -291,7 +291,7 @@ Public Class ToolsTests
         Assert.Contains("open" & vbTab & "http://www.google.com/search?q=Marker", ShellLog())
     End Sub
 
-    ' Job 12: a registry key and a folder are added from the browser, a key is removed again, and
+    ' A registry key and a folder are added from the browser, a key is removed again, and
     ' the file list is reset to its defaults after the question; the lists are the settings.
     <Fact>
     Public Sub Exclusions_AddFromTheBrowserRemoveAndResetToDefaults()
@@ -368,7 +368,7 @@ Public Class ToolsTests
         End Using
     End Sub
 
-    ' Job 13: the report of the installed list is written from the list's columns and rows, with
+    ' The report of the installed list is written from the list's columns and rows, with
     ' its images beside it, and then opened (a host call); its folder is kept for the next report.
     <Fact>
     Public Sub Report_HoldsTheListedProgramsAndIsOpened()
@@ -389,7 +389,7 @@ Public Class ToolsTests
         Assert.Equal(reports, Setting("LastReportDirectory"))
     End Sub
 
-    ' Job 13: the uninstall history tab lists the recorded removals; the selected entry is copied,
+    ' The uninstall history tab lists the recorded removals; the selected entry is copied,
     ' looked up online and deleted after the question, also from the history file.
     <Fact>
     Public Sub UninstallHistory_CopySearchAndDeleteSelected()
@@ -421,7 +421,7 @@ Public Class ToolsTests
         End Try
     End Sub
 
-    ' Job 14: a restore point (PowerShell's Checkpoint-Computer) and a registry export (regedit /e)
+    ' A restore point (PowerShell's Checkpoint-Computer) and a registry export (regedit /e)
     ' are made from the backup dialog; Restore then opens the export, which puts its keys back.
     <Fact>
     Public Sub Backup_RestorePointAndRegistryExportThenRestoreImportsTheExport()
@@ -452,7 +452,7 @@ Public Class ToolsTests
         Assert.Equal("Example App", SmartyRegistry.GetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey & "\ExampleApp", "DisplayName", "", False))
     End Sub
 
-    ' Job 14: System Restore is the wizard of the system folder (a host program; Mono gives no
+    ' System Restore is the wizard of the system folder (a host program; Mono gives no
     ' system folder, so the test names the stand-ins' folder, stubs/host on PATH).
     <Fact>
     Public Sub SystemRestore_StartsTheWizardOfTheSystemFolder()
@@ -475,7 +475,7 @@ Public Class ToolsTests
             Invoke(form, {Nothing, New RunWorkerCompletedEventArgs(update, Nothing, False)})
     End Sub
 
-    ' Job 15: a newer version found by the check (which would ask the update server; its answer is
+    ' A newer version found by the check (which would ask the update server; its answer is
     ' given here) opens the updater; Update downloads the setup and checks its checksum, but the
     ' host's signature check refuses it, so nothing is installed.
     <Fact>
@@ -509,7 +509,7 @@ Public Class ToolsTests
         End Function
     End Class
 
-    ' Job 15: Check for updates asks the update server for its version record (here the request
+    ' Check for updates asks the update server for its version record (here the request
     ' ends at once); without an answer there is nothing to install.
     <Fact>
     Public Sub Update_CheckAsksTheUpdateServerForItsVersionRecord()
@@ -538,7 +538,7 @@ Public Class ToolsTests
         Assert.Equal("False", Setting("CheckUpdates"))
     End Sub
 
-    ' Job 16: About shows the free-user text, as no license is loaded; Help (without the local
+    ' About shows the free-user text, as no license is loaded; Help (without the local
     ' manual), the web site and contact open their pages (host calls).
     <Fact>
     Public Sub About_ShowsTheFreeUserAndHelpWebAndContactOpenTheirPages()
@@ -576,7 +576,7 @@ Public Class ToolsTests
         Return shown
     End Function
 
-    ' Job 16: closing shows the support-us window; "don't show again" keeps it away for 20 days
+    ' Closing shows the support-us window; "don't show again" keeps it away for 20 days
     ' of this version, and Support us opens the support page.
     <Fact>
     Public Sub Exit_SupportUsWindowUntilDeclinedForThisVersion()
@@ -602,7 +602,7 @@ Public Class ToolsTests
         Assert.Equal("False", Setting($"DoNotShowThankYou_{Application.ProductVersion}"))
     End Sub
 
-    ' Job 17: the message dialog hosted by the main window gives its answer to the action its name
+    ' The message dialog hosted by the main window gives its answer to the action its name
     ' stands for: No keeps the startup item, Yes deletes it.
     <Fact>
     Public Sub MessageDialog_NoKeepsTheStartupItemAndYesDeletesIt()

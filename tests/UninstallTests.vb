@@ -7,7 +7,7 @@ Imports ExclusionRules
 Imports UninstallCleanupUi
 Imports UninstallerUi
 
-' Issue 11: uninstalling programs, the leftover scan and the cleanup, from the main window as the
+' Uninstalling programs, the leftover scan and the cleanup, from the main window as the
 ' program starts it. Each test gets its own registry store and a program of its own name, whose
 ' leftovers sit where the program looks on this machine: its settings folder in the user's
 ' application data folder (SpecialFolders.ApplicationData), keys under HKLM\SOFTWARE. The program
@@ -165,7 +165,7 @@ Public Class UninstallTests
 
 #End Region
 
-    ' Job 1 (and 8): Uninstall asks first, runs the program's own uninstaller and waits for it,
+    ' Uninstall asks first, runs the program's own uninstaller and waits for it,
     ' scans for what it left, and Clean Up removes that; the program goes to the uninstall history.
     <Fact>
     Public Sub Uninstall_RunsTheUninstallerThenCleansUpItsLeftoversAndRecordsTheProgram()
@@ -189,7 +189,7 @@ Public Class UninstallTests
         Assert.Contains(UninstallHistoryRepository.History, Function(h) h.Key = _name)
     End Sub
 
-    ' Job 1: two programs selected at once are uninstalled one after the other in the same window,
+    ' Two programs selected at once are uninstalled one after the other in the same window,
     ' each by its own uninstaller, scanned and cleaned up.
     <Fact>
     Public Sub Uninstall_TwoProgramsAtOnceAreEachUninstalledScannedAndCleanedUp()
@@ -219,7 +219,7 @@ Public Class UninstallTests
         Assert.All({_name, other}, Sub(n) Assert.Contains(UninstallHistoryRepository.History, Function(h) h.Key = n))
     End Sub
 
-    ' Job 1: programs installed in the same folder join the ones selected; more than five selected
+    ' Programs installed in the same folder join the ones selected; more than five selected
     ' are refused.
     <Fact>
     Public Sub Uninstall_ProgramsOfTheSameFolderJoinAndMoreThanFiveAreRefused()
@@ -236,7 +236,7 @@ Public Class UninstallTests
         Assert.Equal("DialogFormError", Hosted(Of DialogForm)(form).Name)
     End Sub
 
-    ' Job 2: Force Uninstall scans first. The leftovers show as a list and as a tree; one taken
+    ' Force Uninstall scans first. The leftovers show as a list and as a tree; one taken
     ' into the exclusions leaves the scan and only its own tree branch goes with it; Save Snapshot
     ' keeps the scan; Stop closes the window.
     <Fact>
@@ -284,7 +284,7 @@ Public Class UninstallTests
         End Try
     End Sub
 
-    ' Job 3: the cleanup makes the restore point first (PowerShell's Checkpoint-Computer), stops
+    ' The cleanup makes the restore point first (PowerShell's Checkpoint-Computer), stops
     ' and deletes the program's service (sc.exe, whose stand-in in stubs/host removes its key),
     ' moves folders to the recycle bin when that is switched on, deletes keys and values, and
     ' writes its log. The host's programs note their calls in the file $ALTERIX_SHELL_LOG names.
@@ -316,7 +316,7 @@ Public Class UninstallTests
         Assert.Contains("Removed:" & _appData, log)
     End Sub
 
-    ' Job 4: Force Uninstall of a program whose uninstaller is gone: after the scan, the
+    ' Force Uninstall of a program whose uninstaller is gone: after the scan, the
     ' uninstaller cannot be started; going on cleans up what the scan found.
     <Fact>
     Public Sub ForceUninstall_WithAMissingUninstallerCleansUpWhatTheScanFound()
@@ -338,7 +338,7 @@ Public Class UninstallTests
         Assert.False(LeftoversRemain())
     End Sub
 
-    ' Job 4: the unattended force uninstall warns once (when not switched off), then scans, runs
+    ' The unattended force uninstall warns once (when not switched off), then scans, runs
     ' the uninstaller and cleans up without a question, and the window closes by itself.
     <Fact>
     Public Sub ForceUninstallUnattended_RunsWithoutQuestionsAfterTheWarning()
@@ -354,7 +354,7 @@ Public Class UninstallTests
         Assert.Equal("True", SmartySettings.GetSetting(SmartySettings.SettingScope.Current, "DoNotShowUnattendedWarning"))
     End Sub
 
-    ' Job 4: unattended, a missing uninstaller asks nothing either: what the scan found is cleaned
+    ' Unattended, a missing uninstaller asks nothing either: what the scan found is cleaned
     ' up and the window closes by itself.
     <Fact>
     Public Sub ForceUninstallUnattended_WithAMissingUninstallerCleansUpWithoutAQuestion()
@@ -368,7 +368,7 @@ Public Class UninstallTests
         Assert.False(LeftoversRemain())
     End Sub
 
-    ' Job 5: an uninstall left unfinished (its NotCompleted record) is offered again; Continue opens
+    ' An uninstall left unfinished (its NotCompleted record) is offered again; Continue opens
     ' its scan, and closing that clears the record.
     <Fact>
     Public Sub Incomplete_OffersTheUnfinishedUninstallAgain()
@@ -387,7 +387,7 @@ Public Class UninstallTests
         Assert.Null(SmartySettings.GetAllKeys("NotCompleted")?.FirstOrDefault())
     End Sub
 
-    ' Job 6: a shortcut given on the command line starts the uninstall of the program installed
+    ' A shortcut given on the command line starts the uninstall of the program installed
     ' where it points (the question comes first).
     <Fact>
     Public Sub CommandLine_AShortcutStartsTheUninstallOfItsProgram()
@@ -404,7 +404,7 @@ Public Class UninstallTests
         Assert.Equal({_name}, question.AppsToUninstall.Select(Function(a) a.Name).ToArray())
     End Sub
 
-    ' Job 7: Uninstall with the saved snapshot loads it, runs the uninstaller, and the cleanup
+    ' Uninstall with the saved snapshot loads it, runs the uninstaller, and the cleanup
     ' starts by itself; the snapshot goes with the program.
     <Fact>
     Public Sub SnapshotUninstall_LoadsTheSnapshotAndCleansUpAfterTheUninstaller()
@@ -426,7 +426,7 @@ Public Class UninstallTests
         Assert.False(File.Exists(saved.Application.PathToSnapshot))
     End Sub
 
-    ' Job 8: the programs the analysis window removed are recorded when it closes, unless the
+    ' The programs the analysis window removed are recorded when it closes, unless the
     ' uninstall history is switched off.
     <Fact>
     Public Sub History_RecordsTheRemovedProgramsUnlessSwitchedOff()
@@ -530,7 +530,7 @@ Public Class UninstallTests
         Assert.DoesNotContain(found, Function(r) r.Contains("\Microsoft\Shared\") OrElse r.Contains("\Classes\" & _name))
     End Sub
 
-    ' Issue 27: the HKEY_CURRENT_USER exclusions (the program's own settings key, one the user added)
+    ' The HKEY_CURRENT_USER exclusions (the program's own settings key, one the user added)
     ' hold for the current user's hive, which the scan walks as HKEY_USERS\<SID>.
     <Fact>
     Public Sub RegistryScan_LeavesTheUsersExcludedKeysInHisHiveUnderHkeyUsers()
