@@ -1,4 +1,4 @@
-Namespace IDOIHKHCNEAKPHJLDFBMDECPNMGOFCLJEMOD
+Namespace ProxyDelegates
 
     Friend Class ProxyDelegateLoader
 
