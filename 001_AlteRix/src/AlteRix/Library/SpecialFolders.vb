@@ -1,7 +1,7 @@
 Namespace AlteRix.Library
     ''' <summary>
     ''' The folder names the callers use. The paths are set by Init in the other part of this class,
-    ''' AlteRix/Producers/StrategySingletonProducer.vb, and are Nothing before it runs.
+    ''' AlteRix/Library/SpecialFolders.Paths.vb, and are Nothing before it runs.
     ''' </summary>
     Partial Public Class SpecialFolders
 
