@@ -196,7 +196,7 @@ Module MessageWrapper
     Private Sub ItemStateChanged(sender As Object, e As StructItemStrategy)
         Dim item As StartupItem = CType(sender, StartupItem)
         Select Case e.State
-            Case TestPageOption.Disabled
+            Case StartupItemState.Disabled
                 Dim existing As StartupItem = GetByKey(item.Key)
                 If existing IsNot Nothing Then
                     _items.Remove(existing)
