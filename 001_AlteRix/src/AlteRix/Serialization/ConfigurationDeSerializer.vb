@@ -1,5 +1,5 @@
-Namespace AlteRix.Serialization
-    Public Class ConfigurationDeSerializer
+Namespace AlteRix
+    Public Class AppRefreshResult
         ''' <summary>
         ''' Keeps the caller's list instances, not copies, so later changes show through here.
         ''' Nothing is accepted without a check.
