@@ -50,11 +50,11 @@ Partial Public Class ObserverThreadResolver
                     Dim iW16 = ConfigAnnotation.GetImage("broken", ReferenceUpdateType.Size16)
                     ' Badge offsets are given at 96 DPI and scaled, so the badge keeps its place
                     ' on the large icon at any DPI.
-                    final32 = PredicateFactoryTemplate.DrawImageOnImage(PrototypeFactoryTemplate.GetGrayscaleCopy(final32), iW16, New Point(ConfigAnnotation.ScaleIntToCurrentDpi(16), ConfigAnnotation.ScaleIntToCurrentDpi(17)))
+                    final32 = PredicateFactoryTemplate.DrawImageOnImage(ImageEffects.GetGrayscaleCopy(final32), iW16, New Point(ConfigAnnotation.ScaleIntToCurrentDpi(16), ConfigAnnotation.ScaleIntToCurrentDpi(17)))
                     final16 = iW16
                 ElseIf app.IsSystemComponent Then
                     Dim iW16 = ConfigAnnotation.GetImage("system_hidden", ReferenceUpdateType.Size16)
-                    final32 = PredicateFactoryTemplate.DrawImageOnImage(PrototypeFactoryTemplate.GetGrayscaleCopy(final32), iW16, New Point(ConfigAnnotation.ScaleIntToCurrentDpi(16), ConfigAnnotation.ScaleIntToCurrentDpi(16)))
+                    final32 = PredicateFactoryTemplate.DrawImageOnImage(ImageEffects.GetGrayscaleCopy(final32), iW16, New Point(ConfigAnnotation.ScaleIntToCurrentDpi(16), ConfigAnnotation.ScaleIntToCurrentDpi(16)))
                     final16 = iW16
                 ElseIf app.IsNew OrElse app.IsUpdated Then
                     Dim iWNew = ConfigAnnotation.GetImage("newly_installed", ReferenceUpdateType.Size16)

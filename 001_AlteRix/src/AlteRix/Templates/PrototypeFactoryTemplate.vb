@@ -1,6 +1,6 @@
 Imports System.Drawing.Imaging
-Namespace AlteRix.Templates
-Module PrototypeFactoryTemplate
+Namespace ImageProcessing
+Module ImageEffects
 
     ReadOnly _grayscaleMatrix As ColorMatrix
 
