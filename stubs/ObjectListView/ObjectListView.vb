@@ -420,7 +420,7 @@ Namespace BrightIdeasSoftware
                 If MyBase.ShowGroups AndAlso groupColumn IsNot Nothing AndAlso groupColumn.Groupable Then
                     AddGroupedItems(rows, groupColumn)
                 Else
-                    Items.AddRange(rows.Select(Function(r) CType(MakeItem(r), ListViewItem)).ToArray())
+                    Items.AddRange(rows.Select(Function(r) MakeItem(r)).ToArray())
                 End If
                 For Each item In Items.OfType(Of OLVListItem)()
                     If before.Contains(item.RowObject) Then item.Selected = True
