@@ -448,7 +448,7 @@ Public Class UninstallTests
         Assert.Single(UninstallHistoryRepository.History, Function(h) h.Key = _name)
     End Sub
 
-    ' Job 8: a history file that cannot be read at the start is kept, not overwritten, when a
+    ' A history file that cannot be read at the start is kept, not overwritten, when a
     ' removal is recorded.
     <Fact>
     Public Sub History_AnUnreadableHistoryFileIsNotOverwritten()
