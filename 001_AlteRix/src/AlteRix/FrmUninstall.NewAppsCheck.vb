@@ -208,8 +208,7 @@ Partial Public Class FrmUninstall
                                                                                                                             newDesktopApps.TryAdd(app.UniqueKey, app)
                                                                                                                         End If
 
-                                                                                                                        Dim currentIndex As Integer = Interlocked.Increment(progressIndex)
-                                                                                                                        worker.ReportProgress(currentIndex)
+                                                                                                                        worker.ReportProgress(Interlocked.Increment(progressIndex))
                                                                                                                     End Sub)
         Catch ex As Exception
             ErrorLog.Handle(ex, Nothing, True, Nothing)
