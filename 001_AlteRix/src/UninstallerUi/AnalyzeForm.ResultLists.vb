@@ -120,12 +120,11 @@ Partial Friend Class AnalyzeForm
                     Return 2
                 End If
                 Try
-                    Dim hash As String = fileRes.PathToFile
-                    If (imgList.Images.ContainsKey(hash)) Then
-                        Return imgList.Images.IndexOfKey(hash)
+                    If (imgList.Images.ContainsKey(fileRes.PathToFile)) Then
+                        Return imgList.Images.IndexOfKey(fileRes.PathToFile)
                     Else
                         Using ico As Icon = Icon.ExtractAssociatedIcon(fileRes.PathToFile)
-                            imgList.Images.Add(hash, ico)
+                            imgList.Images.Add(fileRes.PathToFile, ico)
                         End Using
                         Return imgList.Images.Count - 1
                     End If
