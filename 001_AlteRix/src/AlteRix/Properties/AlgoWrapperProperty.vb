@@ -295,7 +295,7 @@ Friend Class AlgoWrapperProperty
             Dim prs = Process.GetProcessesByName(name)
             Dim restart As Boolean = False
             For Each pp As Process In prs
-                If Not pp.ProcessName.Equals(Path.GetFileNameWithoutExtension("AlteRix.exe"), StringComparison.OrdinalIgnoreCase) Then
+                If Not pp.ProcessName.Equals("AlteRix", StringComparison.OrdinalIgnoreCase) Then
                     pp.Kill()
                     restart = True
                 End If
