@@ -299,7 +299,6 @@ Friend Class ProductCollectionDescriptor
                                                       backGroundw.ReportProgress(0, String.Format("{0} {1}", My.Resources.Restore_point_is_beign_created, My.Resources.Please_wait))
                                                       Dim bCreatedRestorePoint As Boolean = MethodWrapperDeSerializer.CreateRestorePoint(String.Format("{0} {1}", My.Resources.Uninstall, _PolicyMethod.Name), True)
                                                       If Not bCreatedRestorePoint Then
-                                                          args.Cancel = False
                                                           args.Result = False
                                                           Return
                                                       End If
