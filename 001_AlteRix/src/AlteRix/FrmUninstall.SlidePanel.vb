@@ -657,7 +657,7 @@ Partial Public Class FrmUninstall
             Return True
         End If
 
-        UninstallFromCommandLine(If(lineArgs.Length > 1, String.Join(" ", lineArgs), command))
+        UninstallFromCommandLine(String.Join(" ", lineArgs))
 
 
         Return True

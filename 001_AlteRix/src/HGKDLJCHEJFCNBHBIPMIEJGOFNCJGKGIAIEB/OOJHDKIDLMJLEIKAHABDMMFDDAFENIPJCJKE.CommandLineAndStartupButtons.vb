@@ -62,7 +62,7 @@ Partial Public Class OOJHDKIDLMJLEIKAHABDMMFDDAFENIPJCJKE
 
             OABLGMOGOFFPANDKNKCIKKLBNDLECHLIALBM(False, True, action)
         ElseIf MMBKELDDNFGMMJJCACOJBBIOKINCDDJNNMLO OrElse HIGGEGPKAEFNCPEIFKHOGMBEFAAHABLNEEDJ Then
-            SelectAppByPath(If(args.Length > 1, String.Join(" ", args), argument))
+            SelectAppByPath(String.Join(" ", args))
         End If
 
         ' Returns True for any non-empty argument, even when neither branch above ran.

@@ -501,7 +501,7 @@ Partial Public Class FacadeMethod
                                         End Sub
             Me.ShowDays(False, True, showNewsTab)
         Else
-            Me.UninstallFromCommandLine(If(lineArgs.Length > 1, String.Join(" ", lineArgs), lineArgs2))
+            Me.UninstallFromCommandLine(String.Join(" ", lineArgs))
         End If
         Return True
     End Function
