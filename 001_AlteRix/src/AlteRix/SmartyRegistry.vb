@@ -55,14 +55,14 @@ Public Class SmartyRegistry
             Else
                 Return
             End If
-            If SubKey.LastIndexOf("\", StringComparison.Ordinal) < 0 Then Return
+            ' A subkey with no backslash gives LastIndexOf -1, so Substring throws and the catch
+            ' logs it. No parents are examined after that.
             SubKey = SubKey.Substring(0, SubKey.LastIndexOf("\", StringComparison.Ordinal))
             ' Walks up one level at a time. It stops at the first parent that still holds values
             ' or subkeys, or that no longer exists. Example: after "Software\A\B" is removed,
             ' "Software\A" is checked next, then "Software".
             While (Not HasValues(HKEY, SubKey) AndAlso Not HasKeys(HKEY, SubKey) AndAlso KeyExists(HKEY, SubKey))
                 DeleteKeyWithSubKeys(HKEY, SubKey)
-                If SubKey.LastIndexOf("\", StringComparison.Ordinal) < 0 Then Exit While
                 SubKey = SubKey.Substring(0, SubKey.LastIndexOf("\", StringComparison.Ordinal))
             End While
         Catch ex As Exception
