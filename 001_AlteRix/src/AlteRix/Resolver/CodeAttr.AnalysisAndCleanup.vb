@@ -28,8 +28,6 @@ Partial Class CodeAttr
     Private consumerAttr As BackgroundWorker
     Private interceptorAttr As CancellationTokenSource
 
-    Private Property analysisResults As SmartyResults
-
 #End Region
 
 #Region "Analysis Worker"
