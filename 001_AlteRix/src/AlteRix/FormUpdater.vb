@@ -33,21 +33,18 @@ Public Class FormUpdater
     End Function
 
     Private Sub FormUpdater_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' The background check and the spinner start only when update info was passed in.
-        If currentUpdateInfo IsNot Nothing Then
-            SmartyFormStyles.SetButtonColorTable(buttonUpdate)
-            buttonUpdate.Visible = False
-            buttonUpdate.Text = My.Resources.Update
-            buttonClose.Text = Cancel
-            circularProgress.IsRunning = True
-            circularProgress.Show()
+        SmartyFormStyles.SetButtonColorTable(buttonUpdate)
+        buttonUpdate.Visible = False
+        buttonUpdate.Text = My.Resources.Update
+        buttonClose.Text = Cancel
+        circularProgress.IsRunning = True
+        circularProgress.Show()
 
-            bgWorkerCheckForUpdates = New BackgroundWorker()
-            AddHandler bgWorkerCheckForUpdates.DoWork, AddressOf CheckForUpdateDoWork
-            AddHandler bgWorkerCheckForUpdates.RunWorkerCompleted, AddressOf CheckForUpdateWorkerCompleted
-            bgWorkerCheckForUpdates.RunWorkerAsync()
-            BackColor = Color.FromArgb(249, 249, 251)
-        End If
+        bgWorkerCheckForUpdates = New BackgroundWorker()
+        AddHandler bgWorkerCheckForUpdates.DoWork, AddressOf CheckForUpdateDoWork
+        AddHandler bgWorkerCheckForUpdates.RunWorkerCompleted, AddressOf CheckForUpdateWorkerCompleted
+        bgWorkerCheckForUpdates.RunWorkerAsync()
+        BackColor = Color.FromArgb(249, 249, 251)
     End Sub
 
     Private Sub CheckForUpdateDoWork(sender As Object, e As DoWorkEventArgs)

@@ -21,9 +21,6 @@ Partial Public Class FormUpdater
     End Function
 
     Private Sub FormUpdater_Load(sender As Object, e As EventArgs) Handles Me.Load
-        ' Only a form built with an update starts the worker. Otherwise the buttons, texts and
-        ' progress keep their designer state.
-        If latestUpdate Is Nothing Then Return
         UiStyle.ApplyButtonStyle(buttonUpdate)
         UiStyle.ApplyButtonStyle(buttonClose)
         buttonUpdate.Visible = False

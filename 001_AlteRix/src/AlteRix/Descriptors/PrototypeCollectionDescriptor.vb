@@ -39,11 +39,6 @@ Public Class PrototypeCollectionDescriptor
     Private listenerCollection As BackgroundWorker
 
     Private Sub FormUpdater_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' Without a ParamSerializer from the caller, the dialog keeps its designer defaults and
-        ' starts no worker.
-        If singletonCollection Is Nothing Then
-            Return
-        End If
         WrapperWrapperDeSerializer.SetButtonColorTable(buttonUpdate)
         buttonUpdate.Visible = False
         buttonUpdate.Text = My.Resources.Update
