@@ -521,6 +521,17 @@ Public Class ToolsTests
         Assert.False(SlidePanel(form).IsOpen)
     End Sub
 
+    ' The updater opened without a version record asks the update server itself; without an
+    ' answer it says that it could not check.
+    <Fact>
+    Public Sub Update_UpdaterWithoutAVersionRecordChecksItself()
+        Using updater As New FormUpdater()
+            updater.Show()
+            WaitFor(Function() DirectCast(Member(updater, "labelUpdateInfo"), Control).Text = My.Resources.Resources.Unable_to_check_for_update)
+            Assert.Equal("https://updates.example/downloads/version.dat", Assert.Single(UpdateServer.Requests))
+        End Using
+    End Sub
+
     ' The check at start is silent: a newer version only marks the version button. The switch
     ' keeps the choice for the next start.
     <Fact>
