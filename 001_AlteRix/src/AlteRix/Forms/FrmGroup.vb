@@ -129,7 +129,6 @@ Partial Class FrmGroup
                 separatorLine2.Hide()
                 labelTitle.Height = panelGroupIcons.Height
             Else
-                AddHandler OKButton.Click, AddressOf OKButton_Click1
                 txtAdd.Visible = True
                 comboGroupToDelete.Visible = False
                 panelGroupIcons.Items.Clear()
