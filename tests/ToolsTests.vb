@@ -452,6 +452,19 @@ Public Class ToolsTests
         Assert.Equal("Example App", SmartyRegistry.GetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey & "\ExampleApp", "DisplayName", "", False))
     End Sub
 
+    ' An edit of the (covered) name box while the backup runs leaves Create off: no second backup.
+    <Fact>
+    Public Sub Backup_EditingTheNameWhileItRunsLeavesCreateOff()
+        Dim form = OpenMainWindow()
+        Raise(form, "buttonBackupOnRibbon")
+        Dim backup = Hosted(Of BackupDialogs.BackupForm)(form)
+        Click(backup, "cmdCreate")
+        backup.txtRName.Text &= "x"
+        Assert.False(backup.cmdCreate.Enabled)
+        WaitFor(Function() Not backup.CircularProgress1.Visible)
+        Click(backup, "buttonClose")
+    End Sub
+
     ' System Restore is the wizard of the system folder (a host program; Mono gives no
     ' system folder, so the test names the stand-ins' folder, stubs/host on PATH).
     <Fact>

@@ -187,7 +187,7 @@ Partial Class FrmBackup
 
 
     Private Sub txtRName_TextChanged(sender As Object, e As EventArgs) Handles txtRName.TextChanged
-        cmdCreate.Enabled = Not txtRName.Text = String.Empty
+        cmdCreate.Enabled = Not txtRName.Text = String.Empty AndAlso Not panelWait.Visible
     End Sub
 
     Private Sub switchBackupType_ValueChanged(sender As Object, e As EventArgs) Handles switchBackupType.ValueChanged
