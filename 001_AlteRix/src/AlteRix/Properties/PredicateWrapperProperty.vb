@@ -163,7 +163,7 @@ Partial Friend Class PredicateWrapperProperty
     End Sub
 
     Private Sub txtRName_TextChanged(sender As Object, e As EventArgs) Handles txtRName.TextChanged
-        cmdCreate.Enabled = txtRName.Text <> String.Empty
+        cmdCreate.Enabled = txtRName.Text <> String.Empty AndAlso Not panelWait.Visible
     End Sub
 
     Private Sub switchBackupType_ValueChanged(sender As Object, e As EventArgs) Handles switchBackupType.ValueChanged
