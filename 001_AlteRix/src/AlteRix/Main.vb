@@ -347,7 +347,7 @@ Partial Public Class Main
             SetTaskbarState(TaskbarProgressBarState.Indeterminate)
             AddHandler BK_WORKER.DoWork, AddressOf ReloadWorker_DoWork
             AddHandler BK_WORKER.RunWorkerCompleted, AddressOf ReloadWorker_RunWorkerCompleted
-            BK_WORKER.RunWorkerAsync()
+            BK_WORKER.RunWorkerAsync(New Object() {reloadSystemComponents, message, forcerefresh})
         Catch ex As Exception
             ErrorHandler.Current.Handle(ex)
         End Try
