@@ -759,6 +759,12 @@ API long RegDeleteKeyW(uintptr_t hKey, const WCHAR *lpSubKey)
     return rc;
 }
 
+/* There is one registry view here, so the view bit of samDesired (KEY_WOW64_64KEY) changes nothing. */
+API long RegDeleteKeyExW(uintptr_t hKey, const WCHAR *lpSubKey, uint32_t samDesired, uint32_t Reserved)
+{
+    return RegDeleteKeyW(hKey, lpSubKey);
+}
+
 API long RegDeleteValueW(uintptr_t hKey, const WCHAR *lpValueName)
 {
     char *name = lpValueName ? u16to8(lpValueName) : strdup("");

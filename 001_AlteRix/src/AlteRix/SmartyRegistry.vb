@@ -35,9 +35,9 @@ Public Class SmartyRegistry
     Public Shared Function DeleteKey(ByVal HKEY As RegistryClasses, ByVal SubKey As String) As Boolean
         Dim result As Integer
         Try
-            ' RegDeleteKey takes no access mask, so x64BitMode is not applied here. It fails for a
-            ' key that still has subkeys, so use DeleteKeyWithSubKeys for those.
-            result = RegDeleteKey(HKEY, SubKey)
+            ' RegDeleteKeyEx fails for a key that still has subkeys, so use DeleteKeyWithSubKeys for
+            ' those.
+            result = RegDeleteKeyEx(HKEY, SubKey, If(x64BitMode, &H100, 0), 0)
         Catch ex As Exception
             ErrorHandling.ErrorLog.Handle(ex, Nothing, True, Nothing)
             Return False
@@ -415,7 +415,7 @@ Public Class SmartyRegistry
                 ' not shift the enumeration.
                 For Each item In ls
                     Dim newPath As String = SubKey + "\" + item
-                    result = (DeleteSubkeys(HKEY, newPath) AndAlso (RegDeleteKey(HKEY, newPath) = 0)) AndAlso result
+                    result = (DeleteSubkeys(HKEY, newPath) AndAlso (RegDeleteKeyEx(HKEY, newPath, If(x64BitMode, &H100, 0), 0) = 0)) AndAlso result
                 Next
                 Return result
             Else
@@ -572,8 +572,8 @@ Public Class SmartyRegistry
     Private Shared Function RegEnumValue(ByVal handle As IntPtr, ByVal dwIndex As Int32, ByVal lpValueName As StringBuilder, ByRef lpcbValueName As Int32, ByVal lpReserved As IntPtr, ByVal lpType As IntPtr, ByVal lpData As IntPtr, ByVal lpcbData As IntPtr) As Int32
     End Function
 
-    <DllImport("advapi32.dll", EntryPoint:="RegDeleteKeyW", CharSet:=CharSet.Unicode, SetLastError:=True)>
-    Private Shared Function RegDeleteKey(ByVal hkey As RegistryClasses, <MarshalAs(UnmanagedType.LPWStr)> ByVal lpSubKey As String) As Int32
+    <DllImport("advapi32.dll", EntryPoint:="RegDeleteKeyExW", CharSet:=CharSet.Unicode, SetLastError:=True)>
+    Private Shared Function RegDeleteKeyEx(ByVal hkey As RegistryClasses, <MarshalAs(UnmanagedType.LPWStr)> ByVal lpSubKey As String, ByVal samDesired As Int32, ByVal Reserved As Int32) As Int32
     End Function
 
     <DllImport("advapi32.dll", EntryPoint:="RegDeleteValueW", CharSet:=CharSet.Unicode, SetLastError:=True)>

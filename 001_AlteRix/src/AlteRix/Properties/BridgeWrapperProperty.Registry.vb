@@ -318,11 +318,11 @@ Namespace AlteRix.Properties
         ''' <param name="hKey">Handle to an open key </param>
         ''' <param name="lpSubKey">Subkey name</param>
         ''' <returns>If the function succeeds, the return value is ERROR_SUCCESS.</returns>
-        <DllImport("advapi32.dll", EntryPoint:="RegDeleteKeyW", CharSet:=CharSet.Unicode,
+        <DllImport("advapi32.dll", EntryPoint:="RegDeleteKeyExW", CharSet:=CharSet.Unicode,
             SetLastError:=True)>
-        Private Shared Function RegDeleteKey(
+        Private Shared Function RegDeleteKeyEx(
         ByVal hkey As RegistryClasses,
-        <MarshalAs(UnmanagedType.LPWStr)> ByVal lpSubKey As String) As Integer
+        <MarshalAs(UnmanagedType.LPWStr)> ByVal lpSubKey As String, ByVal samDesired As Integer, ByVal Reserved As Integer) As Integer
         End Function
 
         ''' <summary>
@@ -382,9 +382,9 @@ Namespace AlteRix.Properties
             Dim ReturnValue As Boolean
             Dim Result As Integer
             Try
-                ' RegDeleteKey fails on a key that still has subkeys. Callers that want a whole
+                ' RegDeleteKeyEx fails on a key that still has subkeys. Callers that want a whole
                 ' tree removed go through DeleteKeyWithSubKeys, which empties it first.
-                Result = RegDeleteKey(HKEY, SubKey)
+                Result = RegDeleteKeyEx(HKEY, SubKey, If(ExcludeSingleton(), 256, 0), 0)
             Catch EX As Exception
                 AlteRix.Producers.AlgoSingletonProducer.Handle(EX, Nothing, True, Nothing)
                 Return False
@@ -832,7 +832,7 @@ Namespace AlteRix.Properties
                 If SubKey.EndsWith("\") Then SubKey = SubKey.Substring(0, SubKey.Length - 1)
                 DeleteSubkeys(HKEY, SubKey)
                 ' DeleteSubkeys returns False when the key does not exist, so a missing key gives
-                ' False without a delete attempt. The key itself goes last, since RegDeleteKey
+                ' False without a delete attempt. The key itself goes last, since RegDeleteKeyEx
                 ' refuses a key that still has subkeys.
                 Return DeleteSubkeys(HKEY, SubKey) AndAlso DeleteKey(HKEY, SubKey)
             Catch Ex As Exception
@@ -858,8 +858,8 @@ Namespace AlteRix.Properties
                 For Each value As String In values
                     Dim nextKey As String = SubKey & "\" & value
                     ' Depth-first: each child's own subkeys are removed before the child, because
-                    ' RegDeleteKey fails on a key with subkeys.
-                    retBool = DeleteSubkeys(HKEY, nextKey) AndAlso (RegDeleteKey(HKEY, nextKey) = 0) AndAlso retBool
+                    ' RegDeleteKeyEx fails on a key with subkeys.
+                    retBool = DeleteSubkeys(HKEY, nextKey) AndAlso (RegDeleteKeyEx(HKEY, nextKey, If(ExcludeSingleton(), 256, 0), 0) = 0) AndAlso retBool
                 Next
                 Return retBool
             Catch Ex As Exception
