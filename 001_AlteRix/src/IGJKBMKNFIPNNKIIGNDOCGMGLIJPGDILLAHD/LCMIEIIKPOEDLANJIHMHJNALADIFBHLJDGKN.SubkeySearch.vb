@@ -242,7 +242,7 @@ Partial Class LCMIEIIKPOEDLANJIHMHJNALADIFBHLJDGKN
                                                                                                                                                 Dim data = JCDNGHMABBCNHFDIJOLLAHOJEENJLOHEFGCJ.AIALKDHMBIDMIFPNAGMGJAFIMFELEFMAHDLK(regClass, subKeyPath, name, "", False).ToString
                                                                                                                                                 If JJDIGGOLOMFPMKKJHOKJMACEPCNGFIFGMDNP(data, terms) Then
                                                                                                                                                     SyncLock T
-                                                                                                                                                        T.Add(New RegistryResult(regClass, subKeyPath, subKeyName, "VC9onds", data, False, ""))
+                                                                                                                                                        T.Add(New RegistryResult(regClass, subKeyPath, subKeyName, If(wholeKey OrElse name = "", String.Empty, name), If(wholeKey OrElse name = "", String.Empty, data), False, "") With {.DeleteEntireFolder = wholeKey OrElse name = ""})
                                                                                                                                                     End SyncLock
                                                                                                                                                 End If
                                                                                                                                             End Sub)
