@@ -571,6 +571,25 @@ Public Class UninstallTests
         SmartyDeleteLater.Remove(kept)
     End Sub
 
+    ' Rule: a registry value that the cleanup cannot delete (here the store cannot be written, as
+    ' without the rights) stays and is logged as not removed.
+    <Fact>
+    Public Sub Cleanup_LogsARegistryValueItCouldNotDeleteAsNotRemoved()
+        Dim run = "SOFTWARE\Microsoft\Windows\CurrentVersion\Run"
+        SmartyRegistry.SetRegValue(RegistryClasses.HKEY_LOCAL_MACHINE, run, _name, "x", SmartyRegistry.RegistryTypes.REG_SZ)
+        Dim results As New SmartyResults(New SmartyApp(RegistryClasses.HKEY_LOCAL_MACHINE, UninstallKey, _name, _name, ""))
+        results.Add(RegistryClasses.HKEY_LOCAL_MACHINE, run, _name, "x", False, False)
+        ' The stand-in writes the store through this temporary file; a folder in its place stops it.
+        Directory.CreateDirectory(Path.Combine(_dir, "registry", $"HKEY_LOCAL_MACHINE.txt.{Process.GetCurrentProcess().Id}.tmp"))
+
+        Using cleaner As New Cleanup.UninstallCleaner(results)
+            cleaner.Cleanup()
+        End Using
+
+        Assert.True(SmartyRegistry.RegValueExists(RegistryClasses.HKEY_LOCAL_MACHINE, run, _name))
+        Assert.Contains($"Not Removed:HKEY_LOCAL_MACHINE\{run}\{_name}", File.ReadAllText(Path.Combine(SmartySettings.UninstallLogsDirectory, _name & ".log")))
+    End Sub
+
     ' Rule: at the next start a queued file or folder is deleted once its program is gone from the
     ' registry; an entry whose program is still installed is dropped, its file left.
     <Fact>

@@ -148,8 +148,7 @@ Namespace Cleanup
             ' as a failure.
             registryResult.Deleted = Not AlteRix.SmartyRegistry.KeyExists(registryResult.Hkey, registryResult.SubKey) OrElse AlteRix.SmartyRegistry.DeleteKeyWithSubKeys(registryResult.Hkey, registryResult.SubKey) 'Delete it
           Else 'If just value should be removed
-            registryResult.Deleted = True
-            AlteRix.SmartyRegistry.DeleteValue(registryResult.Hkey, registryResult.SubKey, registryResult.ValueName) 'Remove the value
+            registryResult.Deleted = Not AlteRix.SmartyRegistry.RegValueExists(registryResult.Hkey, registryResult.SubKey, registryResult.ValueName) OrElse AlteRix.SmartyRegistry.DeleteValue(registryResult.Hkey, registryResult.SubKey, registryResult.ValueName) 'Remove the value
           End If
           _cleanupResults.Add(registryResult) 'Add result into cleanup results
           RaiseEvent ItemProcessed(registryResult, _currentItemPercentsDone)

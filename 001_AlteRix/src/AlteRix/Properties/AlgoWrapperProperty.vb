@@ -143,8 +143,7 @@ Friend Class AlgoWrapperProperty
                     ' recursive delete decides.
                     reg.Deleted = Not BridgeWrapperProperty.KeyExists(reg.Hkey, reg.SubKey) OrElse BridgeWrapperProperty.DeleteKeyWithSubKeys(reg.Hkey, reg.SubKey)
                 Else
-                    reg.Deleted = True
-                    BridgeWrapperProperty.DeleteValue(reg.Hkey, reg.SubKey, reg.ValueName)
+                    reg.Deleted = Not BridgeWrapperProperty.RegValueExists(reg.Hkey, reg.SubKey, reg.ValueName) OrElse BridgeWrapperProperty.DeleteValue(reg.Hkey, reg.SubKey, reg.ValueName)
                 End If
                 _cleanedItems.Add(reg)
                 RaiseEvent RemovingItem(reg, _currentObjectProgress)
